@@ -1,0 +1,15 @@
+Imports System.Runtime.InteropServices
+Public Class NativeTreeView
+    Inherits TreeView
+
+    Protected Overrides Sub CreateHandle()
+        MyBase.CreateHandle()
+        ' Runs after the base call because the window must exist first, and runs again whenever
+        ' the handle is recreated.
+        SetWindowTheme(Me.Handle, "explorer", Nothing)
+    End Sub
+
+    <DllImport("uxtheme.dll", EntryPoint:="SetWindowTheme", CharSet:=CharSet.Unicode)>
+    Private Shared Function SetWindowTheme(ByVal hWnd As IntPtr, ByVal pszSubAppName As String, ByVal pszSubIdList As String) As Integer
+    End Function
+End Class

@@ -1,0 +1,11 @@
+Imports QuateTor.Interfaces
+
+Namespace QuateTor
+    Public Class DummyAction
+        Implements IAction
+
+        Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
+
+        End Sub
+    End Class
+End Namespace

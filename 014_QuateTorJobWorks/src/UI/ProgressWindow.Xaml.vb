@@ -1,0 +1,22 @@
+Imports System.Windows
+Imports System.Windows.Controls
+
+Namespace UI
+
+    Public Class ProgressWindow
+        Public Sub New()
+            InitializeComponent()
+        End Sub
+
+        ''' <summary>
+        ''' Changing the window chrome needs the native window, which exists only from
+        ''' SourceInitialized on.
+        ''' </summary>
+        Private Sub Settings_SourceInitialized(sender As Object, e As EventArgs) Handles Me.SourceInitialized
+            HideMinimizeAndMaximizeButtons(Me)
+            HideIcon(Me)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,38 @@
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Input
+Imports ViewBox.Controls
+
+Namespace Commands
+Public Class GoToLastCommand
+  Implements ICommand
+
+  Private ReadOnly _bindingNavigator As BindingNavigator
+  Public Sub New(bindingNavigator As BindingNavigator)
+    _bindingNavigator = bindingNavigator
+  End Sub
+
+  Public Sub Execute(parameter As Object) Implements ICommand.Execute
+    Dim vSelector As Selector = TryCast(_bindingNavigator.Source, Selector)
+    If vSelector IsNot Nothing Then
+      ' An empty list gives -1, which in WPF means no selection.
+      vSelector.SelectedIndex = vSelector.Items.Count - 1
+      ' The selector's accepted index is copied back so navigator and selector stay in step.
+      _bindingNavigator.SelectedIndex = vSelector.SelectedIndex
+    End If
+  End Sub
+
+  Public Event CanExecuteChanged As EventHandler Implements ICommand.CanExecuteChanged
+
+  Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
+    Return _bindingNavigator.CanGoToNext
+  End Function
+
+
+  ''' <summary>
+  ''' CanExecuteChanged is raised only through this hook.
+  ''' </summary>
+  Public Sub RaiseCanExecuteChangedEvent(sender As Object, e As EventArgs)
+    RaiseEvent CanExecuteChanged(sender, e)
+  End Sub
+End Class
+End Namespace

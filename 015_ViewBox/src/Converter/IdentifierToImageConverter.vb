@@ -1,0 +1,47 @@
+Imports System.Windows
+Imports SOLROTIA.WPF
+Imports System.Windows.Media.Imaging
+Imports System.Windows.Data
+
+Namespace Converter
+''' <summary>
+''' Looks up an icon by its identification string and renders it as a 16x16 WPF image. Nothing,
+''' blank or unknown identifiers give Nothing.
+''' </summary>
+Public Class IdentifierToImageConverter
+    Implements IValueConverter
+
+    Public Function Convert(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As Globalization.CultureInfo) As Object Implements IValueConverter.Convert
+
+        If value Is Nothing Then Return Nothing
+
+        ' Trimmed so surrounding spaces do not cause the lookup to miss.
+        Dim id As String = value.ToString.Trim
+        If String.IsNullOrEmpty(id) Then Return Nothing
+
+        Dim iconItem As Icon = IconList.GetIconByIdentification(id)
+        If iconItem Is Nothing Then Return Nothing
+
+        Dim bmp As System.Drawing.Bitmap = iconItem.Picture(16, 16)
+        Dim bmpImg2 As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
+        Using imageMemoryStream As IO.MemoryStream = New IO.MemoryStream()
+            bmp.Save(imageMemoryStream, System.Drawing.Imaging.ImageFormat.Png)
+            imageMemoryStream.Position = 0
+            bmpImg2.BeginInit()
+            bmpImg2.StreamSource = imageMemoryStream
+            ' OnLoad reads the PNG during EndInit, so the image outlives the disposed stream.
+            bmpImg2.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+            bmpImg2.EndInit()
+        End Using
+
+        Return bmpImg2
+    End Function
+
+    ''' <summary>
+    ''' One-way use only. The value is returned unchanged.
+    ''' </summary>
+    Public Function ConvertBack(ByVal value As Object, ByVal targetType As Type, ByVal parameter As Object, ByVal culture As Globalization.CultureInfo) As Object Implements IValueConverter.ConvertBack
+        Return value
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,8 @@
+Public Enum LicenseEnum
+    ''' <summary>
+    ''' None is 0 and is also the value of an unset LicenseEnum field.
+    ''' </summary>
+    None = 0
+    SingleComputer = 1
+    Domain = 2
+End Enum

@@ -1,0 +1,22 @@
+<AttributeUsage(AttributeTargets.Property)>
+Public Class VariableAttribute
+    Inherits Attribute
+
+    ''' <summary>
+    ''' Only its value is stored; this class gives it no further meaning.
+    ''' </summary>
+    Private _onlyVariable As Boolean
+
+    Public ReadOnly Property OnlyVariable As Boolean
+        Get
+            Return _onlyVariable
+        End Get
+    End Property
+
+    Public Sub New(ByVal onlyVariable As Boolean)
+
+        _onlyVariable = onlyVariable
+
+    End Sub
+
+End Class
