@@ -13,6 +13,9 @@ Public Class FileAttribute
         Open = 1
         Save = 2
         Folder = 3
+        OpenDialog = Open
+        SaveDialog = Save
+        FolderDialog = Folder
     End Enum
 
     ''' <summary>

@@ -12,6 +12,21 @@ Public Interface IRunContext
         Warn
         [Error]
         Fatal
+        ' Names of other versions of this contract, each an alias of the level it means
+        Information = Info
+        Notice = Info
+        Normal = Info
+        Success = Info
+        LogSimple = Info
+        TimeStamp = Info
+        Minor = Debug
+        Verbose = Trace
+        Warning = Warn
+        LogWarning = Warn
+        Err = [Error]
+        Errors = [Error]
+        Exception = [Error]
+        Critical = Fatal
     End Enum
 
 
@@ -24,6 +39,17 @@ Public Interface IRunContext
         StartTime
         Parameter
         JobFile
+        Client
+        ' Names of other versions of this contract, each an alias of the entry it means
+        Reset = CLEAR
+        JobID = RunGUID
+        RunID = RunGUID
+        JobStart = StartTime
+        RunStart = StartTime
+        RunStartTime = StartTime
+        ConfigPath = JobFile
+        JobPath = JobFile
+        RunFileName = JobFile
     End Enum
 
     ReadOnly Property Runner As IRunner
@@ -38,6 +64,8 @@ Public Interface IRunContext
 
 
     Function PathCompletion(ByVal path As String) As String
+
+    Function GetActionTypeByGuid(ByVal guid As String) As Type
 
     Sub Log(ByVal level As LogLevel, ByVal message As String)
     Sub Log(ByVal level As LogLevel, ByVal message As String, ByVal exception As Exception)

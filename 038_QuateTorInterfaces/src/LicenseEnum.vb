@@ -5,4 +5,9 @@ Public Enum LicenseEnum
     None = 0
     SingleComputer = 1
     Domain = 2
+    ' Names of other versions of this contract
+    LicenseUnknown = None
+    Normal = SingleComputer
+    LicenseOrServerAndMachine = Domain
+    Vip = Domain
 End Enum

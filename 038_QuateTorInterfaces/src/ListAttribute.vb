@@ -32,7 +32,7 @@ Public Class ListAttribute
     ''' <summary>
     ''' A null values array throws inside ToList.
     ''' </summary>
-    Public Sub New(ByVal editable As Boolean, ByVal showVariable As Boolean, ByVal values As String())
+    Public Sub New(ByVal editable As Boolean, ByVal showVariable As Boolean, ByVal ParamArray values As String())
 
         _editable = editable
         _showVariable = showVariable

@@ -13,6 +13,18 @@ Public Class SyntaxEditorAttribute
         Text = 1
         <Description("Datei ist möglich")>
         File = 2
+        ' Names of other versions of this contract: a text value, or a file path
+        None = 0
+        NoVariable = 0
+        Input = Text
+        xInput = Text
+        Output = Text
+        Read = Text
+        Variable = Text
+        IoByVariable = Text
+        FilePath = File
+        Open = File
+        WriteWithDialog = File
     End Enum
 
     <Flags()>
@@ -27,6 +39,15 @@ Public Class SyntaxEditorAttribute
         CSharp = 4
         Xml = 8
         JavaScript = 16
+        ' Names of other versions of this contract
+        None = Text
+        [String] = Text
+        OpenFile = Text
+        T_SQL = SQL
+        VB = VisualBasic
+        VisualBasicScript = VisualBasic
+        Cs = CSharp
+        Js = JavaScript
     End Enum
 
     Private _Title As String = "Editor"

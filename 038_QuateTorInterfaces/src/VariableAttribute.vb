@@ -13,7 +13,7 @@ Public Class VariableAttribute
         End Get
     End Property
 
-    Public Sub New(ByVal onlyVariable As Boolean)
+    Public Sub New(Optional ByVal onlyVariable As Boolean = False)
 
         _onlyVariable = onlyVariable
 
