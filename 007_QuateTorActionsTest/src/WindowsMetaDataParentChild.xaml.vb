@@ -25,6 +25,11 @@ Partial Public Class WindowsMetaDataParentChild
     End Sub
 
 
+    Private Sub DataGridCombined_AutoGeneratingColumn(sender As Object, e As GridViewAutoGeneratingColumnEventArgs)
+        ' The Visible column only drives the row filter and is not shown.
+        e.Cancel = (e.Column.UniqueName = "Visible")
+    End Sub
+
     Private Sub DataGridCombined_CellLoaded(sender As Object, e As GridView.CellEventArgs)
         If Not TypeOf e.Cell Is GridViewHeaderCell Then
             Dim myCell As GridViewCell = TryCast(e.Cell, GridViewCell)

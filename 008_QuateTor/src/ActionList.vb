@@ -165,7 +165,7 @@ Public Class ActionList
             ' ending in "QuateTor.Actions.Mail 2.0", so minor updates keep the same key.
             Dim licName = $"DPS {asn.Name} {asn.Version.Major.ToString}.0"
             Dim actionTypes As New List(Of System.Type)
-            For Each expType In assy.GetExportedTypes.Where(Function(t)
+            For Each expType In ExportedTypes(assy).Where(Function(t)
                                                                 ' A public parameterless constructor is required
                                                                 ' because ActionItem creates instances with
                                                                 ' Activator.CreateInstance.
@@ -277,6 +277,18 @@ Public Class ActionList
             l.LogFileId = ""
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Under Mono, which has no WPF, the types built on WPF cannot load; the other public types are
+    ''' kept.
+    ''' </summary>
+    Private Shared Function ExportedTypes(assy As [Assembly]) As Type()
+        Try
+            Return assy.GetExportedTypes
+        Catch ex As ReflectionTypeLoadException
+            Return ex.Types.Where(Function(t) t IsNot Nothing AndAlso t.IsVisible).ToArray
+        End Try
+    End Function
 
     Private Function GetString(name As String, locRm As ResourceManager) As String
         Dim s As String = Nothing

@@ -95,8 +95,8 @@ Namespace QuateTor
         ''' Seconds. Applies only to items with UseTimeout.
         ''' </summary>
         Public Property GlobalTimeout As Integer = 600
-        Public Property StepStart As Double
-        Public Property StepPercent As Double
+        Public Property StepStart As Double Implements IJob.StepStart
+        Public Property StepPercent As Double Implements IJob.StepPercent
 
         Public Property IsJobInJob As Boolean = False
         Public Property AutobuildRowNr As Boolean = True
@@ -255,7 +255,7 @@ Namespace QuateTor
         ''' none is registered on the Runner, or directly on the calling thread. A job started
         ''' inside a running worker therefore runs inline.
         ''' </summary>
-        Public Sub Run()
+        Public Sub Run() Implements IJob.Run
             Runner.Cancel = False
             ' Set on every Run call. EndJob computes the runtime from it.
             _jobStart = Now 'Global start of Job 'Elapsed Time immer auf höchsten Job
@@ -492,7 +492,7 @@ Namespace QuateTor
                 RunContext.RunExit = False
 
                 'Checke Lizenzen aller Actions
-                If ActionItems.Count(Function(ai) Not ai.Action.License.Ok) > 0 Then
+                If ActionItems.Where(Function(ai) Not ai.Action.License.Ok).Count > 0 Then
                     For Each item In ActionItems.Where(Function(ai) Not ai.Action.License.Ok)
                         Dim ae As ApplicationException =
                             New ApplicationException(String.Format(My.Resources.Language.Job_RunJob_ActionHasNoLicense, item.Title, item.Action.AssemblyName.Name))

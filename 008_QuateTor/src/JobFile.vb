@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Resources
 Imports System.Text.Encoding
+Imports Convert = System.Convert
 Imports System.Windows.Forms
 Imports System.Xml
 Imports QuateTor.Interfaces
@@ -341,7 +342,7 @@ Public Class JobFile
     Private Shared Function XmlToJob(ByVal xmlDoc As XmlDocument, ByVal withMessage As Boolean, ByVal withLanguageMessage As Boolean, Optional ByVal fileName As String = "") As Job
         Dim newJob As New Job
         Dim xRoot As XmlElement = Nothing
-        Dim actionList As ActionListConfigurationElement = QuateTorConfiguration.ActionList
+        Dim actionList As ActionList = QuateTorConfiguration.ActionList
         Dim newActionError As Boolean = False
         Dim doTranslate As Boolean = False
         Dim xCulture As String = "de-DE"
@@ -784,7 +785,7 @@ Public Class JobFile
                                 If fileVersion = "1" Then
                                     p.SetValue(actionInstance, Convert.ChangeType(result, p.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
                                 Else
-                                    p.SetValue(actionInstance, Convert.ChangeType(Crypto.Decrypt(result, ""), p.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
+                                    p.SetValue(actionInstance, Convert.ChangeType(Crypto.Decrypt(result, "<encryption-key>"), p.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
                                 End If
                             Case PropertyInfoEnum.List
                                 If pi.ListIndex = 0 Then
@@ -949,7 +950,7 @@ Public Class JobFile
     Public Shared Function XmlToActionitems(ByVal xml As String) As List(Of ActionItem)
         Dim xmlDoc As New XmlDocument
         Dim xRoot As XmlElement = Nothing
-        Dim actionList As ActionListConfigurationElement = QuateTorConfiguration.ActionList
+        Dim actionList As ActionList = QuateTorConfiguration.ActionList
         If String.IsNullOrEmpty(xml) Then
             Return Nothing
         End If

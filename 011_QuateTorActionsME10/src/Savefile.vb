@@ -67,7 +67,7 @@ Public Class clsME10SaveAsBMP : Implements Interfaces.IAction
             If Me.ME10 Is Nothing OrElse Me.ME10.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim pServer As NDde.Client.DdeClient = context.Variable.Get(Me.ME10)
+            Dim pServer As NDde.Client.DdeClient = ME10Connection.Get(context, Me.ME10)
             If pServer Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If
@@ -155,7 +155,7 @@ Public Class clsME10SaveAsDXF : Implements Interfaces.IAction
             If Me.ME10 Is Nothing OrElse Me.ME10.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim pServer As NDde.Client.DdeClient = context.Variable.Get(Me.ME10)
+            Dim pServer As NDde.Client.DdeClient = ME10Connection.Get(context, Me.ME10)
             If pServer Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If
@@ -258,7 +258,7 @@ Public Class clsME10SaveAsPDF : Implements Interfaces.IAction
             If Me.ME10 Is Nothing OrElse Me.ME10.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim pServer As NDde.Client.DdeClient = context.Variable.Get(Me.ME10)
+            Dim pServer As NDde.Client.DdeClient = ME10Connection.Get(context, Me.ME10)
             If pServer Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If
@@ -396,7 +396,7 @@ Public Class clsME10SaveAsTif : Implements Interfaces.IAction
             If Me.ME10 Is Nothing OrElse Me.ME10.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim pServer As NDde.Client.DdeClient = context.Variable.Get(Me.ME10)
+            Dim pServer As NDde.Client.DdeClient = ME10Connection.Get(context, Me.ME10)
             If pServer Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If

@@ -64,7 +64,7 @@ Public Class clsME10Loadfile : Implements IAction
             If Me.ME10 Is Nothing OrElse Me.ME10.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim pServer As NDde.Client.DdeClient = context.Variable.Get(Me.ME10)
+            Dim pServer As NDde.Client.DdeClient = ME10Connection.Get(context, Me.ME10)
             If pServer Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If

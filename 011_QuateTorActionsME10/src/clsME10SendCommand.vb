@@ -39,7 +39,7 @@ Public Class clsME10SendCommand
             End If
             ' The named variable must hold a DdeClient. Any other type throws InvalidCastException
             ' here; an unset one gives Nothing, which the next check catches.
-            Dim ME10 = DirectCast(context.Variable.Get(Me.Connection), DdeClient)
+            Dim ME10 = DirectCast(ME10Connection.Get(context, Me.Connection), DdeClient)
             If ME10 Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If

@@ -45,7 +45,7 @@ Public Class clsME10WriteProperty
             If Me.Connection Is Nothing OrElse Me.Connection.Length = 0 Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
-            Dim ME10 = DirectCast(context.Variable.Get(Me.Connection), DdeClient)
+            Dim ME10 = DirectCast(ME10Connection.Get(context, Me.Connection), DdeClient)
             If ME10 Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)
             End If

@@ -14,6 +14,9 @@ Public Class FileAttribute
 		Open = 1
 		Save = 2
 		Folder = 3
+		OpenFileDialog = Open
+		SaveFileDialog = Save
+		FolderSelectDialog = Folder
 	End Enum
 
 	Public Sub New(dialog As FileDialog, title As String, filter As String)

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 
-<Interfaces.Action(IdAction, Name:="CreateFolder", Title:="CreateFolder_Title", Description:="CreateFolder_Description", Category:="CommonFileSystem_Category", Position:=10, AllowSubAction:=False)>
+<Interfaces.Action(CreateFolder.IdAction, Name:="CreateFolder", Title:="CreateFolder_Title", Description:="CreateFolder_Description", Category:="CommonFileSystem_Category", Position:=10, AllowSubAction:=False)>
 Public Class CreateFolder
     Implements Interfaces.IAction
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 
-<Interfaces.Action(IdAction, Name:="DeleteFolder", Title:="DeleteFolder_Title", Description:="DeleteFolder_Description", Category:="CommonFileSystem_Category", Position:=11, AllowSubAction:=False)>
+<Interfaces.Action(DeleteFolder.IdAction, Name:="DeleteFolder", Title:="DeleteFolder_Title", Description:="DeleteFolder_Description", Category:="CommonFileSystem_Category", Position:=11, AllowSubAction:=False)>
 Public Class DeleteFolder
     Implements Interfaces.IAction
 

@@ -1,6 +1,6 @@
 Imports QuateTor.Interfaces
 
-<Interfaces.Action(IdAction, Name:="Folder", Title:="Folder_Title", Description:="Folder_Description", Category:="Global_Category_Commands", Position:=1, AllowSubAction:=True)>
+<Interfaces.Action(Folder.IdAction, Name:="Folder", Title:="Folder_Title", Description:="Folder_Description", Category:="Global_Category_Commands", Position:=1, AllowSubAction:=True)>
 Public Class Folder
     Implements Interfaces.IAction
 

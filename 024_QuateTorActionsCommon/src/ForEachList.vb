@@ -5,7 +5,7 @@ Imports QuateTor.Interfaces
 ''' Runs its nested steps once per list item. Each item goes into Variable, and if StepVariable
 ''' is set, a counter starting at 1 goes into it too.
 ''' </summary>
-<[Action](id:="{67AFFEBA-22BB-4D7B-936D-ECCE76C3DB9E}", Name:="ForEachList", Title:=NameOf(My.Resources.Language.ForEachList_Title), Description:=NameOf(My.Resources.Language.ForEachList_Description), Category:=NameOf(My.Resources.Language.Global_Category_Commands), Position:=7, AllowSubAction:=True)>
+<[Action]("{67AFFEBA-22BB-4D7B-936D-ECCE76C3DB9E}", Name:="ForEachList", Title:=NameOf(My.Resources.Language.ForEachList_Title), Description:=NameOf(My.Resources.Language.ForEachList_Description), Category:=NameOf(My.Resources.Language.Global_Category_Commands), Position:=7, AllowSubAction:=True)>
 Public Class ForEachList
     Implements IAction
 
@@ -106,7 +106,7 @@ Public Class ForEachList
             ' Each pass gives the sub job its own progress window. With StepStart 20 and
             ' proValue 5, the third item (index 2) runs from 30 to 35.
             options.SubJob.StepPercent = proValue
-            Dim exitCode = options.SubJob.Run()
+            options.SubJob.Run()
 
             'increase For each-Index
             index += 1

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 
-<Interfaces.Action(IdAction, Name:="Schleife", Title:="ForLoop_Title", Description:="ForLoop_Description", Category:="Global_Category_Commands", Position:=6, AllowSubAction:=True)>
+<Interfaces.Action(ForLoop.IdAction, Name:="Schleife", Title:="ForLoop_Title", Description:="ForLoop_Description", Category:="Global_Category_Commands", Position:=6, AllowSubAction:=True)>
 Public Class ForLoop
     Implements Interfaces.IAction
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 
-<[Action](id:="{0D1A918D-1D91-46E7-BB26-C4B4BE6C09DA}", Name:="Formula", Title:=NameOf(My.Resources.Language.Formula_Title), Description:=NameOf(My.Resources.Language.Formula_Description), Category:=NameOf(My.Resources.Language.CommonOther_Category), Position:=1, AllowSubAction:=False)>
+<[Action]("{0D1A918D-1D91-46E7-BB26-C4B4BE6C09DA}", Name:="Formula", Title:=NameOf(My.Resources.Language.Formula_Title), Description:=NameOf(My.Resources.Language.Formula_Description), Category:=NameOf(My.Resources.Language.CommonOther_Category), Position:=1, AllowSubAction:=False)>
 Public Class Formula
     Implements IAction
 

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 
-<[Action](id:="{A6DA8B1F-E9D7-4DD9-A825-4C67C8504A7C}", Name:="GetProcessMemory", Title:=NameOf(My.Resources.Language.GetProcessMemory_Title), Description:=NameOf(My.Resources.Language.GetProcessMemory_Description), Category:=NameOf(My.Resources.Language.CommonOther_Category), Position:=3, AllowSubAction:=False)>
+<[Action]("{A6DA8B1F-E9D7-4DD9-A825-4C67C8504A7C}", Name:="GetProcessMemory", Title:=NameOf(My.Resources.Language.GetProcessMemory_Title), Description:=NameOf(My.Resources.Language.GetProcessMemory_Description), Category:=NameOf(My.Resources.Language.CommonOther_Category), Position:=3, AllowSubAction:=False)>
 Public Class GetProcessMemory
     Implements IAction
 

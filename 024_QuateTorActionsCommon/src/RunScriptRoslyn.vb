@@ -139,12 +139,16 @@ Public Class RunScriptRoslyn
             MetadataReference.CreateFromFile(GetType(System.Xml.Linq.XElement).Assembly.Location),
             MetadataReference.CreateFromFile(GetType(System.Windows.Forms.Form).Assembly.Location),
             MetadataReference.CreateFromFile(GetType(System.Drawing.Bitmap).Assembly.Location),
-            MetadataReference.CreateFromFile(GetType(System.Windows.Visibility).Assembly.Location),
-            MetadataReference.CreateFromFile(GetType(System.Windows.Window).Assembly.Location),
             MetadataReference.CreateFromFile(GetType(System.Windows.DependencyProperty).Assembly.Location),
             MetadataReference.CreateFromFile(GetType(XamlReader).Assembly.Location),
             MetadataReference.CreateFromFile(GetType(IVariable).Assembly.Location)
         }
+            ' PresentationCore and PresentationFramework are there only where WPF is installed
+            ' (not under Mono); without them a script cannot use WPF types.
+            Try
+                references.AddRange(GetWpfReferences())
+            Catch ex As FileNotFoundException
+            End Try
 
             ' Load Aggiunta Assemblies utente
             If Not String.IsNullOrEmpty(Assemblies) Then
@@ -299,6 +303,13 @@ Public Class RunScriptRoslyn
             End Try
         End Try
     End Sub
+
+    Private Function GetWpfReferences() As List(Of MetadataReference)
+        Return New List(Of MetadataReference) From {
+            MetadataReference.CreateFromFile(GetType(System.Windows.Visibility).Assembly.Location),
+            MetadataReference.CreateFromFile(GetType(System.Windows.Window).Assembly.Location)
+        }
+    End Function
 
     Private Function GetSyntaxTree(vb As Boolean, code As String) As SyntaxTree
         Dim tree As SyntaxTree

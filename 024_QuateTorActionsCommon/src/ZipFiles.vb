@@ -182,7 +182,9 @@ Public Class ZipFiles
     End Function
 
     Private Sub SetFileAccess(file As String)
-        Dim fileInfo As New FileInfo(file)
+        ' Access rules for Authenticated Users exist on Windows only.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return
+        Dim fileInfo As New IO.FileInfo(file)
 
         Dim fileSecurity = fileInfo.GetAccessControl
         Dim sid As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)

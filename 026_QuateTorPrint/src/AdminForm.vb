@@ -83,7 +83,7 @@ Public Class AdminForm
     End If
     ' Optionen-Daten für das Programm
     Options.Environment.General.Language = My.Settings.Language
-    Dim lastPrintDocs As String() = My.Settings.LastDocs
+    Dim lastPrintDocs As String() = My.Settings.LastDocs?.Cast(Of String)().ToArray()
   End Sub
   ''' <summary>
   ''' Schreiben der Options-Datei

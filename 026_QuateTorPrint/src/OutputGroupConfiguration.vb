@@ -1,4 +1,4 @@
-Imports QuateTor.Print.My.Resources
+Imports QuateTor.Print.My.Resources.Language
 
 Partial Public Class OutputGroupConfiguration
 

@@ -66,7 +66,7 @@ Public Class SolrotiaPropertyGrid : Inherits PropertyGrid
                 Site = cc.GetSite()
 
                 MyBase.SelectedObject = cc
-                Dim cc2 As ComponentModel.INotifyPropertyChanged
+                Dim cc2 As System.ComponentModel.INotifyPropertyChanged
                 cc2 = TryCast(value, INotifyPropertyChanged)
                 ' Source objects that report their own changes make the grid refresh, so edits
                 ' made outside the grid are shown.

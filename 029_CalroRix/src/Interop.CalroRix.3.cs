@@ -80,8 +80,8 @@ namespace CalroRix
     }
 
     /// <summary>
-    /// For a dual interface the vtable slot follows declaration order, not DispId; the gaps in the
-    /// DispIds show that only some members are declared, so nothing may be inserted or reordered.
+    /// For a dual interface the vtable slot follows declaration order, not DispId, so the members
+    /// stand in DispId order, properties included, and nothing may be reordered.
     /// </summary>
     [TypeLibType(((short)(TypeLibTypeFlags.FDual)) | ((short)(TypeLibTypeFlags.FDispatchable)))]
     [Guid("5A88B80E-9328-4285-BDF5-7270A37BD612")]
@@ -131,6 +131,9 @@ namespace CalroRix
         [DispId(12)]
         int Count();
 
+        [DispId(13)]
+        int Mode { get; set; }
+
         /// <summary>
         /// Every string goes across as a BStr, and PictX and PictY go across as IDispatch objects;
         /// the argument order must match the native signature exactly, since arguments of the same
@@ -167,11 +170,26 @@ namespace CalroRix
         [DispId(19)]
         void RemoveSelection([MarshalAs(UnmanagedType.IDispatch)] object Item);
 
+        [DispId(20)]
+        bool LineAntialiasing { get; set; }
+
+        [DispId(21)]
+        bool PointAntialiasing { get; set; }
+
+        [DispId(22)]
+        bool MultiSampleAntialiasing { get; set; }
+
+        [DispId(23)]
+        int hWnd { get; }
+
         [DispId(24)]
         void getPixelPoint(double x, double y, out int Top, out int Left);
 
         [DispId(25)]
         void getPoint(int Top, int Left, out double x, out double y);
+
+        [DispId(26)]
+        bool DrawCursor { get; set; }
 
         [DispId(27)]
         void setCursorPos(double x, double y);
@@ -187,8 +205,26 @@ namespace CalroRix
         [DispId(29)]
         void setGrilleColor(float r, float g, float b);
 
+        [DispId(30)]
+        bool GrilleVisible { get; set; }
+
         [DispId(31)]
         void setGrille(double dX, double dY);
+
+        [DispId(32)]
+        double PickSize { get; set; }
+
+        [DispId(33)]
+        bool MiddleButtonActive { get; set; }
+
+        [DispId(34)]
+        bool SelectSuperpose { get; set; }
+
+        [DispId(35)]
+        bool WindowSelection { get; set; }
+
+        [DispId(36)]
+        double PixelSize { get; }
     }
 
     [TypeLibType(((short)(TypeLibTypeFlags.FDual)) | ((short)(TypeLibTypeFlags.FDispatchable)))]

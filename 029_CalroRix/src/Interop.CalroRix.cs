@@ -158,7 +158,7 @@ namespace CalroRix
     }
 
     // Helper class that handle all event operation.
-    internal sealed class _IEFIVue2DEvents_EventProvider : _IEFIVue2DEvents_Event, IDisposable
+    internal sealed partial class _IEFIVue2DEvents_EventProvider : _IEFIVue2DEvents_Event, IDisposable
     {
         // Private class menbers.
         private WeakReference m_wkConnectionPointContainer;

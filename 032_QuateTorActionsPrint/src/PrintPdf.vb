@@ -1,5 +1,5 @@
 Imports QuateTor.Interfaces
-Imports QuateTor.Print
+Imports PrintPreparations = QuateTor.Print.PrintPreparations
 Imports System.ComponentModel
 Imports System.IO
 

@@ -101,7 +101,7 @@ Public Class GeoExport
 		' A code equal to a defined member throws that member's localized text; any other
 		' nonzero code falls through to the generic export message.
 		If errResult <> 0 Then
-			For Each err In errarray
+			For Each err As TopsWorksErrors In errarray
 				If err = errResult Then
 					Throw New ApplicationException(String.Format(GetEnumDescription(err)))
 				End If

@@ -65,7 +65,7 @@ Public Class InsertBendParameter
 		' Same mapping as GeoExport: a defined code throws its localized text, and anything
 		' else throws the generic InsertBendParameter message.
 		If errResult <> 0 Then
-			For Each err In errarray
+			For Each err As TopsWorksErrors In errarray
 				If err = errResult Then
 					Throw New ApplicationException(String.Format(GetEnumDescription(err)))
 				End If

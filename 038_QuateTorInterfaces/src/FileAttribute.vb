@@ -16,6 +16,10 @@ Public Class FileAttribute
         OpenDialog = Open
         SaveDialog = Save
         FolderDialog = Folder
+        OpenFileDialog = Open
+        Directory = Folder
+        open_f = Open
+        OpenFile = Open
     End Enum
 
     ''' <summary>

@@ -13,6 +13,18 @@ Public Class VariableAttribute
         End Get
     End Property
 
+    ''' <summary>
+    ''' The name other versions of this contract give OnlyVariable.
+    ''' </summary>
+    Public Property AllowConstant As Boolean
+        Get
+            Return _onlyVariable
+        End Get
+        Set(ByVal value As Boolean)
+            _onlyVariable = value
+        End Set
+    End Property
+
     Public Sub New(Optional ByVal onlyVariable As Boolean = False)
 
         _onlyVariable = onlyVariable

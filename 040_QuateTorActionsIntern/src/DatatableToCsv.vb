@@ -196,9 +196,9 @@ Public Class DatatableToCsv
             If TextEncoding = TextEncodingEnum.Utf8WithoutBom Then
                 ' Without an encoding, ReadAllText detects a byte order mark and otherwise
                 ' reads UTF-8.
-                Return File.ReadAllText([file])
+                Return IO.File.ReadAllText([file])
             Else
-                Return File.ReadAllText([file], encoding)
+                Return IO.File.ReadAllText([file], encoding)
             End If
         Catch ex As Exception
             Throw New ApplicationException(ex.Message)

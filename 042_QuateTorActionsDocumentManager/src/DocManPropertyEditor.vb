@@ -149,6 +149,35 @@ Public NotInheritable Class DocManPropertyEditor
 
 
   ''' <summary>
+  ''' Adds the property under its new name with the old value and type, then deletes the old name and
+  ''' saves. A failed add leaves the old property as it was.
+  ''' </summary>
+  Public Sub RenameProperty(ByVal propertyData As CustomProperty) Implements IPropertyEditor.RenameProperty
+    GetConfigurationManager(propertyData, False)
+
+    Try
+      If Not CustomPropertyExists(propertyData) Then
+        Throw New System.ApplicationException(String.Format(My.Resources.Language.Global_Msg_FilePropertyDoesntExist, propertyData.Name))
+      End If
+      Dim owner As Object = If(_propertyIsConfigurationSpecific, _swCfgMgr.GetConfigurationByName(propertyData.Configuration), _swDoc)
+      Dim propertyType As SwDmCustomInfoType
+      Dim propertyValue As String = owner.GetCustomProperty(propertyData.Name, propertyType)
+      If Not owner.AddCustomProperty(propertyData.NewName, propertyType, propertyValue) Then
+        Throw New System.ApplicationException(String.Format(My.Resources.Language.Global_Msg_FilePropertyCouldNotBeWritten, propertyData.NewName))
+      End If
+      owner.DeleteCustomProperty(propertyData.Name)
+      _swDoc.Save()
+    Finally
+      Try
+        _swDoc.CloseDoc()
+      Catch
+        ' nop
+      End Try
+    End Try
+  End Sub
+
+
+  ''' <summary>
   ''' The file type comes only from the extension, compared in upper case. An unknown extension
   ''' throws before any document manager object is created.
   ''' </summary>

@@ -51,7 +51,7 @@ Public Class GetConfigurations_DocMgr
         End If
 
         Dim docMgrUtil As New Util()
-        Dim configMgr As SwDMConfigurationMgr = docMgrUtil.DocMgr
+        Dim configMgr As SwDMConfigurationMgr
 
         configResult = New List(Of String)
 

@@ -8,19 +8,19 @@ Imports SolidWorks.Interop.sldworks
 Public Class CloseAllDocuments
     Implements Interfaces.IAction
 
-    <CategoryOrder("Global_Category_Input")>
+    <CategoryOrder("Global_Category_Input", 1)>
     <DisplayName("Global_SolidWorks_DisplayName"),
      Description("Global_SolidWorks_Description"), DefaultValue("SOLIDWORKS"),
      PropertyOrder(1), Variable(), Required()>
     Public Property SolidWorks As String = "SOLIDWORKS"
 
-    <CategoryOrder("Global_Category_Input")>
+    <CategoryOrder("Global_Category_Input", 1)>
     <DisplayName("CloseAllDocuments_Unsaved_DisplayName"),
      Description("CloseAllDocuments_Unsaved_Description"),
      PropertyOrder(2)>
     Public Property IncludeUnsaved As Boolean = True
 
-    <CategoryOrder("Global_Category_Input")>
+    <CategoryOrder("Global_Category_Input", 1)>
     <DisplayName("CloseAllDocuments_singleFile_DisplayName"),
      Description("CloseAllDocuments_singleFile_Description"),
      PropertyOrder(3), List(True, True, "*", "")>

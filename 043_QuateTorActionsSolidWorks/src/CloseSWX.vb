@@ -9,7 +9,7 @@ Imports SolidWorks.Interop.sldworks
 Public Class CloseSWX
     Implements Interfaces.IAction
 
-    <CategoryOrder("Global_Category_Input")>
+    <CategoryOrder("Global_Category_Input", 1)>
     <DisplayName("Global_SolidWorks_DisplayName"),
      Description("Global_SolidWorks_Description"), DefaultValue("SOLIDWORKS"),
      PropertyOrder(1), Variable(), Required()>

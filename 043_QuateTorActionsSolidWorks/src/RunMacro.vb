@@ -30,7 +30,7 @@ Public Class RunMacro
     <CategoryOrder(NameOf(My.Resources.Language.Global_Category_Input), 1), DisplayName(NameOf(My.Resources.Language.RunMacro_Macro_DisplayName)),
     Description(NameOf(My.Resources.Language.RunMacro_Macro_Description)),
     PropertyOrder(2),
-    [File](File.FileDialog.OpenFileDialog, "Makroauswahl", "SWP Datei (*.swp)|*.swp|VSTA Makro (*.dll)|*.dll"),
+    [File](FileAttribute.FileDialog.OpenFileDialog, "Makroauswahl", "SWP Datei (*.swp)|*.swp|VSTA Makro (*.dll)|*.dll"),
     [Required]()>
     Public Property [FilePath] As [String] = String.Empty
 

@@ -16,6 +16,7 @@ Public Class clsLogoCAD
         DXF = 40
         DWG = 50
         PDF = 60
+        Electrical = 0
     End Enum
     Public Enum eOpenResult
         Err = 0
@@ -181,7 +182,7 @@ Public Class clsLogoCAD
                     If oDocument.Fullname = sFilePath Then
                         If fSave Then oDocument.Save()
                         oDocument.Close()
-                        Runtime.InteropServices.Marshal.ReleaseComObject(oDocument)
+                        If Runtime.InteropServices.Marshal.IsComObject(oDocument) Then Runtime.InteropServices.Marshal.ReleaseComObject(oDocument)
                         oDocument = Nothing
                         Exit For
                     End If
@@ -191,7 +192,7 @@ Public Class clsLogoCAD
                 If fSave Then SaveDoc()
                 oDocument = moLogoCAD.ActiveDocument
                 oDocument.Close(0, 0)
-                Runtime.InteropServices.Marshal.ReleaseComObject(oDocument)
+                If Runtime.InteropServices.Marshal.IsComObject(oDocument) Then Runtime.InteropServices.Marshal.ReleaseComObject(oDocument)
                 oDocument = Nothing
             End If
             Return True

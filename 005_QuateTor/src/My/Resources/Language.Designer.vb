@@ -7,47 +7,7 @@ Namespace My.Resources
     '''<summary>
     '''  Eine stark typisierte Ressourcenklasse zum Suchen von lokalisierten Zeichenfolgen usw.
     '''</summary>
-    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
-     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
-    Friend Class Language
-        
-        Private Shared resourceMan As Global.System.Resources.ResourceManager
-        
-        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
-        
-        <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>  _
-        Friend Sub New()
-            MyBase.New
-        End Sub
-        
-        '''<summary>
-        '''  Gibt die zwischengespeicherte ResourceManager-Instanz zurück, die von dieser Klasse verwendet wird.
-        '''</summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
-            Get
-                If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("QuateTor.Language", GetType(Language).Assembly)
-                    resourceMan = temp
-                End If
-                Return resourceMan
-            End Get
-        End Property
-        
-        '''<summary>
-        '''  Überschreibt die CurrentUICulture-Eigenschaft des aktuellen Threads für alle
-        '''  Ressourcenzuordnungen, die diese stark typisierte Ressourcenklasse verwenden.
-        '''</summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
-            Get
-                Return resourceCulture
-            End Get
-            Set
-                resourceCulture = value
-            End Set
-        End Property
+    Partial Friend Class Language
         
         '''<summary>
         '''  Sucht eine lokalisierte Zeichenfolge, die Abbrechen ähnelt.
@@ -433,24 +393,6 @@ Namespace My.Resources
         Friend Shared ReadOnly Property FormOptionen_Title() As String
             Get
                 Return ResourceManager.GetString("FormOptionen_Title", resourceCulture)
-            End Get
-        End Property
-        
-        '''<summary>
-        '''  Sucht eine lokalisierte Zeichenfolge, die Batchdateien (*.cmd;*.bat)|*.cmd;*.bat|Jobdateien (*.job)|*.job|XML-Dateien (*.xml)|*.xml|Alle Dateien (*.*)|*.* ähnelt.
-        '''</summary>
-        Friend Shared ReadOnly Property Global_Filter_Jobfile() As String
-            Get
-                Return ResourceManager.GetString("Global_Filter_Jobfile", resourceCulture)
-            End Get
-        End Property
-        
-        '''<summary>
-        '''  Sucht eine lokalisierte Zeichenfolge, die QuateTor ähnelt.
-        '''</summary>
-        Friend Shared ReadOnly Property Global_Title() As String
-            Get
-                Return ResourceManager.GetString("Global_Title", resourceCulture)
             End Get
         End Property
         

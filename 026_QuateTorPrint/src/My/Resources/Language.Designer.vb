@@ -344,5 +344,46 @@ Namespace My.Resources
                 Return ResourceManager.GetString("OutputGroupConfiguration_dgvAssignments_colOutputFormat", resourceCulture)
             End Get
         End Property
+        Friend Shared ReadOnly Property Msg_ErrorOutputcontrol() As String
+            Get
+                Return ResourceManager.GetString("Msg_ErrorOutputcontrol", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Msg_GroupHasNoOutputGroup() As String
+            Get
+                Return ResourceManager.GetString("Msg_GroupHasNoOutputGroup", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Msg_NoOutputGroupFoundForInputFormat() As String
+            Get
+                Return ResourceManager.GetString("Msg_NoOutputGroupFoundForInputFormat", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Msg_OutputGroupNotExists() As String
+            Get
+                Return ResourceManager.GetString("Msg_OutputGroupNotExists", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Msg_UserHasNoGroup() As String
+            Get
+                Return ResourceManager.GetString("Msg_UserHasNoGroup", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Msg_UserNotFound() As String
+            Get
+                Return ResourceManager.GetString("Msg_UserNotFound", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property OutputControl_Alternative() As String
+            Get
+                Return ResourceManager.GetString("OutputControl_Alternative", resourceCulture)
+            End Get
+        End Property
     End Class
 End Namespace

@@ -6,7 +6,7 @@ Namespace My.Resources
     
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "17.0.0.0"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
-    Friend Class Language
+    Partial Friend Class Language
         
         Private Shared resourceMan As Global.System.Resources.ResourceManager
         
@@ -271,7 +271,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Sucht eine lokalisierte Zeichenfolge, die Job-File (*.job)|*.job ähnelt.
+        '''  Sucht eine lokalisierte Zeichenfolge, die Job-File (*.dpsjob)|*.dpsjob|Job-Log (*.dpslog)|*.dpslog ähnelt.
         '''</summary>
         Friend Shared ReadOnly Property Global_Filter_Jobfile() As String
             Get
@@ -708,15 +708,6 @@ Namespace My.Resources
         Friend Shared ReadOnly Property JobForm_txtFilterActionsT() As String
             Get
                 Return ResourceManager.GetString("JobForm_txtFilterActionsT", resourceCulture)
-            End Get
-        End Property
-        
-        '''<summary>
-        '''  Sucht eine lokalisierte Zeichenfolge, die TMP-Path for Postprocessing variables will be chanhed application must be restarted. ähnelt.
-        '''</summary>
-        Friend Shared ReadOnly Property Options_Restart() As String
-            Get
-                Return ResourceManager.GetString("Options_Restart", resourceCulture)
             End Get
         End Property
         
