@@ -15,8 +15,6 @@ Public Class OpenDraftSight
   <CategoryOrder("Global_Category_Input", 1), DisplayName("Global_DraftSight_DisplayName"), Description("Global_DraftSight_Description"), DefaultValue("DraftSight"), PropertyOrder(1), Variable(True), Required> Public Property DraftSight As String = "DraftSight"
 
   Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
-    Dim [type] = System.Type.GetTypeFromProgID(CClassName)
-
     Dim DraftSight As Application
     Try
       DraftSight = CType(CreateObject(CClassName), Application)

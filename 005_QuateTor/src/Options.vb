@@ -1,6 +1,6 @@
-Imports DPS.FrameWork.Common
-Imports DPS.FrameWork.Common.DPSTools.Database
-Imports DPS.FrameWork.Common.DPSTools.Standard
+Imports SOLROTIA.FrameWork.Common
+Imports SOLROTIA.FrameWork.Common.DPSTools.Database
+Imports SOLROTIA.FrameWork.Common.DPSTools.Standard
 Imports System.ComponentModel
 
 Public Class Options

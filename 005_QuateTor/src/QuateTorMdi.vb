@@ -434,7 +434,7 @@ Public Class QuateTorMdi
                NewJobForm()
             End If
             ' New always reuses the first job window rather than opening another one.
-            _jobForms(0).JobNew(JobForm.JobOriginEnum.None)
+            _jobForms(0).JobNew(JobForm.JobOriginEnum.File)
          Case sender Is tsbOpen, sender Is tsmOpen
             Dim ofd As New OpenFileDialog With {
                .DefaultExt = "dpsjob",
@@ -495,7 +495,7 @@ Public Class QuateTorMdi
                   ' Run, so it shows only this run.
                   JF.JobRunGlobalTimeout = Options.Environment.General.GlobalTimeout
                   JF.JobRunTracking = Options.Environment.General.JobRunTracking
-                  Dim NJE = New JobRunner(JobRunner.JobRunType.RunInteraktiv, JF.Job.SaveOptions)
+                  Dim NJE = New JobRunner(JobRunner.JobRunType.Start, JF.Job.SaveOptions)
                   JF.JobRunner = NJE
                   JF.LogClear()
                   NJE.Run()
@@ -507,7 +507,7 @@ Public Class QuateTorMdi
                With JF
                   JF.JobRunGlobalTimeout = Options.Environment.General.GlobalTimeout
                   JF.JobRunTracking = Options.Environment.General.JobRunTracking
-                  Dim NJE = New JobRunner(JobRunner.JobRunType.RunWithFileselect, JF.Job.SaveOptions)
+                  Dim NJE = New JobRunner(JobRunner.JobRunType.Filelist, JF.Job.SaveOptions)
                   JF.JobRunner = NJE
                   JF.LogClear()
                   NJE.Run()
@@ -519,7 +519,7 @@ Public Class QuateTorMdi
                With JF
                   JF.JobRunGlobalTimeout = Options.Environment.General.GlobalTimeout
                   JF.JobRunTracking = Options.Environment.General.JobRunTracking
-                  Dim NJE = New JobRunner(JobRunner.JobRunType.RunWithFolderselect, JF.Job.SaveOptions)
+                  Dim NJE = New JobRunner(JobRunner.JobRunType.Folder, JF.Job.SaveOptions)
                   JF.JobRunner = NJE
                   JF.LogClear()
                   NJE.Run()
@@ -531,7 +531,7 @@ Public Class QuateTorMdi
                With JF
                   JF.JobRunGlobalTimeout = Options.Environment.General.GlobalTimeout
                   JF.JobRunTracking = Options.Environment.General.JobRunTracking
-                  Dim NJE = New JobRunner(JobRunner.JobRunType.RunWithManualParameter, JF.Job.SaveOptions)
+                  Dim NJE = New JobRunner(JobRunner.JobRunType.Manual, JF.Job.SaveOptions)
                   JF.JobRunner = NJE
                   JF.LogClear()
                   NJE.Run()

@@ -1,10 +1,12 @@
+Namespace My
+
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "16.8.1.0"), _
  Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-Friend NotInheritable Class Settings
+Friend NotInheritable Class MySettings
 	Inherits Global.System.Configuration.ApplicationSettingsBase
 
-	Private Shared defaultInstance As Settings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New Settings()), Settings)
-	Public Shared ReadOnly Property [Default]() As Settings
+	Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+	Public Shared ReadOnly Property [Default]() As MySettings
 		Get
 			Return defaultInstance
 		End Get
@@ -22,3 +24,14 @@ Friend NotInheritable Class Settings
 		End Set
 	End Property
 End Class
+
+<Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+Friend Module MySettingsProperty
+	Friend ReadOnly Property Settings() As Global.QuateTor.JobWorks.My.MySettings
+		Get
+			Return Global.QuateTor.JobWorks.My.MySettings.Default
+		End Get
+	End Property
+End Module
+
+End Namespace

@@ -22,7 +22,7 @@ Public Class SwAddin
 	Private _iSwApp As ISldWorks
 	Private _swWin As IFrame
 	Private _addinId As Integer
-	Private _ioService As IoService
+	Private _ioService As IOService.IoService
 	Private _uiManager As SolidWorksUiManager
 	Private _iconFactory As Icons.IconFactory
 	Private _myTaskPaneView As ITaskpaneView
@@ -61,7 +61,7 @@ Public Class SwAddin
 		End Get
 	End Property
 
-	Public ReadOnly Property IoService As IoService
+	Public ReadOnly Property IoService As IOService.IoService
 		Get
 			Return _ioService
 		End Get
@@ -140,7 +140,7 @@ Public Class SwAddin
 		_swWin = _iSwApp.Frame
 		LogHelper.Init()
 		LogHelper.Log(LogHelper.LogLevel.Info, "ConnectToSW")
-		_ioService = New IoService(SwApp)
+		_ioService = New IOService.IoService(SwApp)
 		' Like with no wildcard works as an equality test here. Any other value must be a
 		' culture name that GetCultureInfo accepts, or it throws.
 		If AppSettings.MainSettings.Language Like "SOLIDWORKS" Then

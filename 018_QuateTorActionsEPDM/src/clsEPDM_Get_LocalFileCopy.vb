@@ -222,7 +222,7 @@ Public Class clsEPDM_Get_LocalFileCopy
                     If removeProtection = True Then
                         ' This clears read-only only on the top-level file. Referenced files
                         ' are handled by CopyTreeToTargetFolder.
-                        Dim objFileIO As FileInfo = New FileInfo(strTarget & CheckOut.File.Name)
+                        Dim objFileIO As IO.FileInfo = New IO.FileInfo(strTarget & CheckOut.File.Name)
                         objFileIO.IsReadOnly = False
                     End If
 

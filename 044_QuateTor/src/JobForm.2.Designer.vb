@@ -45,8 +45,7 @@ Partial Class JobForm
         Me.cmsOpenJob = New System.Windows.Forms.ToolStripMenuItem
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.ElementStyle2 = New DevComponents.DotNetBar.ElementStyle
-        Me.ElementHostNlogViewer = New System.Windows.Forms.Integration.ElementHost
-        Me.NlogViewer = New NlogViewerWpf
+        Me.CreateLogViewer()
         Me.splitActionPropertyAndVariables = New System.Windows.Forms.SplitContainer
         Me.splitActionPropertyAndDescription = New System.Windows.Forms.SplitContainer
         Me.cmdEditor = New System.Windows.Forms.Button
@@ -513,7 +512,6 @@ Partial Class JobForm
         Me.ElementHostNlogViewer.Size = New System.Drawing.Size(604, 115)
         Me.ElementHostNlogViewer.TabIndex = 1
         Me.ElementHostNlogViewer.Text = "ElementHost1"
-        Me.ElementHostNlogViewer.Child = Me.NlogViewer
         '
         'splitActionPropertyAndVariables
         '

@@ -23,10 +23,10 @@ Partial Class JobForm
 	Private WithEvents colJobDescription As DevComponents.AdvTree.ColumnHeader
 	Private WithEvents splitActionPropertyAndDescription As System.Windows.Forms.SplitContainer
 	Private WithEvents splitActionPropertyAndVariables As System.Windows.Forms.SplitContainer
-	Private WithEvents ElementHostNlogViewer As System.Windows.Forms.Integration.ElementHost
+	Private WithEvents ElementHostNlogViewer As System.Windows.Forms.Control
 	Private WithEvents TableLayoutPanelSearch As System.Windows.Forms.TableLayoutPanel
 	Private WithEvents txtFilterActions As System.Windows.Forms.TextBox
 	Private WithEvents colJobRowNr As DevComponents.AdvTree.ColumnHeader
 	Private WithEvents SyntaxEditorTimer As System.Windows.Forms.Timer
-	Private WithEvents LogView As LogView
+	Private LogView As Object
 End Class

@@ -6,7 +6,7 @@ Imports System.Windows.Interop
 Imports DevComponents.AdvTree
 Imports SOLROTIA.FrameWork.Common
 Imports SOLROTIA.FrameWork.Common.SplashScreen
-Imports QuateTor.Interfaces.IRunContext
+Imports LogLevel = QuateTor.Interfaces.IRunContext.LogLevel
 
 Partial Public Class JobForm
 	Inherits System.Windows.Forms.Form
@@ -552,6 +552,7 @@ Partial Public Class JobForm
 		End If
 
 		LogView = New LogView
+		AddHandler CType(LogView, LogView).GotoRow, AddressOf LogView_GotoRow
 		Dim interop As New WindowInteropHelper(LogView)
 		' Setting the WinForms handle as owner keeps the WPF window above this form.
 		interop.Owner = Me.Handle

@@ -48,9 +48,9 @@ Partial Public Class JobForm
                             ' its children directly below it. Only the first matching catalogue
                             ' entry is used, because of Exit For.
                             Dim index1 As Integer = Me.JobActionAdd(act, actionItem.ID, CType(IIf(index = -1, -1, result + 1), Integer), My.Resources.Language.Global_True)
-                            If index1 > -1 Then Me.ActiveJob.ActionItems(index1).ActionInstance.Wert = My.Resources.Language.Global_True
+                            If index1 > -1 Then CObj(Me.ActiveJob.ActionItems(index1).ActionInstance).Wert = My.Resources.Language.Global_True
                             Dim index2 As Integer = Me.JobActionAdd(act, actionItem.ID, CType(IIf(index = -1, -1, result + 2), Integer), My.Resources.Language.Global_False)
-                            If index2 > -1 Then Me.ActiveJob.ActionItems(index2).ActionInstance.Wert = My.Resources.Language.Global_False
+                            If index2 > -1 Then CObj(Me.ActiveJob.ActionItems(index2).ActionInstance).Wert = My.Resources.Language.Global_False
                             Exit For
                         End If
                     Next
@@ -640,10 +640,10 @@ Partial Public Class JobForm
         Me.cmdEditor.PerformClick()
     End Sub
 
-    Private Sub LogView_GotoRow(sender As Object, e As NlogViewerWpf.RowDoubleclickedEventArgs) Handles LogView.GotoRow
-        ' Log rows carry the action ID in the "ActionID" message property. Rows without a matching
+    Private Sub LogView_GotoRow(sender As Object, e As NlogViewerWpf.RowDoubleclickedEventArgs)
+        ' A log row carries the row number of its step. Rows without a matching
         ' action are ignored.
-        Dim item As ActionItem = Me.ActiveJob.ActionItems.Where(Function(i) i.ID.Equals(e.Row.Row.Data.MessageProperties("ActionID"))).FirstOrDefault
+        Dim item As ActionItem = Me.ActiveJob.ActionItems.Where(Function(i) i.RowNr = e.Row).FirstOrDefault
         If item IsNot Nothing Then
             Dim node As DevComponents.AdvTree.Node = Me.FindNodeInTree(Me.atJob, item)
             If node IsNot Nothing Then

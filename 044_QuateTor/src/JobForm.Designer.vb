@@ -32,7 +32,7 @@ Partial Class JobForm
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents picSearch As System.Windows.Forms.PictureBox
     Friend WithEvents ToolTipText As System.Windows.Forms.ToolTip
-    Private NlogViewer As NlogViewerWpf
+    Private NlogViewer As Object ' NlogViewerWpf, or the WinForms LogList where WPF cannot run (JobForm.LogViewer.vb)
     Friend WithEvents TableLayoutPanelActions As TableLayoutPanel
     Friend WithEvents cmdEditor As Button
 

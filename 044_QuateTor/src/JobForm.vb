@@ -181,7 +181,6 @@ Partial Public Class JobForm
             End With
         Next
 
-        AddHandler NlogViewer.RowDoubleclick, AddressOf LogView_GotoRow
 
     End Sub
 

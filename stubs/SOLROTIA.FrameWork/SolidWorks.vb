@@ -15,14 +15,9 @@ Namespace SOLROTIA.FrameWork.SolidWorks
             Return swApp
         End Function
 
-        ''' <summary>Ends one host; waitSeconds is how long a process that does not end is given.</summary>
+        ''' <summary>Ends one host (the stand-in host lives in this process: there is no host process to wait for).</summary>
         Public Shared Sub StopSingleSwx(swApp As SldWorks, waitSeconds As Integer, showMessage As Boolean)
-            If swApp Is Nothing Then Return
-            Dim id = swApp.GetProcessID()
-            swApp.ExitApp()
-            For Each p In Process.GetProcessesByName("SLDWORKS").Where(Function(x) x.Id = id)
-                If Not p.WaitForExit(waitSeconds * 1000) Then p.Kill()
-            Next
+            If swApp IsNot Nothing Then swApp.ExitApp()
         End Sub
 
         ''' <summary>Ends every running host.</summary>

@@ -54,10 +54,10 @@ Namespace SqlServer
                 Return "Cannot open database """ & name & """ requested by the login. The login failed."
             End If
             If _cn IsNot Nothing Then _cn.Dispose()
-            _cn = New SqliteConnection("Data Source=" & file & ";Version=3;Default Timeout=60")
+            _cn = New SqliteConnection("Data Source=" & file & ";Version=3;Default Timeout=60;Journal Mode=WAL")
             _cn.Open()
             Using cmd = _cn.CreateCommand()
-                cmd.CommandText = "PRAGMA journal_mode=WAL; PRAGMA busy_timeout=60000;"
+                cmd.CommandText = "PRAGMA busy_timeout=60000;"
                 cmd.ExecuteNonQuery()
             End Using
             DatabaseName = DatabaseNames().First(Function(n) n.Equals(name, StringComparison.OrdinalIgnoreCase))
@@ -89,7 +89,7 @@ Namespace SqlServer
                 ElseIf TypeOf ex Is SqliteException Then
                     number = ErrorNumber(ex.Message)
                 End If
-                w.Error(number, 16, ex.Message.Replace(vbCrLf, " ").Replace(vbLf, " "))
+                w.Error(number, 16, ErrorText(ex.Message))
                 w.Done(If(inProc, CByte(&HFE), CByte(&HFD)), 2 Or If(_tranCount > 0, 4, 0), 0, 0)
                 Return
             End Try
@@ -100,6 +100,14 @@ Namespace SqlServer
                 w.Done(&HFD, If(_tranCount > 0, 4, 0), 0, 0)
             End If
         End Sub
+
+        ''' <summary>SQLite's message in SQL Server's words where they are known.</summary>
+        Private Shared Function ErrorText(message As String) As String
+            message = message.Replace("SQLite error" & vbLf, "").Replace(vbCrLf, " ").Replace(vbLf, " ")
+            Dim m = Text.RegularExpressions.Regex.Match(message, "no such (table|column): (.+)$")
+            If m.Success Then Return "Invalid " & If(m.Groups(1).Value = "table", "object", "column") & " name '" & m.Groups(2).Value & "'."
+            Return message
+        End Function
 
         Private Shared Function ErrorNumber(message As String) As Integer
             If message.Contains("no such table") Then Return 208
@@ -212,7 +220,7 @@ Namespace SqlServer
             If Not ValidName(name) OrElse name.Equals("master", StringComparison.OrdinalIgnoreCase) Then Throw New SqlError(1801, "Database '" & name & "' cannot be created or dropped.")
             If create Then
                 If IO.File.Exists(file) Then Throw New SqlError(1801, "Database '" & name & "' already exists. Choose a different database name.")
-                Using cn As New SqliteConnection("Data Source=" & file & ";Version=3")
+                Using cn As New SqliteConnection("Data Source=" & file & ";Version=3;Journal Mode=WAL")
                     cn.Open()
                 End Using
             Else
@@ -371,6 +379,9 @@ Namespace SqlServer
                 Dim declared = rd.GetDataTypeName(i)
                 Dim k = KindOfDeclared(If(declared, ""), c)
                 c.Type = If(k.HasValue, k.Value, KindOfValues(rows, i, c))
+                ' An expression without alias has no name in SQL Server.
+                If Not k.HasValue AndAlso (c.Name.Contains(" ") OrElse c.Name.Contains("(")) Then c.Name = ""
+                If Not k.HasValue AndAlso c.Type = Kind.Text AndAlso rows.Count > 0 AndAlso rows.All(Function(r) TypeOf r(i) Is String AndAlso Text.RegularExpressions.Regex.IsMatch(CStr(r(i)), "^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?$")) Then c.Type = Kind.DateTime
                 If Not IsDBNull(row("BaseTableName")) AndAlso CStr(row("BaseTableName")) <> "" Then
                     c.BaseTable = CStr(row("BaseTableName"))
                     c.BaseColumn = CStr(row("BaseColumnName"))
@@ -426,6 +437,16 @@ Namespace SqlServer
         End Sub
 
         Private Shared Sub TypeInfo(m As TokenWriter, c As Column)
+            If Not c.Nullable Then
+                ' NOT NULL columns of fixed size go with the fixed-length types, as SQL Server sends them.
+                Select Case c.Type
+                    Case Kind.Int : m.W.Write(CByte(&H38)) : Return
+                    Case Kind.BigInt : m.W.Write(CByte(&H7F)) : Return
+                    Case Kind.Bit : m.W.Write(CByte(&H32)) : Return
+                    Case Kind.Float : m.W.Write(CByte(&H3E)) : Return
+                    Case Kind.DateTime : m.W.Write(CByte(&H3D)) : Return
+                End Select
+            End If
             Select Case c.Type
                 Case Kind.Int : m.W.Write(New Byte() {&H26, 4})
                 Case Kind.BigInt : m.W.Write(New Byte() {&H26, 8})
@@ -446,15 +467,20 @@ Namespace SqlServer
 
         Private Shared Sub Value(w As TokenWriter, c As Column, v As Object)
             Dim isNull = v Is Nothing OrElse IsDBNull(v)
+            Dim fixedSize = Not c.Nullable AndAlso c.Type <> Kind.Decimal AndAlso c.Type <> Kind.Guid
             Select Case c.Type
                 Case Kind.Int, Kind.BigInt, Kind.Bit, Kind.Float, Kind.Decimal, Kind.DateTime, Kind.Guid
-                    If isNull Then w.W.Write(CByte(0)) : Return
+                    If isNull AndAlso fixedSize Then v = 0
+                    If isNull AndAlso Not fixedSize Then w.W.Write(CByte(0)) : Return
             End Select
+            Dim size = Sub(n As Byte)
+                           If Not fixedSize Then w.W.Write(n)
+                       End Sub
             Select Case c.Type
-                Case Kind.Int : w.W.Write(CByte(4)) : w.W.Write(Convert.ToInt32(v, Invariant))
-                Case Kind.BigInt : w.W.Write(CByte(8)) : w.W.Write(Convert.ToInt64(v, Invariant))
-                Case Kind.Bit : w.W.Write(CByte(1)) : w.W.Write(If(Convert.ToBoolean(If(TypeOf v Is String, CObj(CStr(v) <> "0" AndAlso CStr(v).ToLower <> "false"), v), Invariant), CByte(1), CByte(0)))
-                Case Kind.Float : w.W.Write(CByte(8)) : w.W.Write(Convert.ToDouble(v, Invariant))
+                Case Kind.Int : size(4) : w.W.Write(Convert.ToInt32(v, Invariant))
+                Case Kind.BigInt : size(8) : w.W.Write(Convert.ToInt64(v, Invariant))
+                Case Kind.Bit : size(1) : w.W.Write(If(Convert.ToBoolean(If(TypeOf v Is String, CObj(CStr(v) <> "0" AndAlso CStr(v).ToLower <> "false"), v), Invariant), CByte(1), CByte(0)))
+                Case Kind.Float : size(8) : w.W.Write(Convert.ToDouble(v, Invariant))
                 Case Kind.Decimal
                     Dim d = Math.Round(Convert.ToDecimal(v, Invariant), c.Scale)
                     Dim scaled = Math.Abs(d) * CDec(Math.Pow(10, c.Scale))
@@ -462,9 +488,9 @@ Namespace SqlServer
                     w.W.Write(CByte(17)) : w.W.Write(If(d < 0, CByte(0), CByte(1)))
                     w.W.Write(bits(0)) : w.W.Write(bits(1)) : w.W.Write(bits(2)) : w.W.Write(0)
                 Case Kind.DateTime
-                    Dim d = If(TypeOf v Is DateTime, CDate(v), DateTime.Parse(CStr(v), Invariant))
+                    Dim d = If(TypeOf v Is DateTime, CDate(v), If(isNull, New DateTime(1900, 1, 1), DateTime.Parse(CStr(v), Invariant)))
                     Dim baseDate = New DateTime(1900, 1, 1)
-                    w.W.Write(CByte(8)) : w.W.Write(CInt((d.Date - baseDate).TotalDays))
+                    size(8) : w.W.Write(CInt((d.Date - baseDate).TotalDays))
                     w.W.Write(CUInt(Math.Round((d - d.Date).TotalMilliseconds * 0.3)))
                 Case Kind.Guid
                     w.W.Write(CByte(16)) : w.W.Write(If(TypeOf v Is Guid, CType(v, Guid), Guid.Parse(CStr(v))).ToByteArray())

@@ -20,6 +20,7 @@ Namespace Telerik.WinControls.UI
         End Sub
 
         Public ReadOnly Property SyntaxEditorElement As RadSyntaxEditorElement
+        Public Property ThemeName As String = ""
         Public ReadOnly Property TaggersRegistry As New TaggersRegistry()
         Public ReadOnly Property TextFormatDefinitions As New TextFormatDefinitionCollection()
 

@@ -26,7 +26,7 @@ Public Class PartJobTests
                               JobRun.Sw("SwitchConfiguration", "Configuration", "Long"),
                               JobRun.Sw("SaveDoc"),
                               JobRun.Sw("CloseAllDocuments"),
-                              JobRun.Sw("CloseSWX", "WaitForKill", "0"))
+                              JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
         Assert.Null(run.Completed?.Error)
         Assert.Equal("Steel $PRP:""Author""", run.Var("VALUE"))
         Assert.Equal("Steel Test", run.Var("EVALUATED"))

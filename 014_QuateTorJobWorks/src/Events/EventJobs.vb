@@ -1,4 +1,4 @@
-Imports DPS.FrameWork.MVVM.IOService
+Imports SOLROTIA.FrameWork.MVVM.IOService
 Imports QuateTor.JobWorks.AppSettings
 
 Namespace Events

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Reflection
-Imports DPS.FrameWork.MVVM.IOService
+Imports SOLROTIA.FrameWork.MVVM.IOService
 
 Namespace Icons
   ''' <summary>

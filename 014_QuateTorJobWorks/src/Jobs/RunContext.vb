@@ -127,7 +127,7 @@ Namespace Jobs
 		''' </summary>
 		Private Sub CancelExecution(ByVal parameter As Object)
 			If CurrentJob IsNot Nothing Then
-				CurrentJob.[Stop]()
+				CurrentJob.[Stop](False)
 			End If
 		End Sub
 

@@ -13,8 +13,8 @@ Namespace UI
         ''' SourceInitialized on.
         ''' </summary>
         Private Sub Settings_SourceInitialized(sender As Object, e As EventArgs) Handles Me.SourceInitialized
-            HideMinimizeAndMaximizeButtons(Me)
-            HideIcon(Me)
+            Me.HideMinimizeAndMaximizeButtons()
+            Me.HideIcon()
         End Sub
 
     End Class

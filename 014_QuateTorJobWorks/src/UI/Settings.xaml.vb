@@ -22,7 +22,7 @@ Public Class Settings
     Private ReadOnly _drawingEvents As DrawingDocumenEventJobs
     Private ReadOnly _partEvents As PartDocumenEventJobs
     Private ReadOnly _jobs As Jobs.Jobs
-    Private WithEvents _linkNew As New Hyperlink(New Run(Language.SettingsDialog_AddCommand))
+    Private WithEvents _linkNew As New Hyperlink(New Run(My.Resources.Language.SettingsDialog_AddCommand))
     Private ReadOnly Property SwAddin As SwAddin
     Private Property OkButton As Boolean = False
     Private Property OldJobCount As Integer = 0
@@ -79,13 +79,13 @@ Public Class Settings
         ' In limited mode, adding stops at two jobs. The check uses the live list, so removing a
         ' job frees a slot.
         If AppSettings.MainSettings.FunctionsMode = MainSettings.FunctionsModeEnum.LimitedFunctions AndAlso _jobs.Count >= 2 Then
-            MessageBox.Show(Language.SettingsDialog_TestversionHint)
+            MessageBox.Show(My.Resources.Language.SettingsDialog_TestversionHint)
             Exit Sub
         End If
 
         ' Die Hyperlinkzeile muss immer die letzte Zeile sein
         TviJobs.Items.Remove(_linkNew)
-        Dim newitem As New JobItem("", Language.SettingsDialog_NewJob, "", "")
+        Dim newitem As New JobItem("", My.Resources.Language.SettingsDialog_NewJob, "", "")
         _jobs.Add(newitem)
 
         TviJobs.Items.Add(newitem)
@@ -166,7 +166,7 @@ Public Class Settings
         Me.SwAddin.PartEventJobs = _partEvents
         ' Set before Close so that the Closing handler does not reload the jobs.
         OkButton = True
-        MessageBox.Show(Language.SettingsDialog_ChangesRestartInformation, Language.SettingsDialog_ChangesRestartInformationCaption, MessageBoxButton.OK, MessageBoxImage.Information)
+        MessageBox.Show(My.Resources.Language.SettingsDialog_ChangesRestartInformation, My.Resources.Language.SettingsDialog_ChangesRestartInformationCaption, MessageBoxButton.OK, MessageBoxImage.Information)
 
         Me.Close()
 

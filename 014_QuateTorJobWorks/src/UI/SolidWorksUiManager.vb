@@ -3,7 +3,7 @@ Imports SolidWorks.Interop.swconst
 
 Imports UiManager
 
-Imports DPS.FrameWork.MVVM.IOService
+Imports SOLROTIA.FrameWork.MVVM.IOService
 
 Imports QuateTor.JobWorks.Icons
 
@@ -55,7 +55,7 @@ Class SolidWorksUiManager
         Dim cmditem As CmdItem
         For i = 0 To _jobs.Count - 1
             ' Outside Allinone mode only the first two jobs (index 0 and 1) get entries.
-            If Not AppSettings.MainSettings.FunctionsMode = FunctionMode.Allinone AndAlso i > 1 Then Exit For
+            If Not AppSettings.MainSettings.FunctionsMode = AppSettings.MainSettings.FunctionsModeEnum.FullFunction AndAlso i > 1 Then Exit For
             Dim item = _jobs(i)
             ' The list is reused for each job, so it is cleared here. ToArray below copies it,
             ' which keeps earlier items unaffected.

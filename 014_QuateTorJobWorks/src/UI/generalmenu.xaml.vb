@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
-Imports DPS.FrameWork.Common.Dialogs
+Imports SOLROTIA.FrameWork.Common.Dialogs
 Imports QuateTor.JobWorks.ViewModels
 Imports QuateTor.JobWorks.My.Resources
 
@@ -91,7 +91,7 @@ Public Class GeneralMenu
 
         Dim dlg As New FolderBrowserDialog()
         dlg.UseDescriptionForTitle = True
-        dlg.Description = Language.GeneralMenu_SettingsPath
+        dlg.Description = My.Resources.Language.GeneralMenu_SettingsPath
         dlg.SelectedPath = sPath
 
         Dim result? As Boolean = dlg.ShowDialog()
@@ -103,7 +103,7 @@ Public Class GeneralMenu
             ' path loaded when the page opened.
             If dlg.SelectedPath.Equals(AppSettings.MainSettings.SettingsPathDefault, StringComparison.OrdinalIgnoreCase) Then dlg.SelectedPath = ""
             If Not sVm.SettingsPathOriginal.Equals(dlg.SelectedPath, StringComparison.OrdinalIgnoreCase) Then
-                MessageBox.Show(Language.GeneralMenu_Msg_ReopenConfig, Language.GeneralMenu_Msg_ReopenConfigCaption, MessageBoxButton.OK, MessageBoxImage.Information)
+                MessageBox.Show(My.Resources.Language.GeneralMenu_Msg_ReopenConfig, My.Resources.Language.GeneralMenu_Msg_ReopenConfigCaption, MessageBoxButton.OK, MessageBoxImage.Information)
             End If
             sVm.SettingsPath = dlg.SelectedPath
         End If
@@ -144,7 +144,7 @@ Public Class PathExistsValidationRule
             End If
         Catch ex As Exception
         End Try
-        Return New ValidationResult(False, Language.GeneralMenu_Msg_PathNotExists)
+        Return New ValidationResult(False, My.Resources.Language.GeneralMenu_Msg_PathNotExists)
     End Function
 End Class
 

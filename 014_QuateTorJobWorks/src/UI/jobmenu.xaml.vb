@@ -43,7 +43,7 @@ Public Class Jobmenu
         End If
         ' When the path changes and the name is blank or still the new-job default, the name is
         ' taken from the file, for example "C:\Jobs\Export.job" gives "Export".
-        If (e.PropertyName = NameOf(Me.Job.Jobpath)) AndAlso ((String.IsNullOrEmpty(Me.Job.Name.Trim)) Or (Me.Job.Name.Equals(Language.SettingsDialog_NewJob, StringComparison.InvariantCultureIgnoreCase))) Then Me.Job.Name = Path.GetFileNameWithoutExtension(Me.Job.Jobpath)
+        If (e.PropertyName = NameOf(Me.Job.Jobpath)) AndAlso ((String.IsNullOrEmpty(Me.Job.Name.Trim)) Or (Me.Job.Name.Equals(My.Resources.Language.SettingsDialog_NewJob, StringComparison.InvariantCultureIgnoreCase))) Then Me.Job.Name = Path.GetFileNameWithoutExtension(Me.Job.Jobpath)
         If String.IsNullOrEmpty(Me.Job.Name.Trim()) Then
             DisableSettingControls()
             TxtName.BorderBrush = Brushes.Red
@@ -67,7 +67,7 @@ Public Class Jobmenu
         Dim initDir = Jobs.Jobs.JobsDirectory
         ' The folder is created so the dialog can open inside it.
         If Not Directory.Exists(initDir) Then Directory.CreateDirectory(initDir)
-        Job.Jobpath = OpenFileDialog(TxtJobpath, initDir, Language.JobWorks_FileFilterJob)
+        Job.Jobpath = OpenFileDialog(TxtJobpath, initDir, My.Resources.Language.JobWorks_FileFilterJob)
         ' Paths under the active settings folder are stored relative to it. The +1 drops the
         ' separator, for example "C:\Cfg\Jobs\a.job" becomes "Jobs\a.job".
         If Job.Jobpath.StartsWith(AppSettings.MainSettings.ActiveSettingsPath, StringComparison.OrdinalIgnoreCase) Then Job.Jobpath = Job.Jobpath.Substring(Len(AppSettings.MainSettings.ActiveSettingsPath) + 1)
@@ -76,19 +76,19 @@ Public Class Jobmenu
     Private Sub BtnIconOpenFileDialog_OnClick(sender As Object, e As Windows.RoutedEventArgs)
         Dim initDir = Icons.IconFactory.IconsDirectory
         If Not Directory.Exists(initDir) Then Directory.CreateDirectory(initDir)
-        Dim iconfile = OpenFileDialog(TxtIcon, initDir, Language.JobWorks_FileFilterImages)
+        Dim iconfile = OpenFileDialog(TxtIcon, initDir, My.Resources.Language.JobWorks_FileFilterImages)
         If Not String.IsNullOrEmpty(iconfile) Then
             Me.Job.Icon = iconfile
 
             ' Job.Icon is already set, so declining the copy keeps the external path.
             If Not iconfile.StartsWith(initDir, StringComparison.OrdinalIgnoreCase) Then
                 'icon is not in the icons directory
-                If MessageBox.Show(String.Format(Language.Jobmenu_Msg_CopyIconFile, initDir), Language.Jobmenu_JobIconTitle, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+                If MessageBox.Show(String.Format(My.Resources.Language.Jobmenu_Msg_CopyIconFile, initDir), My.Resources.Language.Jobmenu_JobIconTitle, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
                     Dim targetFile As String = Path.Combine(initDir, Path.GetFileName(iconfile))
                     Me.Job.Icon = targetFile
                     'the file already exists. Ask for overriding
                     If File.Exists(targetFile) Then
-                        If MessageBox.Show(Language.Jobmenu_Msg_IconFileExists, Language.Jobmenu_JobIconTitle, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then
+                        If MessageBox.Show(My.Resources.Language.Jobmenu_Msg_IconFileExists, My.Resources.Language.Jobmenu_JobIconTitle, MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.No Then
                             ' Declining the overwrite points the job at the file already in the
                             ' icons folder and skips the copy.
                             If Not Me.Job.Icon.StartsWith(AppSettings.MainSettings.ActiveSettingsPath, StringComparison.OrdinalIgnoreCase) Then Exit Sub
@@ -106,7 +106,7 @@ Public Class Jobmenu
                     Catch ex As Exception
                         'file copy failed
                         Me.Job.Icon = ""
-                        MessageBox.Show(ex.Message, Language.Jobmenu_JobIconTitle, MessageBoxButton.OK,
+                        MessageBox.Show(ex.Message, My.Resources.Language.Jobmenu_JobIconTitle, MessageBoxButton.OK,
                                         MessageBoxImage.Error)
                     End Try
                 End If

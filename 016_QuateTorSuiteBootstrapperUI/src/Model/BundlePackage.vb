@@ -139,7 +139,7 @@ Namespace Model
     ''' Optional feature of a package. It has no children and its Version is always 0.0.
     ''' </summary>
     Public Class PackageFeature
-        Inherits ViewModel
+        Inherits ViewModelBase.ViewModel
         Implements IBundleElement
 
         Private _execute As Boolean? = False
