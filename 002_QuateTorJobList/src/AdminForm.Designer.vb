@@ -54,8 +54,7 @@ Partial Class AdminForm
         Me.cmdClear = New System.Windows.Forms.Button()
         Me.txtFilter = New System.Windows.Forms.TextBox()
         Me.txtDescription = New System.Windows.Forms.RichTextBox()
-        Me.ConnectorPdmConfiguration = New System.Windows.Forms.Integration.ElementHost()
-        Me.ConnectorPdm1 = New QuateTor.JobList.Connector.PDM.ConnectorPdm()
+        Me.ConnectorPdmConfiguration = CreateConnectorPdmHost()
         Me.ConnectiontypeConfiguration1 = New ConnectiontypeConfiguration()
         Me.ColumnConfiguration1 = New ColumnConfiguration()
         Me.JobConfiguration1 = New JobConfiguration()
@@ -363,7 +362,6 @@ Partial Class AdminForm
         Me.ConnectorPdmConfiguration.TabIndex = 3
         Me.ConnectorPdmConfiguration.Text = "ElementHost1"
         Me.ConnectorPdmConfiguration.Visible = False
-        Me.ConnectorPdmConfiguration.Child = Me.ConnectorPdm1
         '
         'ConnectiontypeConfiguration1
         '
@@ -458,6 +456,6 @@ Partial Class AdminForm
     Private WithEvents ToolStripAdmin As ToolStrip
     Private WithEvents nodeConnectors As DevComponents.AdvTree.Node
     Private WithEvents nodeConnectorPdm As DevComponents.AdvTree.Node
-    Private WithEvents ConnectorPdmConfiguration As System.Windows.Forms.Integration.ElementHost
-    Private ConnectorPdm1 As QuateTor.JobList.Connector.PDM.ConnectorPdm
+    Private WithEvents ConnectorPdmConfiguration As System.Windows.Forms.Control
+    Private ConnectorPdm1 As Object
 End Class

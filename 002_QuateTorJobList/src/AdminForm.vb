@@ -8,7 +8,7 @@ Imports QuateTor.JobList.My.Resources
 ''' SaveJobList. Closing the form asks whether to save pending changes.
 ''' </summary>
 Public Class AdminForm
-    Private WithEvents _connectorPdm As ConnectorPdm
+    Private WithEvents _connectorPdm As IConnectorPdm
     Private _license As License
     ''' <summary>
     ''' Jobs to write on the next save. A job never sits here and in _deletedList at once, because
@@ -191,7 +191,7 @@ Public Class AdminForm
         AddHandler OptionsForm.FormClosed, AddressOf OptionsFormClosed
         ' Assigning the hosted WPF control to the WithEvents field is what connects
         ' _connectorPdm_Changed.
-        _connectorPdm = CType(ConnectorPdmConfiguration.Child, ConnectorPdm)
+        _connectorPdm = ConnectorPdm1
         ' Turns off the dragging that the designer enables on the tree, so nodes cannot be moved
         ' or copied.
         atSources.AllowDrop = False

@@ -368,7 +368,7 @@ Public Class ClsAddin
                     sParams = sParams.Replace("%FilePath%", oData.mbsStrData1.ToString.Replace(Chr(92) & Chr(92), Chr(92)))
                     sParams = sParams.Replace("%TargetStateName%", oData.mbsStrData2)
                     sParams = sParams.Replace("%SourceStateID%", oData.mlLongData1)
-                    sParams = sParams.Replace("%TargetStateID%", oData.mlObjectID2)
+                    sParams = sParams.Replace("%TargetStateID%", oData.mlLongData2)
                 Case EdmCmdType.EdmCmd_PostUnlock, EdmCmdType.EdmCmd_PostAdd
                     sParams = sParams.Replace("%FileID%", oData.mlObjectID1)
                     sParams = sParams.Replace("%FileVersion%", oVault.GetFileFromPath(oData.mbsStrData1.ToString.Replace(Chr(92) & Chr(92), Chr(92)), Nothing).CurrentVersion)

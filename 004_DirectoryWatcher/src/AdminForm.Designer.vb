@@ -108,7 +108,7 @@ Partial Public Class AdminForm
         Me.Label8 = New System.Windows.Forms.Label()
         Me.TextBox5 = New System.Windows.Forms.TextBox()
         Me.CheckBox3 = New System.Windows.Forms.CheckBox()
-        Me.atSources = New Global.QuateTor.DirectoryWatcher.Lib.SolrotiaTree()
+        Me.atSources = New Global.DirectoryWatcher.SolrotiaTree()
         Me.colService = New DevComponents.AdvTree.ColumnHeader()
         Me.colServiceStatus = New DevComponents.AdvTree.ColumnHeader()
         Me.colStartType = New DevComponents.AdvTree.ColumnHeader()
@@ -988,7 +988,7 @@ Partial Public Class AdminForm
         '
         'WatcherServiceBindingSource
         '
-        Me.WatcherServiceBindingSource.DataSource = GetType(Global.QuateTor.DirectoryWatcher.Lib.WatcherService)
+        Me.WatcherServiceBindingSource.DataSource = GetType(Global.DirectoryWatcher.WatcherService)
         '
         'AdminForm
         '
@@ -1031,7 +1031,7 @@ Partial Public Class AdminForm
     Friend WithEvents tsmOptions As ToolStripMenuItem
     Friend WithEvents ToolStripAdmin As ToolStrip
     Friend WithEvents SplitContainer1 As SplitContainer
-    Private WithEvents atSources As Global.QuateTor.DirectoryWatcher.Lib.SolrotiaTree
+    Private WithEvents atSources As Global.DirectoryWatcher.SolrotiaTree
     Friend WithEvents ElementStyle1 As DevComponents.DotNetBar.ElementStyle
     Friend WithEvents ContextMenuStripActions As ContextMenuStrip
     Friend WithEvents tsmContextDelete As ToolStripMenuItem

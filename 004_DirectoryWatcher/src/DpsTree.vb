@@ -1,5 +1,5 @@
 Imports System.Windows.Forms
-Class DpsTree
+Class SolrotiaTree
     Inherits DevComponents.AdvTree.AdvTree
 
     ''' <summary>

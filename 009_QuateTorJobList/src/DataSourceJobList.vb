@@ -463,7 +463,7 @@ Public Class DataSourceJobList
         End If
         Dim dataTable As DataTable = Read(sql, True)
         If dataTable IsNot Nothing Then
-            Return CInt(dataTable(0).Item(0))
+            Return CInt(dataTable.Rows(0).Item(0))
         Else
             ' -1 signals a failed query, because 0 is a valid count.
             Return -1

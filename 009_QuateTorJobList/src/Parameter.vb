@@ -3,12 +3,17 @@ Imports System.ComponentModel
 Public Class Parameter
     Public Enum ControlTypeEnum
         Label = 0
+        Standard = Label
+        Label_is_filled_with_Textboxvalue = Label
         TextBox = 1
         ComboBox = 2
 
         Path = 3
+        PathBox = Path
 
         JobName = 4
+        nJobName = JobName
+        MultipleRows = 5
     End Enum
 
 #Region "create"

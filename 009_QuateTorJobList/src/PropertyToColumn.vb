@@ -65,10 +65,17 @@ Public Class PropertyToColumn
     End Property
 
     Public Enum OriginEnum
-        ThisElement
-        MainElement
-        Model3D
-        ParentModel3D
+        ThisElement = 0
+        FileProperty = ThisElement
+        Standard = ThisElement
+        MainElement = 1
+        AssociationProperty = MainElement
+        Model3D = 2
+        ModelProperty = Model3D
+        ParentModel3D = 3
+        ConfigurationProperty = ParentModel3D
+        StandardCalculated = 4
+        Calculated = 5
     End Enum
     Private _origin As OriginEnum = OriginEnum.ThisElement
     ''' <summary>Measure the origin of this property</summary>

@@ -2,7 +2,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Interop
-Imports DPS.FrameWork.Common
+Imports SOLROTIA.FrameWork.Common
 
 Partial Public Class i
     Inherits ViewBox.WindowBase.WindowBase

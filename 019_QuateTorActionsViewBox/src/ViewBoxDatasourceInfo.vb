@@ -74,32 +74,32 @@ Public Class ViewBoxDatasourceInfo : Implements IAction
     ''' </summary>
     Private Class ViewBoxInformations : Implements Global.ViewBox.IViewBoxInfo
 
-        Public Property Classes As New List(Of Global.ViewBox.IViewBoxInfoClass)
-        Public Property Datasource As Global.ViewBox.IDatasource = Nothing
+        Public Property Classes As New List(Of Global.ViewBox.IViewBoxInfoClass) Implements Global.ViewBox.IViewBoxInfo.Classes
+        Public Property Datasource As Global.ViewBox.IDatasource = Nothing Implements Global.ViewBox.IViewBoxInfo.Datasource
     End Class
     Private Class ViewBoxInfoClass : Implements Global.ViewBox.IViewBoxInfoClass
 
-        Public Property Guid As String = String.Empty
-        Public Property Name As String = String.Empty
-        Public Property Description As String = String.Empty
-        Public Property Index As String = String.Empty
-        Public Property Preview As String = String.Empty
-        Public Property ViewRead As String = String.Empty
-        Public Property ViewWrite As String = String.Empty
+        Public Property Guid As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.Guid
+        Public Property Name As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.Name
+        Public Property Description As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.Description
+        Public Property Index As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.Index
+        Public Property Preview As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.Preview
+        Public Property ViewRead As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.ViewRead
+        Public Property ViewWrite As String = String.Empty Implements Global.ViewBox.IViewBoxInfoClass.ViewWrite
 
-        Public Property Datasource As Global.ViewBox.IDatasource = Nothing
+        Public Property Datasource As Global.ViewBox.IDatasource = Nothing Implements Global.ViewBox.IViewBoxInfoClass.Datasource
 
-        Public Property ConnectedClasses As New List(Of Global.ViewBox.IViewBoxInfoConnectedClass)
+        Public Property ConnectedClasses As New List(Of Global.ViewBox.IViewBoxInfoConnectedClass) Implements Global.ViewBox.IViewBoxInfoClass.ConnectedClasses
     End Class
     Private Class ViewBoxInfoConnectedClass : Implements Global.ViewBox.IViewBoxInfoConnectedClass
 
-        Public Property Guid As String = String.Empty
-        Public Property Name As String = String.Empty
+        Public Property Guid As String = String.Empty Implements Global.ViewBox.IViewBoxInfoConnectedClass.Guid
+        Public Property Name As String = String.Empty Implements Global.ViewBox.IViewBoxInfoConnectedClass.Name
 
-        Public Property TableRead As String = String.Empty
-        Public Property TableWrite As String = String.Empty
+        Public Property TableRead As String = String.Empty Implements Global.ViewBox.IViewBoxInfoConnectedClass.TableRead
+        Public Property TableWrite As String = String.Empty Implements Global.ViewBox.IViewBoxInfoConnectedClass.TableWrite
 
-        Public Property [Class] As Global.ViewBox.IViewBoxInfoClass = Nothing
+        Public Property [Class] As Global.ViewBox.IViewBoxInfoClass = Nothing Implements Global.ViewBox.IViewBoxInfoConnectedClass.[Class]
     End Class
 #End Region
 

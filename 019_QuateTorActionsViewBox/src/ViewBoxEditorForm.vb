@@ -42,7 +42,7 @@ Friend Class ViewBoxEditorForm
         Me._connection = connection
         Me._editor = editor
         Me._class = [class]
-        Thread.CurrentThread.TrySetApartmentState(ApartmentState.STA)
+        If Thread.CurrentThread.GetApartmentState() <> ApartmentState.STA Then Thread.CurrentThread.TrySetApartmentState(ApartmentState.STA)
 
         InitializeComponent()
         ' A stored position is applied on top of the designer layout. StartPosition is Manual,

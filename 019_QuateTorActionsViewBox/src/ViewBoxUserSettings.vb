@@ -1,5 +1,5 @@
 Imports System.Reflection
-Imports DPS.FrameWork.Common
+Imports SOLROTIA.FrameWork.Common
 
 ''' <summary>
 ''' Per-user settings store that keeps one editor layout string per action type.

@@ -284,7 +284,14 @@ Public Class WatcherService
         Get
             ' Matches on DisplayName while ServiceController(Me.Name) addresses the service name,
             ' so both must stay equal for the checks to agree.
-            If ServiceController.GetServices().Any(Function(service) service.DisplayName = Me.Name) Then
+            Dim services As ServiceController()
+            Try
+                services = ServiceController.GetServices()
+            Catch ex As NotImplementedException
+                ' Mono outside Windows has no service manager: no service is installed there.
+                Return False
+            End Try
+            If services.Any(Function(service) service.DisplayName = Me.Name) Then
                 Return True
             End If
             Return False

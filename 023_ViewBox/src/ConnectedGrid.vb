@@ -141,7 +141,7 @@ Public Class ConnectedGrid
     End Property
 
     ''' <summary>
-    ''' Each tab's Tag holds its ConnectionEnum, and its integer value matches the DPSConnection
+    ''' Each tab's Tag holds its ConnectionEnum, and its integer value matches the SOLROTIAConnection
     ''' column. The setter selects the first tab with that tag and leaves the selection unchanged if
     ''' none matches.
     ''' </summary>
@@ -234,7 +234,7 @@ Public Class ConnectedGrid
         LoadData(False, True)
         Dim dt As DataTable = DirectCast(_bs.DataSource, DataTable)
         If dt IsNot Nothing Then
-            dt.DefaultView.RowFilter = "DPSConnection=" & CInt(Connector).ToString
+            dt.DefaultView.RowFilter = "SOLROTIAConnection=" & CInt(Connector).ToString
         End If
     End Sub
 
@@ -256,7 +256,7 @@ Public Class ConnectedGrid
                 ' while the counts are taken.
                 _bs.DataSource = Nothing
                 For Each tab As TabPage In TabConnector.TabPages()
-                    dt.DefaultView.RowFilter = "DPSConnection=" & CType(tab.Tag, Integer).ToString
+                    dt.DefaultView.RowFilter = "SOLROTIAConnection=" & CType(tab.Tag, Integer).ToString
                     ' Strips the count from the last load, so "Kind (3)" becomes "Kind" again.
                     ' InStrRev is 1-based: the last space is at 5, and Substring(0, 4) keeps
                     ' "Kind". A tab with no rows gets no count.
@@ -268,7 +268,7 @@ Public Class ConnectedGrid
                     End If
                 Next
 
-                dt.DefaultView.RowFilter = "DPSConnection=" & CInt(Connector).ToString
+                dt.DefaultView.RowFilter = "SOLROTIAConnection=" & CInt(Connector).ToString
                 dgvConnected.Columns.Clear()
                 ' Only visible columns with Order >= 0 are shown, ascending by Order.
                 Dim sortedList As IOrderedEnumerable(Of Column) = From c As Column In _classLinkArea.Columns.List
@@ -287,12 +287,12 @@ Public Class ConnectedGrid
                         cText.Tag = c
                         cText.HeaderText = CStr(IIf(String.IsNullOrEmpty(c.AliasName), c.Name, c.AliasName))
                         ' Attribute 0 binds a named field. Any other value binds e.g.
-                        ' "DPSAttribute7" for attribute 7, and the column name equals that
+                        ' "SOLROTIAAttribute7" for attribute 7, and the column name equals that
                         ' property name.
                         If c.Attribute = 0 Then
                             cText.DataPropertyName = c.Name
                         Else
-                            cText.DataPropertyName = "DPSAttribute" & c.Attribute.ToString.Trim
+                            cText.DataPropertyName = "SOLROTIAAttribute" & c.Attribute.ToString.Trim
                         End If
                         cText.Name = cText.DataPropertyName
                         cText.ReadOnly = True
@@ -343,9 +343,9 @@ Public Class ConnectedGrid
         ai.LinkAreaGuid = _classLinkArea.Guid
         For Each dgvrConnected As DataGridViewRow In dgvConnected.SelectedRows
             Dim drvConnected As DataRowView = TryCast(dgvrConnected.DataBoundItem, DataRowView)
-            ' Connected GUIDs come from the DPSConnectedGUID column, not from the datasource index
+            ' Connected GUIDs come from the SOLROTIAConnectedGUID column, not from the datasource index
             ' column used for selection.
-            ai.ConnectedGuids.Add(CStr(drvConnected("DPSConnectedGUID")))
+            ai.ConnectedGuids.Add(CStr(drvConnected("SOLROTIAConnectedGUID")))
         Next
         ai.Connection = Connector
         ai.Calling = ActionInformation.CallingEnum.Connection
@@ -359,7 +359,7 @@ Public Class ConnectedGrid
     End Sub
 
     Private Function GetSort() As String
-        ' Builds a DataView sort such as "[Name] ASC, [DPSAttribute3] DESC". Columns with
+        ' Builds a DataView sort such as "[Name] ASC, [SOLROTIAAttribute3] DESC". Columns with
         ' SortOrder 0 are not sorted. Brackets allow names with spaces.
         Dim result As String = ""
         Dim sortedList As IOrderedEnumerable(Of Column) = From c As Column In _classLinkArea.Columns.List
@@ -368,7 +368,7 @@ Public Class ConnectedGrid
         For Each c As Column In sortedList
             Dim s As String
             If c.Attribute > 0 Then
-                s = "[DPSAttribute" & c.Attribute.ToString & "]" + IIf(c.SortType = Column.SortTypeEnum.desc, " DESC", " ASC")
+                s = "[SOLROTIAAttribute" & c.Attribute.ToString & "]" + IIf(c.SortType = Column.SortTypeEnum.desc, " DESC", " ASC")
             Else
                 s = "[" & c.Name & "]" + IIf(c.SortType = Column.SortTypeEnum.desc, " DESC", " ASC")
             End If

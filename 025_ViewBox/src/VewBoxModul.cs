@@ -38,7 +38,9 @@ namespace ViewBox
         {
             Open = 1,
             Save = 2,
-            Folder = 3
+            Folder = 3,
+            OpenFileDialog = Open,
+            SelectPath = Folder
         }
 
         /// <summary>

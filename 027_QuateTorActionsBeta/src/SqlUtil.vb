@@ -118,7 +118,7 @@ Public Class SqlUtil
         SqlDatabase = datasource("Database")
         SqlIntegratedSecurity = datasource("IntegratedSecurity")
         SqlUser = datasource("User")
-        Dim secure As Security.SecureString = DirectCast(datasource("Password"), Security.SecureString)
+        Dim secure As System.Security.SecureString = DirectCast(datasource("Password"), System.Security.SecureString)
         ' NetworkCredential turns the SecureString into a plain string, which the connection
         ' string builder needs.
         SqlPwd = New NetworkCredential(String.Empty, secure).Password

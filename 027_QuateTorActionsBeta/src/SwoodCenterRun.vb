@@ -117,6 +117,10 @@ Public Class SwoodCenterRun
         ' DpsTaskId may hold a variable expression (default "%GUID%"). The resolved value is what
         ' filters MetaData by GUID.
         _taskID = context.Variable.Resolve(Me.DpsTaskId)
+        SCServerConnexion.SERVER_TYPE = ServerType.ToString
+        SCServerConnexion.IPCNAME = IPCName
+        SCServerConnexion.TCPPORT = CInt(TCPPort)
+        SCServerConnexion.TCPHOST = TCPHost
 
 
         Process()

@@ -522,7 +522,7 @@ Public Class cls3DxWebApp
                     dt = oJSON.GetValue("data", "")
                     ' The ticket URL, parameter name and ticket come from the dataelements of the
                     ' first data row.
-                    oJSON = New clsJSON(dt(0)("dataelements"))
+                    oJSON = New clsJSON(dt.Rows(0)("dataelements"))
                     Dim oSkateJSON As New clsJSON("")
                     oSkateJSON.AddAttribute("id", "000000800000000C0000000000000000", "")
                     oSkateJSON.AddAttribute("type", "string", "")

@@ -232,7 +232,7 @@ DefaultValue("""")>
         If String.IsNullOrEmpty(MetaDataAlias) OrElse MetaDataAlias.Trim.Equals(CMetaDataAliasList) Then
           Dim sMetadataAlias As String = MetaDataAlias
           For Each col As DataColumn In sourceTable.Columns
-            If Not String.IsNullOrEmpty(sMetadataAlias) Then sMetadataAlias += String.Format("{0}", Environment.NewLine)
+            If Not String.IsNullOrEmpty(sMetadataAlias) Then sMetadataAlias += String.Format("{0}", vbNewLine)
             sMetadataAlias += String.Format("{0}", col.ColumnName)
           Next
           'Get the aliasset to use for the fields landetra properties

@@ -48,7 +48,7 @@ Public Sub Run(context As IRunContext, options As IRunOptions) Implements IActio
         Dim sqlSrv = context.Variable.Resolve(SQLServer)
         Dim sqlDb = context.Variable.Resolve(SQLDatabase)
         Dim sqlUsr = context.Variable.Resolve(SQLUser)
-        Dim sqlPwd = context.Variable.Resolve(SQLPwd)
+        Dim sqlPwd = context.Variable.Resolve(Me.SQLPwd)
         Dim metaDataTbl = context.Variable.Resolve(MetaDataTable)
         Dim parentChildTbl = context.Variable.Resolve(ParentChild)
 

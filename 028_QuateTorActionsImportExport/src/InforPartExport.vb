@@ -198,7 +198,7 @@ Public Class InforPartExport : Implements IAction
                     ' Cool XML
                     Dim settings As New Xml.XmlWriterSettings With {.Indent = True, .IndentChars = vbTab, .OmitXmlDeclaration = False}
                     ' XmlWriter.Create replaces any existing file at this path.
-                    Using writer As Xml.XmlWriter = Xml.XmlWriter.Create(sXmlFile, settings)
+                    Using writer As Xml.XmlWriter = System.Xml.XmlWriter.Create(sXmlFile, settings)
                         xml.Save(writer)
                     End Using
 

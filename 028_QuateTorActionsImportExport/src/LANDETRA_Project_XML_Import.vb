@@ -30,7 +30,7 @@ Public Class LANDETRA_Project_XML_Import
 
     Dim metaDataRow As DataRow = metaDataTbl.NewRow()
     metaDataRow("GUID") = sGuid
-    metaDataRow("DPSGUID") = Guid.NewGuid.ToString
+    metaDataRow("DPSGUID") = System.Guid.NewGuid.ToString
 
     For Each landetraProperty As LANDETRA_Project.METADATAProperty In landetraMetadata.PropertiesCollection
       ' Properties whose UserPropName matches no MetaData column are dropped. A repeated name

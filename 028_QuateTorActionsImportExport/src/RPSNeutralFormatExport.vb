@@ -77,7 +77,7 @@ Public Class RPSNeutralformatExport
 	End Property
 
 	Private _Datasource As String = My.Resources.Language.Global_Datasource_DefaultValue
-	<QuateTor.Interfaces.CategoryOrderAttribute("Global_Category_Datasource", Position:=CategoryOrderAttribute.CategoryPosition.Second)>
+	<QuateTor.Interfaces.CategoryOrderAttribute("Global_Category_Datasource", CategoryOrderAttribute.CategoryPosition.Second)>
 	<System.ComponentModel.DisplayName("Global_Datasource_DisplayName"), System.ComponentModel.Description("Global_Datasource_Description")>
 	<System.ComponentModel.DefaultValue("Global_Datasource_DefaultValue")>
 	<QuateTor.Interfaces.PropertyOrderAttribute(1), QuateTor.Interfaces.Variable(True), Required()>

@@ -133,7 +133,7 @@ Public Class Sorter
       Try
         context.Log(IRunContext.LogLevel.Info, "Set Level to 999 for documents without parents")
         ' Runs after the drawing update, so the IS NULL condition keeps drawings at 0.
-        query = String.Format("UPDATE {0} SET {1}=999 WHERE {1} IS NULL AND NOT EXISTS (SELECT * FROM {2} WHERE {2}.{3}={0}.{4} AND {2}.{5}={0}.{5}) ", metadataTable, "Level", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "GUID")
+        query = String.Format("UPDATE {0} SET {1}=999 WHERE {1} IS NULL AND NOT EXISTS (SELECT * FROM {2} WHERE {0}.{6} IN ({2}.{3},{2}.{4}) AND {2}.{5}={0}.{5}) ", metadataTable, "Level", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "GUID", "DPSGUID")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If

@@ -155,10 +155,10 @@ Public Class SouMatrixExport
             End Select
 
             'Vorhandensein prüfen
-            Dim mdTable As Data.DataTable = sql.Read(String.Format("SELECT * FROM MetaData WHERE {0}='{1}'", "GUID", DpsTaskId.Replace("'", "''")), False)
+            Dim mdTable As DataTable = sql.Read(String.Format("SELECT * FROM MetaData WHERE {0}='{1}'", "GUID", DpsTaskId.Replace("'", "''")), False)
             ' As in the MetaData query, single quotes in the task id are doubled so it stays
             ' inside the SQL string literal.
-            Dim pcTable As Data.DataTable = sql.Read(String.Format("SELECT * FROM ParentChild WHERE {0}='{1}'", "GUID", DpsTaskId.Replace("'", "''")), False)
+            Dim pcTable As DataTable = sql.Read(String.Format("SELECT * FROM ParentChild WHERE {0}='{1}'", "GUID", DpsTaskId.Replace("'", "''")), False)
 
             ' With no MetaData rows only a warning is logged, and no file is written.
             If mdTable.Rows.Count = 0 Then

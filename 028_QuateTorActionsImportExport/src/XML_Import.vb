@@ -81,7 +81,7 @@ Public MustInherit Class XML_Import
 #End Region
 
 #Region "IRunnable Members"
-    Public Sub Run(ByVal context As IRunContext, ByVal options As IRunOptions) Implements IRunnable.Run
+    Public Sub Run(ByVal context As IRunContext, ByVal options As IRunOptions) Implements IAction.Run
         Dim sFilePath As String = String.Empty
         Dim sBackupPath As String = String.Empty
         Try

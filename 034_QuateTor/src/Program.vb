@@ -19,16 +19,7 @@ Module Program
                 System.ServiceProcess.ServiceBase.Run(New Service)
             Else
                 Utils.Log(QuateTor.Interfaces.IRunContext.LogLevel.INFO, "Programm wird gestartet")
-                '
-                Telerik.Windows.Controls.Windows11ThemeSizeHelper.Helper.IsInCompactMode = True
-                Telerik.Windows.Controls.StyleManager.ApplicationTheme = New Telerik.Windows.Controls.Windows11Theme
-                '
-                Dim myStartWindow As New StartWindow
-                ' The window is shown only when its Ok is true. Otherwise the program ends
-                ' without a window.
-                If myStartWindow.Ok Then
-                    myStartWindow.ShowDialog()
-                End If
+                ShowStartWindow()
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "QuateTor Server", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -38,5 +29,18 @@ Module Program
             Catch
             End Try
         End Try
+    End Sub
+
+    ''' <summary>The WPF window, in a method of its own so that the service mode runs without WPF.</summary>
+    Private Sub ShowStartWindow()
+        Telerik.Windows.Controls.Windows11ThemeSizeHelper.Helper.IsInCompactMode = True
+        Telerik.Windows.Controls.StyleManager.ApplicationTheme = New Telerik.Windows.Controls.Windows11Theme
+        '
+        Dim myStartWindow As New StartWindow
+        ' The window is shown only when its Ok is true. Otherwise the program ends
+        ' without a window.
+        If myStartWindow.Ok Then
+            myStartWindow.ShowDialog()
+        End If
     End Sub
 End Module

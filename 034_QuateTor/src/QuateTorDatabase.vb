@@ -68,7 +68,7 @@ Public Class QuateTorDatabase
             res = SOLROTIATools.Database.Create(server, database, integratedSecurity, user, password, moduleName, ex)
         Else
             Dim whatDatabase As SOLROTIATools.Database.Message = SOLROTIATools.Database.Message.Application
-            If server.Equals(Standard.LocalDb.Server) AndAlso database.Equals(Standard.LocalDb.Database) Then whatDatabase = SOLROTIATools.Database.Message.LocalDB
+            If server.Equals(SOLROTIATools.Standard.LocalDb.Server) AndAlso database.Equals(SOLROTIATools.Standard.LocalDb.Database) Then whatDatabase = SOLROTIATools.Database.Message.LocalDB
             res = SOLROTIATools.Database.Check(server, database, integratedSecurity, user, password, moduleName, whatDatabase, ex)
         End If
 

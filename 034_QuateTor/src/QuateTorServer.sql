@@ -14,7 +14,7 @@ CREATE TABLE [dbo].[JOBLIST] (
     [JOB_FROMUSER] [nvarchar](255) NULL,
     [JOB_FROMMACHINE] [nvarchar](255) NULL,
     [JOB_STATE] [int] NULL,
-    [JOB_RETCODE] [int] NULL,
+    [JOB_RETCODE] [nvarchar](50) NULL,
     [JOB_PRIORITY] [int] NULL,
     [JOB_WORKDIR] [nvarchar](max) NULL,
     CONSTRAINT [PK_JOBLIST] PRIMARY KEY CLUSTERED ([JOB_ID] ASC)
@@ -34,4 +34,7 @@ CREATE TABLE [dbo].[ConfigValues] (
     [CFG_DESCRIPTION_GER] [nvarchar](max) NULL,
     CONSTRAINT [PK_ConfigValues] PRIMARY KEY CLUSTERED ([CFG_JOBNAME] ASC, [CFG_NAME] ASC)
 )
+GO
+-- The server's global defaults: the daily window in which it takes jobs, and its poll cycle in ms.
+INSERT INTO [dbo].[ConfigValues] ([CFG_JOBNAME], [CFG_NAME], [CFG_VALUE], [CFG_DESCRIPTION_GER]) VALUES (N'GLOBAL', N'TIMETOSTART', N'00:00:00', N''), (N'GLOBAL', N'TIMETOSTOP', N'23:59:59', N''), (N'GLOBAL', N'TIMERINTERVALL', N'4000', N'')
 GO

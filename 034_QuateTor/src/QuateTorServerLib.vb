@@ -4,7 +4,7 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Text
 Imports System.Threading
-Imports QuateTor.Interfaces.IRunContext
+Imports LogLevel = QuateTor.Interfaces.IRunContext.LogLevel
 Imports System.Net.Mail
 
 ''' <summary>
@@ -57,8 +57,8 @@ Public Class QuateTorServerLib
     Private WithEvents Job As QuateTor.Job
     Private WithEvents JobTimer As ServerTimer
     Private WithEvents TimerLookForJobs As ServerTimer
-    Private ReadOnly _progressColorJob As New Windows.Media.SolidColorBrush(Windows.Media.Color.FromRgb(&H6, &HB0, &H25))
-    Private ReadOnly _progressColorWait As New Windows.Media.SolidColorBrush(Windows.Media.Color.FromRgb(&H6, &HB0, &H25))
+    ' WPF brushes (PresentationCore), made in window mode only: see SetProgressColors.
+    Private _progressColorJob, _progressColorWait As Object
 
     ''' <summary>
     ''' The constructor does not open the database; that happens in StartServerOnce. The language
@@ -68,6 +68,7 @@ Public Class QuateTorServerLib
     Sub New(instance As String, runAsService As Boolean)
         ReadOptions()
         _RunsAsService = runAsService
+        If Not runAsService Then SetProgressColors()
         _jbServerInstance = instance
         Me._Settings = New QuateTorServerSettings(_jbServerInstance)
         Me._database = New QuateTorDatabase(_Settings)
@@ -298,12 +299,12 @@ Public Class QuateTorServerLib
         End Set
     End Property
 
-    Private _progressColor As Windows.Media.SolidColorBrush = _progressColorWait
-    Public Property ProgressColor() As Windows.Media.SolidColorBrush
+    Private _progressColor As Object
+    Public Property ProgressColor() As Object
         Get
             Return _progressColor
         End Get
-        Set(ByVal value As Windows.Media.SolidColorBrush)
+        Set(ByVal value As Object)
             _progressColor = value
             Me.OnPropertyChanged("ProgressColor")
         End Set
@@ -515,7 +516,7 @@ Public Class QuateTorServerLib
 SetStopped:
         _stopped = False
         ' JobServer als Anwendung gestartet
-        System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+        InvalidateRequerySuggested()
     End Sub
     Public Property StopServerCommand As Windows.Input.ICommand = New RelayCommand(AddressOf StopServer, AddressOf CanStopServer)
     Private Function CanStopServer() As Boolean
@@ -543,7 +544,7 @@ SetStopped:
         End If
 
         ' JobServer als Anwendung gestartet
-        System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+        InvalidateRequerySuggested()
     End Sub
 
     Public Property StopJobCommand As Windows.Input.ICommand = New RelayCommand(AddressOf StopJob, AddressOf CanStopJob)
@@ -554,7 +555,7 @@ SetStopped:
         If CanStopJob() Then
             Job.Stop(True)
         End If
-        System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+        InvalidateRequerySuggested()
     End Sub
 
 #End Region
@@ -619,7 +620,7 @@ SetStopped:
 
         ' JobServer als Anwendung gestartet
         If Not RunsAsService Then
-            System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+            InvalidateRequerySuggested()
         End If
 
         ' Timer für Jobsuche starten
@@ -630,6 +631,20 @@ SetStopped:
 
         Return True
     End Function
+
+    ''' <summary>
+    ''' The WPF parts live in methods of their own, so that the service mode runs where WPF is not
+    ''' installed (a method is compiled on its first call).
+    ''' </summary>
+    Private Sub SetProgressColors()
+        _progressColorJob = New Windows.Media.SolidColorBrush(Windows.Media.Color.FromRgb(&H6, &HB0, &H25))
+        _progressColorWait = New Windows.Media.SolidColorBrush(Windows.Media.Color.FromRgb(&H6, &HB0, &H25))
+        _progressColor = _progressColorWait
+    End Sub
+
+    Private Sub InvalidateRequerySuggested()
+        System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+    End Sub
 
     Public Sub RefreshQuateTorServer(startTimer As Boolean)
         Dim intervall As Long = 4000
@@ -669,7 +684,7 @@ SetStopped:
 
         ' JobServer als Anwendung gestartet
         If Not RunsAsService Then
-            System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+            InvalidateRequerySuggested()
         End If
     End Sub
 
@@ -1239,7 +1254,7 @@ SetTimerEnable:
         Job.Run()
 
         If Not RunsAsService Then
-            System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+            InvalidateRequerySuggested()
         End If
 
 
@@ -1452,7 +1467,7 @@ SetTimerEnable:
         Job = Nothing
 
         If Not RunsAsService Then
-            System.Windows.Input.CommandManager.InvalidateRequerySuggested()
+            InvalidateRequerySuggested()
         End If
 
         Utils.FlushLog()

@@ -37,11 +37,11 @@ Public Class QuateTorServerSettings
 
             Dim appSettings As KeyValueConfigurationCollection = _config.AppSettings.Settings
             If appSettings.Count = 0 Then
-                appSettings.Add("Server", Standard.LocalDb.Server)
-                appSettings.Add("Database", Standard.LocalDb.Database)
-                appSettings.Add("integratedSecurity", IIf(Standard.LocalDb.IntegradedSecurity, "True", "False"))
-                appSettings.Add("User", Standard.LocalDb.User)
-                appSettings.Add("Password", Standard.LocalDb.Password)
+                appSettings.Add("Server", SOLROTIATools.Standard.LocalDb.Server)
+                appSettings.Add("Database", SOLROTIATools.Standard.LocalDb.Database)
+                appSettings.Add("integratedSecurity", IIf(SOLROTIATools.Standard.LocalDb.IntegradedSecurity, "True", "False"))
+                appSettings.Add("User", SOLROTIATools.Standard.LocalDb.User)
+                appSettings.Add("Password", SOLROTIATools.Standard.LocalDb.Password)
                 appSettings.Add("License", "")
                 appSettings.Add("GlobalTimeout", "600") 'Seconds
                 _config.Save()

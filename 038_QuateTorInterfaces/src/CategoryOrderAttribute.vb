@@ -30,6 +30,7 @@ Public Class CategoryOrderAttribute
         Item1 = Position_01
         Position01 = Position_01
         Position1 = Position_01
+        Subcategory1 = Position_01
         Second = Position_02
         Two = Position_02
         SQL = Position_02
@@ -39,6 +40,7 @@ Public Class CategoryOrderAttribute
         Before_2 = Position_02
         Item2 = Position_02
         Position02 = Position_02
+        Subcategory2 = Position_02
         Third = Position_03
         Three = Position_03
         Options = Position_03

@@ -20,6 +20,7 @@ Public Class FileAttribute
         Directory = Folder
         open_f = Open
         OpenFile = Open
+        Load = Open
     End Enum
 
     ''' <summary>

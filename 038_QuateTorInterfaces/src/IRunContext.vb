@@ -39,7 +39,7 @@ Public Interface IRunContext
         StartTime
         Parameter
         JobFile
-        Client
+        Client = Parameter
         ' Names of other versions of this contract, each an alias of the entry it means
         Reset = CLEAR
         JobID = RunGUID

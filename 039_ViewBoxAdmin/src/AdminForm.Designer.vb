@@ -42,7 +42,7 @@ Partial Class AdminForm
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.SplitContainer3 = New System.Windows.Forms.SplitContainer()
         Me.picSearch = New System.Windows.Forms.PictureBox()
-        Me.atSources = New DpsTree()
+        Me.atSources = New SolrotiaTree()
         Me.ContextMenuStripActions = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.cmsNew = New System.Windows.Forms.ToolStripMenuItem()
         Me.cmsEdit = New System.Windows.Forms.ToolStripMenuItem()
@@ -70,7 +70,7 @@ Partial Class AdminForm
         Me.MembersConfiguration1 = New MembersConfiguration()
         Me.ActionsConfiguration1 = New ActionsConfiguration()
         Me.ColumnsConfiguration1 = New ColumnConfiguration()
-        Me.PropertyGrid1 = New DpsPropertyGridTab()
+        Me.PropertyGrid1 = New SolrotiaPropertyGridTab()
         Me.ToolTipText = New System.Windows.Forms.ToolTip(Me.components)
         Me.MenuStripAdmin.SuspendLayout()
         Me.ToolStripAdmin.SuspendLayout()
@@ -542,7 +542,7 @@ Partial Class AdminForm
     Friend WithEvents tsmInfo As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsbSave As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripAdmin As System.Windows.Forms.ToolStrip
-    Private WithEvents atSources As DpsTree
+    Private WithEvents atSources As SolrotiaTree
     Friend WithEvents ElementStyle1 As DevComponents.DotNetBar.ElementStyle
     Private WithEvents nodeClasses As DevComponents.AdvTree.Node
     Friend WithEvents ContextMenuStripActions As System.Windows.Forms.ContextMenuStrip
@@ -553,7 +553,7 @@ Partial Class AdminForm
     Friend WithEvents txtDescription As System.Windows.Forms.RichTextBox
     Friend WithEvents tsmContextDivider1 As System.Windows.Forms.ToolStripSeparator
     Private WithEvents cmsFolderNew As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents PropertyGrid1 As DpsPropertyGridTab
+    Private WithEvents PropertyGrid1 As SolrotiaPropertyGridTab
     Private WithEvents cmsAdd As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsmSave As System.Windows.Forms.ToolStripMenuItem
     Private WithEvents cmsShowInViewBox As System.Windows.Forms.ToolStripMenuItem

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Net.NetworkInformation
 Imports DevComponents.AdvTree
-Imports DPS.FrameWork
+Imports SOLROTIA.FrameWork
 Imports ViewBox.Admin.My.Resources
 Imports ViewBox.BaseFormTypes
 Imports ViewBox.Settings
@@ -133,7 +133,7 @@ Public Class AdminForm
 
         ' Datenquellen
         NodeDatasources.Nodes.Clear()
-        For Each data In DatasourceList.List
+        For Each data As IDatasource In DatasourceList.List
             AddItemNode(data)
         Next
 
@@ -1425,7 +1425,7 @@ Public Class AdminForm
         nodeClass.Nodes.Add(nodeClassConnections)
 
         ' create class-nodes expanded
-        For Each concls In cls.ConnectedClasses()
+        For Each concls In cls.ConnectedClasses
             NodeAddConnectedClass(nodeClassConnections, concls)
         Next
     End Sub
@@ -2202,8 +2202,8 @@ Public Class AdminForm
                                         SearchRequiredGridItem(GetRootGridItem(PropertyGrid1))
 
                                     Case MembersConfiguration1.Visible
-                                        MembersConfiguration1.DpsPropertyGrid1.Focus()
-                                        SearchRequiredGridItem(GetRootGridItem(MembersConfiguration1.DpsPropertyGrid1))
+                                        MembersConfiguration1.SolrotiaPropertyGrid1.Focus()
+                                        SearchRequiredGridItem(GetRootGridItem(MembersConfiguration1.SolrotiaPropertyGrid1))
                                 End Select
 
                                 MsgBox(Language.Msg_RequiredInput,

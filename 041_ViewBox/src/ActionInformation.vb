@@ -11,7 +11,15 @@ Public Class ActionInformation
     Public Enum CallingEnum
         ClassArea = 0
         LinkArea = 1
+        NotSet = ClassArea
+        Connection = LinkArea
     End Enum
+    ''' <summary>The same list under the name other ViewBox versions use.</summary>
+    ReadOnly Property ClassAreaSolrotiaGuids As List(Of String)
+        Get
+            Return ClassAreaDpsGuids
+        End Get
+    End Property
     Property Connection As ConnectionEnum = ConnectionEnum.Equal
     Property Calling As CallingEnum = CallingEnum.ClassArea
 

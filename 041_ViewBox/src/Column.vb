@@ -10,18 +10,26 @@ Public Class Column
         OnlyList
         Hidden
         [Date]
+        [False] = No
+        Full = Yes
+        List = OnlyList
     End Enum
 
     Public Enum SortTypeEnum
         None
         Ascending
         Descending
+        desc = Descending
     End Enum
 
     Public Enum SelectionListEnum
         None
         SelectionList
         DynamicSelectionList
+        Q1 = SelectionList
+        Q2 = DynamicSelectionList
+        All = SelectionList
+        Distinct = DynamicSelectionList
     End Enum
 
     Sub New()

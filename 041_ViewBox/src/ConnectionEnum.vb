@@ -10,4 +10,15 @@ Public Enum ConnectionEnum
   <Description("Enums_ConnectionEnum_Child")> Child = 1
   ''' <summary>Pare</summary>
   <Description("Enums_ConnectionEnum_Parent")> Parent = 2
+  ' Names other ViewBox versions use for the same connections
+  Parents = Parent
+  Update = Parent
+  Add = Child
+  LeftToRight = Equal
+  LeftDirected = Child
+  RightDirected = Parent
+  DirectClasses = Equal
+  Source = Parent
+  Subordinated = Child
+  Amounting = Equal
 End Enum

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
-Imports DPS.FrameWork.Common.DPSTools
+Imports SOLROTIA.FrameWork.Common.DPSTools
 Imports ViewBox.Interface.Contract
-Imports DpsDatabase = DPS.FrameWork.Common.DPSTools.Database
+Imports DpsDatabase = SOLROTIA.FrameWork.Common.DPSTools.Database
 
 ''' <summary>
 ''' Shadows the connection properties of DatabaseSql so that each change raises PropertyChanged.
@@ -208,6 +208,7 @@ Public Class DataSourceViewBox
     CheckWithMessage
     CreateDb
     CheckAndCreateWithMessage
+    Check = CheckWithMessage
   End Enum
 
 End Class

@@ -123,7 +123,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
     End Property
 
 
-    Public Function Execute(command As String, Optional errorMsg As Boolean = True) As System.Int32 Implements IViewBox.Execute
+    Public Function Execute(command As String, Optional errorMsg As Boolean = True) As System.Int32 Implements IDatasource.Execute
         Dim ret As System.Int32 = (-2)
 
         Try
@@ -155,7 +155,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
 
     End Function
 
-    Public Function Read(command As String, errorMsg As Boolean) As System.Data.DataTable
+    Public Function Read(command As String, errorMsg As Boolean) As System.Data.DataTable Implements IDatasource.Read
         Dim ret As New System.Data.DataTable
         ret.ExtendedProperties.Add("SELECT", command)
 
@@ -196,7 +196,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
     Public Function Read(view As String,
                          Optional maxRows As ULong = 0,
                          Optional where As String = "",
-                         Optional order As String = "") As System.Data.DataTable Implements IViewBox.Read
+                         Optional order As String = "") As System.Data.DataTable Implements IDatasource.Read
 
         Dim sqlFrom As String = " FROM " & view
 
@@ -240,7 +240,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
     Public Sub Write(table As System.Data.DataTable,
                      view As String,
                      primary As System.Collections.Generic.List(Of String),
-                     errorMsg As Boolean) Implements IViewBox.Write
+                     errorMsg As Boolean) Implements IDatasource.Write
         Using cmd = New System.Data.SqlClient.SqlCommand
             Using da = New System.Data.SqlClient.SqlDataAdapter
                 Using custCB = New System.Data.SqlClient.SqlCommandBuilder(da)
@@ -330,7 +330,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
 
         Dim converter As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(GetType(System.Data.SqlDbType))
         Dim i As System.Int32 = 0
-        For Each val In values
+        For Each val As IField In values
             If (primary.Contains(val.Name, StringComparer.OrdinalIgnoreCase)) OrElse val.ReadOnly Then
             Else
                 i = i + 1
@@ -367,7 +367,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
         da.DeleteCommand = strD
 
     End Sub
-    Public Function Fields(view As String) As System.Collections.Generic.List(Of IField) Implements IViewBox.Fields
+    Public Function Fields(view As String) As System.Collections.Generic.List(Of IField) Implements IDatasource.Fields
         Dim ret = New System.Collections.Generic.List(Of IField)
 
         If Not String.IsNullOrEmpty(view) Then
@@ -405,7 +405,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
     End Function
 
     Public Function Count(view As String,
-                          Optional where As String = "") As System.Int32 Implements IViewBox.Count
+                          Optional where As String = "") As System.Int32 Implements IDatasource.Count
 
         Dim sql = "SELECT COUNT(*) AS rows FROM " & view
         If where.Length > 0 Then
@@ -421,7 +421,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
 
     End Function
 
-    Public Function Views() As System.Collections.Generic.List(Of String) Implements IViewBox.Views
+    Public Function Views() As System.Collections.Generic.List(Of String) Implements IDatasource.Views
         Dim ret = New System.Collections.Generic.List(Of String)
         Dim sql = "SELECT name, [type] FROM sys.views "
 
@@ -451,7 +451,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
         Return CloneIntern()
     End Function
 
-    Public Function TryConnect(errorMsg As Boolean) As Boolean Implements IViewBox.TryConnect
+    Public Function TryConnect(errorMsg As Boolean) As Boolean Implements IDatasource.TryConnect
         Try
             Using cn = New System.Data.SqlClient.SqlConnection(ConnectionString)
                 cn.Open()

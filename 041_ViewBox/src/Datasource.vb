@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports System.Data.SqlClient
-Imports DPS.FrameWork.Common.DPSTools
+Imports SOLROTIA.FrameWork.Common.DPSTools
 Imports ViewBox.Interface.Contract
-Imports DPS.FrameWork.Common.DPSTools.Standard
+Imports SOLROTIA.FrameWork.Common.DPSTools.Standard
 
 ''' <summary>
 ''' Binds a datasource, resolved by name through DatasourceList, to the views it reads and writes.
@@ -108,6 +108,9 @@ Public Class Datasource
   Public Enum ViewOriginEnum
     [ViewRead]
     [ViewWrite]
+    NoChanges = ViewRead
+    Original = ViewRead
+    Read = ViewRead
   End Enum
 
   ''' <summary>

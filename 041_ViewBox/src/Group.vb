@@ -3,9 +3,9 @@ Imports System.ComponentModel
 Public Class Group
 	Implements IViewBox
 
-	Public Property Guid As String = ""
-	Public Property Description As String = ""
-	Public Property Name As String = ""
+	Public Property Guid As String = "" Implements IViewBox.Guid
+	Public Property Description As String = "" Implements IViewBox.Description
+	Public Property Name As String = "" Implements IViewBox.Name
 
     <Browsable(False)>
     <IgnoreSaveAttribute>

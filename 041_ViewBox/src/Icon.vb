@@ -16,9 +16,9 @@ Public Class Icon
     ''' </summary>
     Private _icon As Bitmap = Nothing
     Private _svgDoc As SvgDocument = Nothing
-    Public Property Guid As String = ""
-    Public Property Name As String = ""
-    Public Property Description As String = ""
+    Public Property Guid As String = "" Implements IViewBox.Guid
+    Public Property Name As String = "" Implements IViewBox.Name
+    Public Property Description As String = "" Implements IViewBox.Description
 
     <ViewBox.Interfaces.CategoryOrder("Global_Category_Properties", ViewBox.Interfaces.CategoryOrderAttribute.CategoryPosition.Position_01)>
     <DisplayName("Icon_Identification_DisplayName")>
@@ -37,7 +37,7 @@ Public Class Icon
             If SvgDoc IsNot Nothing Then
                 Return "SVG"
             End If
-            If ho IsNot Nothing Then
+            If Icon IsNot Nothing Then
                 ' Example: a 32 by 32 bitmap shows as "Bitmap (32 x 32)".
                 Return String.Format("Bitmap ({0} x {1})", _icon.Width, _icon.Height)
             Else
@@ -48,7 +48,7 @@ Public Class Icon
             ' A null or empty value removes both images.
             If String.IsNullOrEmpty(value) Then
                 SvgDoc = Nothing
-                ho = Nothing
+                Icon = Nothing
             Else
                 ' The extension check ignores case, so ".SVG" also loads as a vector drawing.
                 If System.IO.Path.GetExtension(Value).Equals(".svg", StringComparison.OrdinalIgnoreCase) Then
@@ -62,7 +62,7 @@ Public Class Icon
                 Else
                     ' Any other extension is loaded as a bitmap. A missing or unreadable file, or
                     ' an image that is not a Bitmap, throws out of the setter.
-                    ho = CType(System.Drawing.Image.FromFile(value), Bitmap)
+                    Icon = CType(System.Drawing.Image.FromFile(value), Bitmap)
                 End If
             End If
         End Set
@@ -72,7 +72,7 @@ Public Class Icon
     ''' Save a Bitmap Image of a Quatetor icon
     ''' </summary>
     <Browsable(False)>
-    Public Property ho As Bitmap
+    Public Property Icon As Bitmap
         Get
             Return _icon
         End Get
@@ -108,10 +108,10 @@ Public Class Icon
         ' Returns Nothing when the icon has no image.
         If SvgDoc IsNot Nothing Then
             Return GetPicture(SvgDoc, width, height)
-        ElseIf ho IsNot Nothing Then
+        ElseIf Icon IsNot Nothing Then
             ' A bitmap that already has the requested size comes back as the stored instance
             ' itself, so callers must not dispose it.
-            Return GetPicture(ho, width, height)
+            Return GetPicture(Icon, width, height)
         Else
             Return Nothing
         End If
@@ -262,9 +262,9 @@ Public Class Icon
             Dim rectangle = e.Bounds
             Dim svg = contextObject.Item(contextObject.IndexOf("SvgDoc"))?.value
             If svg IsNot Nothing Then
-                picture = Icon.GetPicture(TryCast(svg, SvgDocument), rectangle.Width, rectangle.Height)
+                picture = Global.ViewBox.Icon.GetPicture(TryCast(svg, SvgDocument), rectangle.Width, rectangle.Height)
             Else
-                picture = Icon.GetPicture(TryCast(contextObject.Item(contextObject.IndexOf("Icon"))?.value, Bitmap), rectangle.Width, rectangle.Height)
+                picture = Global.ViewBox.Icon.GetPicture(TryCast(contextObject.Item(contextObject.IndexOf("Icon"))?.value, Bitmap), rectangle.Width, rectangle.Height)
             End If
             If picture IsNot Nothing Then
                 ' The picture is already sized to the bounds, so it is drawn at its natural size

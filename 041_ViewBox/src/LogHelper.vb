@@ -49,6 +49,10 @@ Public Class LogHelper
         ''' Fatal error messages.
         ''' </summary>
         Fatal = 6
+        ' Names other ViewBox versions use
+        Diagnostic = Debug
+        Information = Info
+        Important = Info
     End Enum
     Public Shared Sub Log(ByVal level As LogLevel, ByVal message As String)
         Logger.Log(LogLevelToNlogLogLevel(level), message)

@@ -8,4 +8,6 @@ Public Enum SpecialActionEnum
   ConnectionRemoveAction = 2
   ''' <summary>Mostrar connectats</summary>
   ConnectedShowAction = 3
+  ChangeItem = 4
+  DeleteEntry = 5
 End Enum

@@ -161,6 +161,8 @@ Public Class StructuredClassColumn
     Public Enum OriginEnum
         [Class]
         ConnectionAttributeAlias
+        Field = [Class]
+        Attribute = ConnectionAttributeAlias
     End Enum
 
     Property Origin() As OriginEnum = OriginEnum.Class

@@ -71,6 +71,13 @@ Public Class StructuredClassItem
 
   Public Property Order As Integer = 0
 
+  ''' <summary>The connections a structure follows, as flags of StructuredClass.Connections.</summary>
+  Public Enum ConnectionEnum
+    Subordinated = StructuredClass.ConnectionsEnum.Child
+    Amounting = StructuredClass.ConnectionsEnum.Equal
+    Source = StructuredClass.ConnectionsEnum.Parent
+  End Enum
+
   Friend Sub ChangeGuid(ByVal newGuid As String)
     _guid = newGuid
     ' Clearing the cache makes Class resolve the new GUID on next access.

@@ -59,6 +59,18 @@ CREATE TABLE [dbo].[ViewBox_Connected] (
     [GUID_1] [nvarchar](50) NULL,
     [DPSGUID_1] [nvarchar](255) NULL,
     [GUID_2] [nvarchar](50) NULL,
-    [DPSGUID_2] [nvarchar](255) NULL
+    [DPSGUID_2] [nvarchar](255) NULL,
+    [Equal] [int] NULL,
+    [Attribute1] [nvarchar](max) NULL,
+    [Attribute2] [nvarchar](max) NULL,
+    [Attribute3] [nvarchar](max) NULL,
+    [Attribute4] [nvarchar](max) NULL,
+    [Attribute5] [nvarchar](max) NULL,
+    [Attribute6] [nvarchar](max) NULL,
+    [Attribute7] [nvarchar](max) NULL,
+    [Attribute8] [nvarchar](max) NULL,
+    [Attribute9] [nvarchar](max) NULL,
+    [Attribute10] [nvarchar](max) NULL,
+    CONSTRAINT [PK_ViewBox_Connected] PRIMARY KEY CLUSTERED ([GUID] ASC)
 )
 GO

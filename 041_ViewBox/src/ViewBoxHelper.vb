@@ -76,6 +76,8 @@ Public Class [Class]
         ClassArea
         DetailArea
         LinkArea
+        NotSpecified = ClassArea
+        Tile = DetailArea
     End Enum
 
     Private _datasource As New Datasource
@@ -119,9 +121,9 @@ Public Class [Class]
         NotVisibleFields.Clear()
         NotVisibleFields.AddRange({"SOLROTIAConnection", "SOLROTIAConnectedGUID"})
     End Sub
-    Public Property Guid As String = ""
-    Public Property Name As String = ""
-    Public Property Description As String = ""
+    Public Property Guid As String = "" Implements IViewBox.Guid
+    Public Property Name As String = "" Implements IViewBox.Name
+    Public Property Description As String = "" Implements IViewBox.Description
 
     <IgnoreSave()>
     <Browsable(False)>

@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.Xml
-Imports DPS.FrameWork.Common
+Imports SOLROTIA.FrameWork.Common
 Imports QuateTor.Interop
 Imports System.IO
 Imports System.Threading
@@ -90,6 +90,8 @@ Public NotInheritable Class ViewBoxSettings
         Unregistered
         Test
         Full
+        Release = Full
+        NotRegisterd = Unregistered
     End Enum
     ''' <summary>
     ''' Each read builds a new licence check. The same key is tried against the full ID first and

@@ -854,7 +854,7 @@ Friend Class XmlUtils
                                     Case PropertyInfoEnum.Svg
                                         Dim bitmapData As Byte() = Convert.FromBase64String(sValue)
                                         Dim ms As New IO.MemoryStream(bitmapData)
-                                        Dim svg As Svg.SvgDocument = Svg.SvgDocument.Open(Of Svg.SvgDocument)(ms)
+                                        Dim svg As Svg.SvgDocument = Global.Svg.SvgDocument.Open(Of Svg.SvgDocument)(ms)
                                         pi.SetValue(itemInstace, svg, Nothing)
                                     Case PropertyInfoEnum.Ignore
                                     Case PropertyInfoEnum.Type

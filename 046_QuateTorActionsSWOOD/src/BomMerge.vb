@@ -121,7 +121,7 @@ Public Class BomMerge
 
     ' The check is on the raw property, before variables are resolved.
     If String.IsNullOrEmpty(SolrotiaTaskId) Then
-      Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+      Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
     End If
 
     Dim datasourceValues As Dictionary(Of String, Object) = Nothing

@@ -1,6 +1,14 @@
 Public Interface ITempDbRow
     ReadOnly Property Id As String
+    Default Property Item(propertyName As String) As String
 
+End Interface
+
+''' <summary>
+''' A metadata row: its values by property name.
+''' </summary>
+Public Interface IMetaDataRow
+    Inherits ITempDbRow
 End Interface
 
 ''' <summary>

@@ -22,4 +22,5 @@ End Interface
 
 Public Interface ISwoodXmlBomElement
     ReadOnly Property Parent As ISwoodXmlBomElement
+    Default ReadOnly Property Item(propertyName As String) As String
 End Interface

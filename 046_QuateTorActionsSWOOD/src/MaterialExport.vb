@@ -641,7 +641,7 @@ Public Class MaterialExport
             For Each xe As System.Xml.XmlElement In xmlDoc.ChildNodes(1).ChildNodes(0).ChildNodes
                 Dim rw = rs.NewRow
                 rw("GUID") = taskGuid
-                rw("DPSGUID") = Guid.NewGuid.ToString
+                rw("DPSGUID") = System.Guid.NewGuid.ToString
                 For Each at As System.Xml.XmlAttribute In xe.Attributes
                     Try
                         rw($"Attribute{lstMetaDataAlias.IndexOf(at.Name) + 1:00}") = at.Value
@@ -655,7 +655,7 @@ Public Class MaterialExport
             For Each xe As System.Xml.XmlElement In xmlDoc.ChildNodes(1).ChildNodes(1).ChildNodes
                 Dim rw = rs.NewRow
                 rw("GUID") = taskGuid
-                rw("DPSGUID") = Guid.NewGuid.ToString
+                rw("DPSGUID") = System.Guid.NewGuid.ToString
                 For Each at As System.Xml.XmlAttribute In xe.Attributes
                     Try
                         rw($"Attribute{lstMetaDataAlias.IndexOf(at.Name) + 1:00}") = at.Value

@@ -246,7 +246,7 @@ Public Class OsdPreprocessor
     Public Sub Run(ByVal context As IRunContext, ByVal options As IRunOptions) Implements IAction.Run
 
         Dim taskId As String = context.Variable.Resolve(Me.SolrotiaTaskId)
-        If String.IsNullOrEmpty(taskId) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+        If String.IsNullOrEmpty(taskId) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
 
         Dim osdXmlFile As String = context.PathCompletion(context.Variable.Resolve(Me.XmlFile))
         If String.IsNullOrEmpty(Me.XmlFile) Then Throw New ApplicationException(My.Resources.Language.OsdPreprocessor_Msg_XmlFileMustBeSubmitted)

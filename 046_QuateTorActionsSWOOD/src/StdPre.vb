@@ -148,7 +148,7 @@ Public Class StdPre
     ''' </summary>
     Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
         Dim taskId = context.Variable.Resolve(SolrotiaTaskId)
-        If String.IsNullOrEmpty(taskId) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+        If String.IsNullOrEmpty(taskId) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
         Dim xmlIn = context.PathCompletion(context.Variable.Resolve(XmlFile))
 
         If String.IsNullOrEmpty(XmlFile) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_XmlControlFileMustBeSubmitted)
@@ -930,7 +930,7 @@ Public Class StdPre
 
             ' Edge lines of this row are sorted by numeric Reihenfolge (non-numeric counts as 0)
             ' and renumbered from the count down to 1. Example: 1, 2 and 5 become 3, 2 and 1.
-            Dim pcm = allMetadatas.Where(Function(item) item(erp.MetaData.Zeilentyp, "").ToString.Equals(erp.ZeilentypTeiledatenKante, StringComparison.OrdinalIgnoreCase) AndAlso item.SolrotiaGuidParent.Equals(row.SolrotiaGuid)).Select(Function(item) item)
+            Dim pcm = allMetadatas.Where(Function(item) item(erp.MetaData.Zeilentyp, "").ToString.Equals(erp.ZeilentypTeiledatenKante, StringComparison.OrdinalIgnoreCase) AndAlso item.DpsGuidParent.Equals(row.DpsGuid)).Select(Function(item) item)
             Dim lst As List(Of StdXml.MetaDataParentChild) = pcm.OrderBy(Function(item) Val(item(erp.MetaData.Reihenfolge, ""))).ToList()
             Dim i = lst.Count
             If i > 0 Then
@@ -1157,7 +1157,7 @@ Public Class StdPre
         Dim lst As IEnumerable(Of MetaDataParentChild) = mdpcList _
             .Where(Function(item) item.md(col.MetaData.Zeilentyp.Field).ToString.Equals(zeilentyp.Zeilentyp, StringComparison.OrdinalIgnoreCase) AndAlso
                             (Not zeilentypId OrElse item.md(col.MetaData.ZeilentypId.Field).ToString.Equals(zeilentyp.ZeilentypId, StringComparison.OrdinalIgnoreCase)) AndAlso
-                            item.SolrotiaGuidParent.Equals(guid)
+                            item.DpsGuidParent.Equals(guid)
             )
 
         Return lst.Select(Function(item) item).ToList

@@ -82,7 +82,7 @@ Public Class SwoodCenterEditor
     <Description("SwoodCenterEditor_ViewBox_Description")>
     <Variable(True)>
     <PropertyOrder(1)>
-    <Required>
+    <QuateTor.Interfaces.Required>
     Public Property ViewBox As String
 
     <CategoryOrder("Global_Category_ViewBox", 2)>
@@ -90,7 +90,7 @@ Public Class SwoodCenterEditor
     <Description("SwoodCenterEditor_ClassGuid_Description")>
     <Variable(False)>
     <PropertyOrder(2)>
-    <Required>
+    <QuateTor.Interfaces.Required>
     Public Property ProjectClassGuid As String
 
     <CategoryOrder("Global_Category_ViewBox", 2)>
@@ -98,7 +98,7 @@ Public Class SwoodCenterEditor
     <Description("SwoodCenterEditor_ProjectClassDpsGuid_Description")>
     <Variable(False)>
     <PropertyOrder(3)>
-    <Required>
+    <QuateTor.Interfaces.Required>
     Public Property ProjectClassDpsGuid As String
 
     <CategoryOrder("Global_Category_ViewBox", 2)>
@@ -106,7 +106,7 @@ Public Class SwoodCenterEditor
     <Description("SwoodCenterEditor_ConnectedClassGuid_Description")>
     <Variable(False)>
     <PropertyOrder(4)>
-    <Required>
+    <QuateTor.Interfaces.Required>
     Public Property PositionClassGuid As String
 
     <CategoryOrder("Global_Category_ViewBox", 2)>
@@ -121,7 +121,7 @@ Public Class SwoodCenterEditor
     <Description("SwoodCenterEditor_ProjectPositionConnectedXmlColumn_Description")>
     <Variable(False)>
     <PropertyOrder(7)>
-    <Required>
+    <QuateTor.Interfaces.Required>
     Public Property ProjectPositionConnectedXmlColumn As String
 
 #End Region

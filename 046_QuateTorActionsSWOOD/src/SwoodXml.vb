@@ -23,7 +23,7 @@ Public Class SwoodXmlBomElement
     ''' <summary>
     ''' Liefert den Wert für eine Eigenschaft.
     ''' </summary>
-    Public ReadOnly Property Item(ByVal propertyName As String) As String
+    Default Public ReadOnly Property Item(ByVal propertyName As String) As String Implements ISwoodXmlBomElement.Item
         Get
             ' An unknown name throws KeyNotFoundException. A configured name that was not
             ' found in the XML returns Nothing.

@@ -1,5 +1,5 @@
 ' Stand-in for DevComponents.AdvTree.AdvTree (DevComponents.AdvTree): a tree with columns, painted on
-' a plain WinForms ScrollableControl. It shows nodes and their cells (text, check box, image, hosted
+' a plain WinForms Control with its own scroll bars. It shows nodes and their cells (text, check box, image, hosted
 ' control), binds to a list through DataSource and ParentFieldNames, selects one or several nodes,
 ' expands and collapses, edits cells in place, drags and drops nodes and raises the events of the
 ' real control.
@@ -10,7 +10,7 @@ Namespace DevComponents.AdvTree
 
     <ToolboxItem(True)>
     Partial Public Class AdvTree
-        Inherits ScrollableControl
+        Inherits Control
         Implements ISupportInitialize
 
         Private Const Indent As Integer = 16
@@ -28,6 +28,8 @@ Namespace DevComponents.AdvTree
         Private ReadOnly _tip As New ToolTip()
         Private WithEvents _editor As TextBox
         Private _editCell As Cell
+        Private WithEvents _vScroll As New VScrollBar With {.Dock = DockStyle.Right, .Visible = False}
+        Private WithEvents _hScroll As New HScrollBar With {.Dock = DockStyle.Bottom, .Visible = False}
 
         Public Event DataNodeCreated As EventHandler(Of DataNodeEventArgs)
         Public Event DataSourceChanged As EventHandler
@@ -55,7 +57,8 @@ Namespace DevComponents.AdvTree
             Styles = New ElementStyleCollection()
             BackgroundStyle = New ElementStyle()
             AddHandler SelectedNodes.Changed, AddressOf SelectedNodes_Changed
-            AutoScroll = True
+            Controls.Add(_vScroll)
+            Controls.Add(_hScroll)
             BackColor = SystemColors.Window
         End Sub
 
@@ -169,6 +172,7 @@ Namespace DevComponents.AdvTree
         End Sub
 
         Public Sub SelectNode(node As Node, action As eTreeAction)
+            If Not AllowNodeSelect(node, action) Then Return
             _suppressSelection += 1
             Try
                 SelectedNodes.Clear()
@@ -210,8 +214,8 @@ Namespace DevComponents.AdvTree
 
         Public Function GetNodeAt(y As Integer) As Node
             Dim rows = VisibleRows()
-            If y < HeaderHeight Then Return Nothing
-            Dim i = (y - HeaderHeight - AutoScrollPosition.Y) \ RowHeight
+            If y < HeaderHeight OrElse y >= ViewSize.Height Then Return Nothing
+            Dim i = (y - HeaderHeight - Offset.Y) \ RowHeight
             If i < 0 OrElse i >= rows.Count Then Return Nothing
             Return rows(i)
         End Function
@@ -250,12 +254,12 @@ Namespace DevComponents.AdvTree
             If i < 0 Then Return
             UpdateScroll()
             Dim top = i * RowHeight
-            Dim visibleHeight = ClientSize.Height - HeaderHeight
-            Dim y = -AutoScrollPosition.Y
+            Dim visibleHeight = ViewSize.Height - HeaderHeight
+            Dim y = -Offset.Y
             If top < y Then
-                AutoScrollPosition = New Point(-AutoScrollPosition.X, top)
+                ScrollTo(_vScroll, top)
             ElseIf top + RowHeight > y + visibleHeight Then
-                AutoScrollPosition = New Point(-AutoScrollPosition.X, top + RowHeight - visibleHeight)
+                ScrollTo(_vScroll, top + RowHeight - visibleHeight)
             End If
             Invalidate()
         End Sub
@@ -397,6 +401,7 @@ Namespace DevComponents.AdvTree
 
         Private Shared Sub AddVisible(collection As NodeCollection, rows As List(Of Node))
             For Each n As Node In collection
+                If Not n.Visible Then Continue For
                 rows.Add(n)
                 If n.Expanded Then AddVisible(n.Nodes, rows)
             Next
@@ -406,7 +411,7 @@ Namespace DevComponents.AdvTree
         Private Function ColumnBounds() As List(Of Rectangle)
             Dim result As New List(Of Rectangle)
             If Columns.Count = 0 Then
-                result.Add(New Rectangle(0, 0, Math.Max(ClientSize.Width, 50), 0))
+                result.Add(New Rectangle(0, 0, Math.Max(ViewSize.Width, 50), 0))
                 Return result
             End If
             Dim x = 0
@@ -417,7 +422,7 @@ Namespace DevComponents.AdvTree
                     Continue For
                 End If
                 Dim w = Math.Max(c.Width.Absolute, Math.Max(c.MinimumWidth, MinColumnWidth))
-                If c.StretchToFill Then w = Math.Max(w, ClientSize.Width - fixedWidth)
+                If c.StretchToFill Then w = Math.Max(w, ViewSize.Width - fixedWidth)
                 result.Add(New Rectangle(x, 0, w, 0))
                 x += w
             Next
@@ -426,28 +431,70 @@ Namespace DevComponents.AdvTree
 
         Private Function GetColumnAt(x As Integer) As Integer
             Dim bounds = ColumnBounds()
-            Dim px = x - AutoScrollPosition.X
+            Dim px = x - Offset.X
             For i = 0 To bounds.Count - 1
                 If bounds(i).Width > 0 AndAlso px >= bounds(i).Left AndAlso px < bounds(i).Right Then Return i
             Next
             Return -1
         End Function
 
+        ''' <summary>The scroll position as the offset of the content (zero or negative).</summary>
+        Private ReadOnly Property Offset As Point
+            Get
+                Return New Point(If(_hScroll.Visible, -_hScroll.Value, 0), If(_vScroll.Visible, -_vScroll.Value, 0))
+            End Get
+        End Property
+
+        ''' <summary>The client area without the scroll bars.</summary>
+        Private ReadOnly Property ViewSize As Size
+            Get
+                Return New Size(ClientSize.Width - If(_vScroll.Visible, _vScroll.Width, 0), ClientSize.Height - If(_hScroll.Visible, _hScroll.Height, 0))
+            End Get
+        End Property
+
+        Private Shared Sub ScrollTo(bar As ScrollBar, value As Integer)
+            bar.Value = Math.Max(bar.Minimum, Math.Min(value, bar.Maximum - bar.LargeChange + 1))
+        End Sub
+
+        ''' <summary>Shows the scroll bars the content needs and sets their ranges.</summary>
         Private Sub UpdateScroll()
             If _initializing Then Return
+            Dim contentHeight = HeaderHeight + VisibleRows().Count * RowHeight
             Dim bounds = ColumnBounds()
-            Dim w = If(bounds.Count > 0, bounds.Max(Function(b) b.Right), 0)
-            Dim newSize As New Size(If(Columns.Count = 0, 0, w), HeaderHeight + VisibleRows().Count * RowHeight)
-            If AutoScrollMinSize <> newSize Then AutoScrollMinSize = newSize
+            Dim contentWidth = If(Columns.Count = 0, 0, bounds.Max(Function(b) b.Right))
+            Dim needV = contentHeight > ClientSize.Height
+            Dim needH = contentWidth > ClientSize.Width - If(needV, _vScroll.Width, 0)
+            If needH AndAlso Not needV Then needV = contentHeight > ClientSize.Height - _hScroll.Height
+            SetBar(_vScroll, needV, contentHeight - HeaderHeight, ClientSize.Height - HeaderHeight - If(needH, _hScroll.Height, 0), RowHeight)
+            SetBar(_hScroll, needH, contentWidth, ClientSize.Width - If(needV, _vScroll.Width, 0), 20)
+            Invalidate()
+        End Sub
+
+        Private Shared Sub SetBar(bar As ScrollBar, visible As Boolean, content As Integer, view As Integer, smallChange As Integer)
+            If Not visible Then
+                bar.Value = 0
+                bar.Visible = False
+                Return
+            End If
+            bar.Minimum = 0
+            bar.Maximum = Math.Max(0, content)
+            bar.LargeChange = Math.Max(1, view)
+            bar.SmallChange = smallChange
+            If bar.Value > Math.Max(0, bar.Maximum - bar.LargeChange + 1) Then bar.Value = Math.Max(0, bar.Maximum - bar.LargeChange + 1)
+            bar.Visible = True
+        End Sub
+
+        Private Sub Scroll_ValueChanged(sender As Object, e As EventArgs) Handles _vScroll.ValueChanged, _hScroll.ValueChanged
+            EndCellEditing(False)
             Invalidate()
         End Sub
 
         Private Function RowRectangle(rowIndex As Integer) As Rectangle
-            Return New Rectangle(0, HeaderHeight + rowIndex * RowHeight + AutoScrollPosition.Y, Math.Max(ClientSize.Width, AutoScrollMinSize.Width), RowHeight)
+            Return New Rectangle(0, HeaderHeight + rowIndex * RowHeight + Offset.Y, ViewSize.Width, RowHeight)
         End Function
 
         Private Function GlyphRectangle(node As Node, row As Rectangle, col0 As Rectangle) As Rectangle
-            Return New Rectangle(col0.Left + AutoScrollPosition.X + node.Level * Indent + 3, row.Top + (row.Height - 9) \ 2, 9, 9)
+            Return New Rectangle(col0.Left + Offset.X + node.Level * Indent + 3, row.Top + (row.Height - 9) \ 2, 9, 9)
         End Function
 
         Private Function CheckBoxRectangle(cell As Cell, cellRect As Rectangle) As Rectangle
@@ -460,7 +507,7 @@ Namespace DevComponents.AdvTree
         ''' <summary>The rectangle of a cell's content (after indentation, glyph and image in column 0).</summary>
         Private Function CellRectangle(node As Node, ci As Integer, row As Rectangle, bounds As List(Of Rectangle)) As Rectangle
             Dim b = bounds(ci)
-            Dim r As New Rectangle(b.Left + AutoScrollPosition.X, row.Top, b.Width, row.Height)
+            Dim r As New Rectangle(b.Left + Offset.X, row.Top, b.Width, row.Height)
             If ci = 0 Then
                 Dim offset = node.Level * Indent + Indent
                 If NodeImage(node) IsNot Nothing Then offset += 18
@@ -487,7 +534,7 @@ Namespace DevComponents.AdvTree
             Dim hosted As New HashSet(Of Control)
             For i = 0 To rows.Count - 1
                 Dim row = RowRectangle(i)
-                If row.Bottom < HeaderHeight OrElse row.Top > ClientSize.Height Then Continue For
+                If row.Bottom < HeaderHeight OrElse row.Top > ViewSize.Height Then Continue For
                 PaintRow(g, rows(i), row, bounds, hosted)
                 If GridRowLines Then
                     Using p As New Pen(lineColor)
@@ -497,12 +544,12 @@ Namespace DevComponents.AdvTree
             Next
             ' Hosted controls of rows that are not shown are hidden.
             For Each c As Control In Controls
-                If c IsNot _editor AndAlso Not hosted.Contains(c) Then c.Visible = False
+                If c IsNot _editor AndAlso c IsNot _vScroll AndAlso c IsNot _hScroll AndAlso Not hosted.Contains(c) Then c.Visible = False
             Next
             If GridColumnLines AndAlso Columns.Count > 0 Then
                 Using p As New Pen(lineColor)
                     For Each b In bounds
-                        If b.Width > 0 Then g.DrawLine(p, b.Right + AutoScrollPosition.X - 1, HeaderHeight, b.Right + AutoScrollPosition.X - 1, HeaderHeight + rows.Count * RowHeight + AutoScrollPosition.Y)
+                        If b.Width > 0 Then g.DrawLine(p, b.Right + Offset.X - 1, HeaderHeight, b.Right + Offset.X - 1, HeaderHeight + rows.Count * RowHeight + Offset.Y)
                     Next
                 End Using
             End If
@@ -520,11 +567,11 @@ Namespace DevComponents.AdvTree
 
         Private Sub PaintHeader(g As Graphics, bounds As List(Of Rectangle))
             If HeaderHeight = 0 Then Return
-            g.FillRectangle(SystemBrushes.Control, 0, 0, ClientSize.Width, HeaderHeight)
+            g.FillRectangle(SystemBrushes.Control, 0, 0, ViewSize.Width, HeaderHeight)
             For ci = 0 To Columns.Count - 1
                 Dim b = bounds(ci)
                 If b.Width = 0 Then Continue For
-                Dim r As New Rectangle(b.Left + AutoScrollPosition.X, 0, b.Width, HeaderHeight)
+                Dim r As New Rectangle(b.Left + Offset.X, 0, b.Width, HeaderHeight)
                 ControlPaint.DrawBorder3D(g, r, Border3DStyle.Etched)
                 TextRenderer.DrawText(g, Columns(ci).Text, Font, Rectangle.Inflate(r, -3, 0), SystemColors.ControlText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis Or TextFormatFlags.SingleLine)
             Next
@@ -573,19 +620,17 @@ Namespace DevComponents.AdvTree
                 If c.Parent IsNot Me Then Controls.Add(c)
                 Dim cr = Rectangle.Inflate(r, -1, -1)
                 If c.Bounds <> cr Then c.Bounds = cr
-                c.Visible = r.Top >= HeaderHeight
+                c.Visible = r.Top >= HeaderHeight AndAlso r.Bottom <= ViewSize.Height
                 hosted.Add(c)
                 Return
             End If
             Dim x = r.Left + 2
             If cell.CheckBoxVisible Then
                 Dim cb = CheckBoxRectangle(cell, r)
+                ' The tree's check box images are drawn over a plain check box.
+                ControlPaint.DrawCheckBox(g, cb, If(cell.Checked, ButtonState.Checked, ButtonState.Normal) Or If(cell.Enabled, ButtonState.Normal, ButtonState.Inactive) Or ButtonState.Flat)
                 Dim img = If(cell.Checked, CheckBoxImageChecked, CheckBoxImageUnChecked)
-                If img IsNot Nothing Then
-                    g.DrawImage(img, cb)
-                Else
-                    ControlPaint.DrawCheckBox(g, cb, If(cell.Checked, ButtonState.Checked, ButtonState.Normal) Or If(cell.Enabled, ButtonState.Normal, ButtonState.Inactive) Or ButtonState.Flat)
-                End If
+                If img IsNot Nothing Then g.DrawImage(img, cb)
                 x = cb.Right + 3
             End If
             Dim cellImage = cell.Images.Image
@@ -778,14 +823,9 @@ Namespace DevComponents.AdvTree
             Invalidate()
         End Sub
 
-        Protected Overrides Sub OnScroll(se As ScrollEventArgs)
-            MyBase.OnScroll(se)
-            Invalidate()
-        End Sub
-
         Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)
             MyBase.OnMouseWheel(e)
-            Invalidate()
+            If _vScroll.Visible Then ScrollTo(_vScroll, _vScroll.Value - Math.Sign(e.Delta) * 3 * RowHeight)
         End Sub
 
         Private Sub ToggleCheck(cell As Cell, action As eTreeAction)
@@ -874,7 +914,7 @@ Namespace DevComponents.AdvTree
                 parent = Nothing
                 insertPosition = Nodes.Count - 1
                 Dim rows = VisibleRows()
-                _dropMarker = New Rectangle(0, HeaderHeight + rows.Count * RowHeight + AutoScrollPosition.Y, ClientSize.Width, 0)
+                _dropMarker = New Rectangle(0, HeaderHeight + rows.Count * RowHeight + Offset.Y, ViewSize.Width, 0)
                 Return True
             End If
             Dim row = RowRectangle(VisibleRows().IndexOf(node))

@@ -65,6 +65,9 @@ Namespace EPDM.Interop.epdm
                 Case EdmObjectType.EdmObject_Folder
                     Dim f = Session.GetFolder(id)
                     If f IsNot Nothing Then Return New VaultFolder(Me, f)
+                Case EdmObjectType.EdmObject_Workflow, EdmObjectType.EdmObject_State
+                    Dim o = WorkflowObject(type, id)
+                    If o IsNot Nothing Then Return o
             End Select
             Throw New ArgumentException($"No {type} with the ID {id} in the vault.")
         End Function
@@ -85,6 +88,7 @@ Namespace EPDM.Interop.epdm
             Select Case type
                 Case EdmUtility.EdmUtil_Search : Return New VaultSearch(Me)
                 Case EdmUtility.EdmUtil_UserMgr : Return New VaultUserMgr(Me)
+                Case EdmUtility.EdmUtil_WorkflowMgr : Return New VaultWorkflowMgr(Me)
                 Case EdmUtility.EdmUtil_VariableMgr, EdmUtility.EdmUtil_BatchUpdate, EdmUtility.EdmUtil_SerNoGen : Return New VaultVariables(Me)
                 Case EdmUtility.EdmUtil_AddCustomRefs, EdmUtility.EdmUtil_BatchDelete, EdmUtility.EdmUtil_ClearLocalCache : Return New VaultBatch(Me)
             End Select

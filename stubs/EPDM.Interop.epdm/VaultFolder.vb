@@ -3,7 +3,7 @@ Imports System.IO
 
 Namespace EPDM.Interop.epdm
 
-    Friend Class VaultFolder
+    Partial Friend Class VaultFolder
         Implements IEdmFolder5, IEdmEnumeratorVariable5
 
         Private ReadOnly _vault As EdmVault5

@@ -3,7 +3,7 @@
 Namespace EPDM.Interop.epdm
 
     ''' <summary>A file in a folder and version; its children are the files it references, one level down.</summary>
-    Friend Class VaultReference
+    Partial Friend Class VaultReference
         Implements IEdmReference5
 
         Private ReadOnly _file As VaultFile, _folderId As Integer, _version As Integer
@@ -92,7 +92,7 @@ Namespace EPDM.Interop.epdm
         End Sub
 
         ''' <summary>The card values a version was checked in with, one IEdmVariableValue6 per variable.</summary>
-        Public Sub GetVersionVars(version As Integer, folderId As Integer, ByRef values As Object(), ByRef names As String(), data As EdmGetVarData) Implements IEdmEnumeratorVariable8.GetVersionVars
+        Public Sub GetVersionVars(version As Integer, folderId As Integer, ByRef values As Object(), ByRef names As String(), data As EdmGetVarData) Implements IEdmEnumeratorVariable8.GetVersionVars, IEdmEnumeratorVariable7.GetVersionVars
             If version <= 0 OrElse version > _file.Rec.Versions.Count Then Throw New ArgumentException($"The file '{_file.Rec.Name}' has no version {version}.")
             Dim vars = _file.Rec.Versions(version - 1).Vars
             Dim store = _file.Vault.Session

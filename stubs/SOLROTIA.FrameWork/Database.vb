@@ -1,11 +1,11 @@
-' Stand-in for the maker framework's database helper (SOLROTIA.FrameWork.Common.SOLROTIATools.Database,
-' also written DPS.FrameWork.Common.DPSTools.Database): lists, checks and creates a tool's database on a
+' Stand-in for the maker framework's database helper (DPS.FrameWork.Common.DPSTools.Database, also
+' SOLROTIA.FrameWork.Common.SOLROTIATools.Database): lists, checks and creates a tool's database on a
 ' SQL Server. The tables come from the schema files that ship with the main code beside the programs
 ' (out/*.sql, batches split by GO lines).
 Imports System.Data.SqlClient
 Imports System.IO
 
-Namespace SOLROTIA.FrameWork.Common.SOLROTIATools
+Namespace SOLROTIA.FrameWork.Common.DPSTools
 
     Public Class Database
 
@@ -57,9 +57,10 @@ Namespace SOLROTIA.FrameWork.Common.SOLROTIATools
         ''' <summary>The schema files of each tool, found beside the program.</summary>
         Private Shared Function SchemaFiles(tool As Integer) As List(Of String)
             Dim files As New List(Of String)
+            ' The SWOOD tables first: they are the server's temp tables with more attribute columns.
+            If (tool And DpsTool.Swood) <> 0 Then files.Add("Swood.sql")
             If (tool And SolrotiaTool.Server) <> 0 Then files.AddRange({"QuateTorServer.sql", "TempTables.sql"})
             If (tool And SolrotiaTool.QuateTorJobList) <> 0 Then files.Add("JobList.sql")
-            If (tool And DpsTool.Swood) <> 0 Then files.Add("Swood.sql")
             If (tool And DpsTool.DataSource) <> 0 Then files.Add("ViewBox.sql")
             Return files.Select(Function(f) Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f)).ToList
         End Function
@@ -202,11 +203,11 @@ Namespace SOLROTIA.FrameWork.Common.SOLROTIATools
 
 End Namespace
 
-Namespace SOLROTIA.FrameWork.Common.DPSTools
+Namespace SOLROTIA.FrameWork.Common.SOLROTIATools
 
     ''' <summary>The same helper under the framework's other name.</summary>
     Public Class Database
-        Inherits SOLROTIATools.Database
+        Inherits DPSTools.Database
     End Class
 
 End Namespace

@@ -28,16 +28,16 @@ Namespace SOLROTIA.FrameWork.Common
             End Sub
 
             ''' <summary>The trial never runs with the stand-in.</summary>
-            Public ReadOnly Property Ok As Boolean
-                Get
-                    Return False
-                End Get
-            End Property
+            Public Function Ok() As Boolean
+                Return False
+            End Function
 
             ''' <summary>The stored trial code n (1 or 2), as given to Init.</summary>
-            Public Function Key(n As Integer) As String
-                Return _codes(n - 1)
-            End Function
+            Public ReadOnly Property Key(n As Integer) As String
+                Get
+                    Return _codes(n - 1)
+                End Get
+            End Property
 
             Public Function DaysLeft() As Integer
                 Return 0

@@ -10,6 +10,7 @@ Namespace SOLROTIA.FrameWork.Common
             LocalAppData
             User
             AllUsers
+            CommonAppData = AllUsers
         End Enum
 
         <AttributeUsage(AttributeTargets.Property)>
@@ -35,12 +36,13 @@ Namespace SOLROTIA.FrameWork.Common
         End Sub
 
         Private Shared Function Properties(obj As Object) As IEnumerable(Of Reflection.PropertyInfo)
-            Return obj.GetType().GetProperties(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public).
-                Where(Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters().Length = 0)
+            Return obj.GetType().GetProperties(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public).
+                Where(Function(p) p.CanRead AndAlso p.CanWrite AndAlso p.GetIndexParameters().Length = 0 AndAlso Not p.IsDefined(GetType(SettingsIgnoreAttribute), False))
         End Function
 
         ''' <summary>Sets each property that the file holds; a missing file leaves the defaults.</summary>
         Public Sub ReadClassProperties(obj As Object)
+            If _node IsNot Nothing Then ReadNodeProperties(obj) : Return
             If Not IO.File.Exists(ConfigFilePath) Then Return
             Dim root = XElement.Load(ConfigFilePath)
             For Each p In Properties(obj)
@@ -51,6 +53,7 @@ Namespace SOLROTIA.FrameWork.Common
 
         ''' <summary>Writes every property but the SettingsReadonly ones, keeping what the file holds for those.</summary>
         Public Sub WriteClassProperties(obj As Object)
+            If _node IsNot Nothing Then WriteNodeProperties(obj) : Return
             Dim root = If(IO.File.Exists(ConfigFilePath), XElement.Load(ConfigFilePath), New XElement("Settings"))
             For Each p In Properties(obj).Where(Function(x) Not x.IsDefined(GetType(SettingsReadonlyAttribute), False))
                 root.SetElementValue(p.Name, Convert.ToString(p.GetValue(obj), Globalization.CultureInfo.InvariantCulture))

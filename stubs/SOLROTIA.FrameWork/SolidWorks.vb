@@ -43,6 +43,7 @@ Namespace SOLROTIA.FrameWork.SolidWorks
             NoError = 0
             AddinNotFound = 1
             AddinNotLoaded = 2
+            AlreadyLoaded = 3
         End Enum
 
         ''' <summary>The add-in object by its ProgId or class id; the host loads add-ins it knows on demand.</summary>

@@ -28,7 +28,7 @@ Namespace SolidWorks.Interop.sldworks
         Public Function GetProperties() As Object Implements ISheet.GetProperties
             Dim w = If(_xml.Attribute("Width") Is Nothing, 0.297, Val(_xml.Attribute("Width").Value))
             Dim h = If(_xml.Attribute("Height") Is Nothing, 0.21, Val(_xml.Attribute("Height").Value))
-            Return New Double() {12, 12, 1, 1, 1, w, h, 0}
+            Return New Double() {If(_xml.Attribute("PaperSize") Is Nothing, 12, Val(_xml.Attribute("PaperSize").Value)), 12, 1, 1, 1, w, h, 0}
         End Function
 
     End Class

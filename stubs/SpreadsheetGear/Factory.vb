@@ -15,6 +15,7 @@ Namespace SpreadsheetGear
 
         ''' <summary>Opens an .xls or .xlsx file; the file is read into memory and not kept open.</summary>
         Public Shared Function GetWorkbook(fileName As String, culture As CultureInfo) As IWorkbook
+            If Path.GetExtension(fileName).Equals(".csv", StringComparison.OrdinalIgnoreCase) Then Return OpenCsv(fileName, culture)
             Using stream As New MemoryStream(File.ReadAllBytes(fileName))
                 Return New IWorkbook(NPOI.SS.UserModel.WorkbookFactory.Create(stream), culture)
             End Using

@@ -47,7 +47,10 @@ Namespace SpreadsheetGear
         ''' Text starting with "=" becomes a formula (a parse error throws); other text is a number
         ''' where the workbook's culture reads it as one, else text.
         ''' </summary>
-        Public WriteOnly Property Formula As String
+        Public Property Formula As String
+            Get
+                Return ReadFormula()
+            End Get
             Set(value As String)
                 Dim c As ICell = GetCell(Row1, Column1, True)
                 If value IsNot Nothing AndAlso value.StartsWith("=") Then
@@ -71,7 +74,7 @@ Namespace SpreadsheetGear
         End Function
 
         ''' <summary>The calculated value: Double, String, Boolean, a ValueError, or Nothing when empty.</summary>
-        Public ReadOnly Property Value As Object
+        Public Property Value As Object
             Get
                 Dim v As CellValue = Evaluate()
                 If v Is Nothing Then Return Nothing
@@ -83,6 +86,9 @@ Namespace SpreadsheetGear
                     Case Else : Return Nothing
                 End Select
             End Get
+            Set(value As Object)
+                SetValue(value)
+            End Set
         End Property
 
         Public ReadOnly Property ValueType As ValueType

@@ -28,6 +28,10 @@ Namespace SqlServer
         Private _tranId As Long
         Private Shared _nextTranId As Long
 
+        Shared Sub New()
+            XmlFunctions.Register()
+        End Sub
+
         Public Sub New(folder As String)
             _folder = folder
         End Sub
@@ -198,7 +202,7 @@ Namespace SqlServer
             For Each statementText In Translator.Statements(s, Me)
                 Using cmd = Command(statementText, s, parameters), rd = cmd.ExecuteReader(If(_browse, CommandBehavior.KeyInfo, CommandBehavior.Default))
                     Dim curCmd = 0
-                    Select Case first
+                    Select Case If(first = "WITH", Translator.MainVerb(s), first)
                         Case "SELECT", "WITH" : curCmd = &HC1
                         Case "INSERT" : curCmd = &HC3
                         Case "DELETE", "TRUNCATE" : curCmd = &HC4

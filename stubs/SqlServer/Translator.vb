@@ -124,10 +124,11 @@ Namespace SqlServer
             Dim result As New List(Of List(Of Token))
             Dim current As New List(Of Token)
             Dim depth = 0, cases = 0
+            Dim main = "" ' the statement that a WITH's tables are for, once reached
             For Each t In tokens
                 If t.IsOp(";") AndAlso depth = 0 Then
                     If current.Count > 0 Then result.Add(current)
-                    current = New List(Of Token) : cases = 0
+                    current = New List(Of Token) : cases = 0 : main = ""
                     Continue For
                 End If
                 If t.IsOp("(") Then depth += 1
@@ -136,7 +137,7 @@ Namespace SqlServer
                 If u = "CASE" Then cases += 1
                 Dim starts = depth = 0 AndAlso current.Count > 0 AndAlso StartWords.Contains(u)
                 If starts Then
-                    Dim first = current(0).Upper
+                    Dim first = If(main = "", current(0).Upper, main)
                     Dim prev = current.Last().Upper
                     Select Case u
                         Case "END", "ELSE" : starts = cases = 0
@@ -148,11 +149,12 @@ Namespace SqlServer
                         Case "DROP" : starts = first <> "ALTER"
                         Case "IF" : starts = Not {"TABLE", "INDEX", "VIEW"}.Contains(prev)
                     End Select
+                    If first = "WITH" AndAlso {"SELECT", "INSERT", "UPDATE", "DELETE"}.Contains(u) Then starts = False : main = u
                 End If
                 If u = "END" AndAlso cases > 0 Then cases -= 1
                 If starts Then
                     result.Add(current)
-                    current = New List(Of Token)
+                    current = New List(Of Token) : main = ""
                 End If
                 current.Add(t)
             Next
@@ -164,6 +166,17 @@ Namespace SqlServer
             Dim first = s(0).Upper
             Dim second = If(s.Count > 1, s(1).Upper, "")
             Return first = "COMMIT" OrElse first = "ROLLBACK" OrElse (first = "BEGIN" AndAlso (second = "TRAN" OrElse second = "TRANSACTION"))
+        End Function
+
+        ''' <summary>The statement that a WITH's tables are for: SELECT, INSERT, UPDATE or DELETE.</summary>
+        Public Function MainVerb(s As List(Of Token)) As String
+            Dim depth = 0
+            For Each t In s
+                If t.IsOp("(") Then depth += 1
+                If t.IsOp(")") Then depth -= 1
+                If depth = 0 AndAlso {"SELECT", "INSERT", "UPDATE", "DELETE"}.Contains(t.Upper) Then Return t.Upper
+            Next
+            Return "SELECT"
         End Function
 
         ''' <summary>A parameter value as SQLite keeps it: dates and GUIDs as text.</summary>
@@ -214,10 +227,11 @@ Namespace SqlServer
                 Return New List(Of String) From {Translate(cut.Take(Closing(cut, open) + 1).ToList(), session)}
             End If
             If first = "TRUNCATE" Then Return New List(Of String) From {"DELETE FROM " & Translate(s.Skip(2).ToList(), session)}
-            If first = "ALTER" AndAlso second = "TABLE" AndAlso s.Count > 4 AndAlso s(4).Upper = "ADD" Then
-                Dim head = Translate(s.Take(4).ToList(), session)
+            Dim add = s.FindIndex(Function(x) x.Upper = "ADD")
+            If first = "ALTER" AndAlso second = "TABLE" AndAlso add > 2 Then
+                Dim head = Translate(s.Take(add).ToList(), session)
                 Dim list As New List(Of String)
-                For Each def In Items(s, 5, s.Count)
+                For Each def In Items(s, add + 1, s.Count)
                     If def.Count = 0 OrElse {"CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK"}.Contains(def(0).Upper) Then Continue For
                     list.Add(head & " ADD COLUMN " & Translate(ColumnDef(def, Nothing), session))
                 Next
@@ -227,7 +241,7 @@ Namespace SqlServer
         End Function
 
         Private Function Words(ParamArray texts As String()) As List(Of Token)
-            Return texts.Select(Function(x) New Token(TokenKind.Word, x)).ToList()
+            Return texts.Select(Function(x) New Token(If(Char.IsLetter(x(0)), TokenKind.Word, If(Char.IsDigit(x(0)), TokenKind.Num, TokenKind.Op)), x)).ToList()
         End Function
 
         ''' <summary>A column definition: IDENTITY becomes an AUTOINCREMENT key, (max) a length of -1,
@@ -350,10 +364,79 @@ Namespace SqlServer
                     replacement.AddRange(expr)
                     replacement.AddRange(Words("AS", SqliteType(type)))
                     replacement.Add(New Token(TokenKind.Op, ")"))
+                    If type.Count > 0 AndAlso type(0).Name.Equals("time", StringComparison.OrdinalIgnoreCase) Then
+                        replacement.InsertRange(0, Words("sql_time", "("))
+                        replacement.Add(New Token(TokenKind.Op, ")"))
+                    End If
                     t.RemoveRange(i, close - i + 1)
                     t.InsertRange(i, replacement)
                 End If
                 i += 1
+            End While
+            Return t
+        End Function
+
+        Private Function IsName(t As Token) As Boolean
+            Return t.Kind = TokenKind.Word OrElse t.Kind = TokenKind.Quoted
+        End Function
+
+        ''' <summary>The xml type's methods: "CROSS|OUTER APPLY x.nodes(path) A(C)" as a join over
+        ''' json_each(xml_nodes(x, path)), whose value column stands for C; x.value(path, type) and
+        ''' x.exist(path) as xml_value and xml_exist (XmlFunctions).</summary>
+        Private Function XmlForms(t As List(Of Token)) As List(Of Token)
+            Dim columns As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            Dim applied As New List(Of Token)
+            Dim i = 0
+            While i < t.Count
+                If i + 1 < t.Count AndAlso (t(i).Upper = "CROSS" OrElse t(i).Upper = "OUTER") AndAlso t(i + 1).Upper = "APPLY" Then
+                    Dim open = t.FindIndex(i + 2, Function(x) x.IsOp("("))
+                    Dim close = If(open < 0, -1, Closing(t, open))
+                    Dim a = close + 1
+                    If a > 0 AndAlso a < t.Count AndAlso t(a).Upper = "AS" Then a += 1
+                    If open >= i + 5 AndAlso t(open - 1).Name.Equals("nodes", StringComparison.OrdinalIgnoreCase) AndAlso t(open - 2).IsOp(".") AndAlso a + 3 < t.Count AndAlso t(a + 1).IsOp("(") Then
+                        columns(t(a + 2).Name) = t(a).Text
+                        applied.AddRange(If(t(i).Upper = "CROSS", Words("JOIN"), Words("LEFT", "JOIN")))
+                        applied.AddRange(Words("json_each", "(", "xml_nodes", "("))
+                        applied.AddRange(t.Skip(i + 2).Take(open - 4 - i))
+                        applied.Add(New Token(TokenKind.Op, ","))
+                        applied.AddRange(t.Skip(open + 1).Take(close - open - 1))
+                        applied.AddRange(Words(")", ")", "AS"))
+                        applied.Add(t(a))
+                        If t(i).Upper = "OUTER" Then applied.AddRange(Words("ON", "1"))
+                        i = a + 4
+                        Continue While
+                    End If
+                End If
+                applied.Add(t(i))
+                i += 1
+            End While
+            t = applied
+            Dim k = 0
+            While k < t.Count
+                If IsName(t(k)) AndAlso columns.ContainsKey(t(k).Name) Then
+                    Dim join = columns(t(k).Name)
+                    t(k) = New Token(TokenKind.Word, "value")
+                    If Not (k > 0 AndAlso t(k - 1).IsOp(".")) Then t.InsertRange(k, Words(join, ".")) : k += 2
+                End If
+                k += 1
+            End While
+            k = 1
+            While k < t.Count - 2
+                Dim u = t(k + 1).Upper
+                If t(k).IsOp(".") AndAlso (u = "VALUE" OrElse u = "EXIST") AndAlso t(k + 2).IsOp("(") Then
+                    Dim r = k - 1
+                    While r >= 2 AndAlso t(r - 1).IsOp(".") AndAlso IsName(t(r - 2)) : r -= 2 : End While
+                    Dim close = Closing(t, k + 2)
+                    Dim method = Words(If(u = "VALUE", "xml_value", "xml_exist"), "(")
+                    method.AddRange(t.Skip(r).Take(k - r))
+                    method.Add(New Token(TokenKind.Op, ","))
+                    method.AddRange(t.Skip(k + 3).Take(close - k - 3))
+                    method.Add(New Token(TokenKind.Op, ")"))
+                    t.RemoveRange(r, close - r + 1)
+                    t.InsertRange(r, method)
+                    k = r
+                End If
+                k += 1
             End While
             Return t
         End Function
@@ -412,7 +495,7 @@ Namespace SqlServer
 
         ''' <summary>One T-SQL statement (or expression) as SQLite text.</summary>
         Public Function Translate(tokens As List(Of Token), session As Session) As String
-            Dim t = AliasAssignments(Casts(tokens))
+            Dim t = AliasAssignments(Casts(XmlForms(tokens)))
             Dim out As New List(Of String)
             Dim limits As New Dictionary(Of Integer, String)
             Dim depth = 0

@@ -8,6 +8,7 @@ Namespace Telerik.WinControls.UI
 
     Public Class RadSyntaxEditor
         Inherits UserControl
+        Implements System.ComponentModel.ISupportInitialize
 
         Private _document As New TextDocument()
         Friend WithEvents Box As New TextBox With {.Multiline = True, .AcceptsReturn = True, .AcceptsTab = True, .WordWrap = False,
@@ -34,6 +35,12 @@ Namespace Telerik.WinControls.UI
                 Box.Text = _document.Text
             End Set
         End Property
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
 
         Private Sub Box_TextChanged(sender As Object, e As EventArgs) Handles Box.TextChanged
             _document.Text = Box.Text

@@ -72,7 +72,7 @@ Public Class ServerTests
             ' The connection stays usable after an error.
             Assert.Equal(1, Exec(cn, "DELETE FROM JOBLIST WHERE JOB_ID=1"))
         End Using
-        Using cn As New SqlConnection($"Data Source={Server};User ID=sa;Password=x;Initial Catalog=Missing")
+        Using cn As New SqlConnection($"Data Source={Server};User ID=sa;Password=x;Initial Catalog=Missing;ConnectRetryCount=0")
             Assert.Equal(4060, Assert.Throws(Of SqlException)(Sub() cn.Open()).Number)
         End Using
     End Sub
@@ -113,6 +113,34 @@ Public Class ServerTests
             Using cmd As New SqlCommand("SELECT COUNT(*) FROM MetaData", cn)
                 Assert.Equal(2, cmd.ExecuteScalar())
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XmlNodesValueExistAndTimeInACommonTableExpression()
+        ' The job server's form: a job runs where one of its Timeframes covers the day and time, or where it has none.
+        Using cn = Open("master")
+            Exec(cn, "CREATE DATABASE Timers")
+        End Using
+        Using cn = Open("Timers")
+            Exec(cn, "CREATE TABLE ConfigValues (CFG_JOBNAME nvarchar(255) NOT NULL, CFG_NAME nvarchar(255) NOT NULL, CFG_VALUE nvarchar(max) NULL)")
+            Dim frames = "<?xml version=""1.0"" encoding=""UTF-8""?><QuateTorTimer><Timeframes><Timeframe Weekday=""{0}"" StartTime=""01/01/0001 08:00:00"" EndTime=""01/01/0001 12:30:00"" /><Timeframe Weekday=""3"" StartTime=""01/01/0001 13:00:00"" EndTime=""01/01/0001 14:00:00"" /></Timeframes></QuateTorTimer>"
+            Exec(cn, "INSERT INTO ConfigValues VALUES ('Morning', 'TIMER', '" & String.Format(frames, 2) & "'), ('Monday', 'TIMER', '" & String.Format(frames, 1) & "'), ('Plain', 'TIMER', '<QuateTorTimer><Timer Every=""1"" /></QuateTorTimer>')")
+            Dim cte = "WITH XmlTimer AS (SELECT CFG_JOBNAME AS job, CAST(CAST(CFG_VALUE AS TEXT) AS xml) doc FROM ConfigValues WHERE CFG_NAME='TIMER') "
+            Dim due = Function(weekday As Integer, time As String)
+                          Using cmd As New SqlCommand(cte & "SELECT job FROM XmlTimer WHERE EXISTS (SELECT * FROM XmlTimer T CROSS APPLY T.doc.nodes('/QuateTorTimer/Timeframes/Timeframe') X(TimeFrame) WHERE T.job = XmlTimer.job" &
+                                                      $" AND {weekday}=TimeFrame.value('@Weekday', 'Int') AND CAST('{time}' AS time) BETWEEN CONVERT(Time,TimeFrame.value('@StartTime', 'VarChar(255)'),101) AND CONVERT(Time,X.TimeFrame.value('@EndTime', 'VarChar(255)'),101))" &
+                                                      " OR doc.exist('/QuateTorTimer/Timeframes/Timeframe')=0 ORDER BY job", cn), rd = cmd.ExecuteReader()
+                              Dim jobs As New List(Of String)
+                              While rd.Read() : jobs.Add(rd.GetString(0)) : End While
+                              Return String.Join(" ", jobs)
+                          End Using
+                      End Function
+            Assert.Equal("Morning Plain", due(2, "12:30"))
+            Assert.Equal("Plain", due(2, "12:31"))
+            Assert.Equal("Monday Plain", due(1, "08:00"))
+            Assert.Equal("Monday Morning Plain", due(3, "13:59"))
+            Assert.Equal(1, Exec(cn, cte & "UPDATE ConfigValues SET CFG_NAME='DONE' WHERE CFG_JOBNAME=(SELECT TOP(1)* FROM (SELECT job FROM XmlTimer WHERE doc.exist('/QuateTorTimer/Timer')=1) J)"))
         End Using
     End Sub
 

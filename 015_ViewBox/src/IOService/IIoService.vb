@@ -1,5 +1,5 @@
 Imports System.Windows
-Imports DPS.FrameWork.Common
+Imports SOLROTIA.FrameWork.Common
 
 
 Namespace IOService

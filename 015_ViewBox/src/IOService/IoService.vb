@@ -10,8 +10,8 @@ Namespace IOService
 Public Class IoService
     Implements IIoService
 
-    Private ReadOnly _owner As Window
-    Public Sub New(ByVal owner As Window)
+    Private ReadOnly _owner As System.Windows.Window
+    Public Sub New(ByVal owner As System.Windows.Window)
         Me._owner = owner
     End Sub
 

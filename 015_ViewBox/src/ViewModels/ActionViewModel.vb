@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Input
-Imports DPS.FrameWork.MVVM.ViewModelBase
+Imports SOLROTIA.FrameWork.MVVM.ViewModelBase
 Imports ViewBox.Commands
 Imports ViewBox.ViewModels
 

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports DPS.FrameWork.MVVM.ViewModelBase
+Imports SOLROTIA.FrameWork.MVVM.ViewModelBase
 
 Namespace ViewModels
 Public Class ConnectionViewModel

@@ -1,8 +1,8 @@
 Imports System.Windows.Input
-Imports DPS.FrameWork.MVVM.ViewModelBase
+Imports SOLROTIA.FrameWork.MVVM.ViewModelBase
 Imports ViewBox.Commands
 Imports System.Data
-Imports DPS.FrameWork.EventHub
+Imports SOLROTIA.FrameWork.EventHub
 Imports ViewBox.EventHub
 Imports ViewBox.EventHub.GlobalEventHubs
 Imports ViewBox.DragDropBase

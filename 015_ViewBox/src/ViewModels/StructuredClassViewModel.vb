@@ -4,8 +4,8 @@ Imports System.Windows
 Imports System.Windows.Documents
 Imports System.Windows.Threading
 Imports Microsoft.WindowsAPICodePack.Dialogs
-Imports DPS.FrameWork.EventHub
-Imports DPS.FrameWork.MVVM.ViewModelBase
+Imports SOLROTIA.FrameWork.EventHub
+Imports SOLROTIA.FrameWork.MVVM.ViewModelBase
 Imports ViewBox.Commands
 Imports ViewBox.EventHub.GlobalEventHubs
 

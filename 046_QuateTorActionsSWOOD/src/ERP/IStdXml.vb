@@ -13,5 +13,13 @@ Friend Interface IStdXml
     ''' </summary>
     Sub CheckColumnsExistsForPre(dtMetaData As DataTable, dtParentChild As DataTable)
 
+    ReadOnly Property MetaData As IXmlMetaData
+    ReadOnly Property ParentChild As IXmlParentChild
+    ReadOnly Property ZeilentypProjektdaten As String
+    ReadOnly Property ZeilentypPositionsdaten As String
+    ReadOnly Property ZeilentypTeiledaten As String
+    ReadOnly Property ZeilentypTeiledatenKante As String
+    ReadOnly Property ZeilentypTeiledatenTraeger As String
+
 End Interface
 End Namespace

@@ -49,5 +49,9 @@ Friend Interface IXmlType
 
   Function GetParameterByName(name As String) As IXmlParameter
 
+  Property Name As String
+
+  Property Xpath As String
+
 End Interface
 End Namespace

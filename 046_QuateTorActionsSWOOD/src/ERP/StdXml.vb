@@ -9,15 +9,15 @@ Namespace ERP
 #Region "prepare"
         Private Const CXmlRoot = "Standardparameter"
 
-        Friend ReadOnly Property ZeilentypProjektdaten As String = "PA"
-        Friend ReadOnly Property ZeilentypPositionsdaten As String = "P"
-        Friend ReadOnly Property ZeilentypTeiledaten As String = "T"
-        Friend ReadOnly Property ZeilentypTeiledatenTraeger As String = "TT"
+        Friend ReadOnly Property ZeilentypProjektdaten As String = "PA" Implements IStdXml.ZeilentypProjektdaten
+        Friend ReadOnly Property ZeilentypPositionsdaten As String = "P" Implements IStdXml.ZeilentypPositionsdaten
+        Friend ReadOnly Property ZeilentypTeiledaten As String = "T" Implements IStdXml.ZeilentypTeiledaten
+        Friend ReadOnly Property ZeilentypTeiledatenTraeger As String = "TT" Implements IStdXml.ZeilentypTeiledatenTraeger
         Friend ReadOnly Property ZeilentypTeiledatenLayer As String = "TL"
-        Friend ReadOnly Property ZeilentypTeiledatenKante As String = "TK"
+        Friend ReadOnly Property ZeilentypTeiledatenKante As String = "TK" Implements IStdXml.ZeilentypTeiledatenKante
 
-        Friend ReadOnly Property MetaData As IXmlMetaData = New XmlMetaData
-        Friend ReadOnly Property ParentChild As IXmlParentChild = New XmlParentChild
+        Friend ReadOnly Property MetaData As IXmlMetaData = New XmlMetaData Implements IStdXml.MetaData
+        Friend ReadOnly Property ParentChild As IXmlParentChild = New XmlParentChild Implements IStdXml.ParentChild
 
         'alle Parameter die geprüft werden müssen, damit einsprechende Fehler geworfen werden um die Verarbeitung sofort zu stoppen
         Private ReadOnly Property ListParameterToCheck As New List(Of IParameterToCheck)
@@ -305,10 +305,10 @@ Namespace ERP
                 End If
             End Sub
 
-            Public Property Name As String
+            Public Property Name As String Implements IXmlType.Name
             Public Property Zeilentyp As String Implements IXmlType.Zeilentyp
             Public Property ZeilentypId As String Implements IXmlType.ZeilentypId
-            Friend Property Xpath As String
+            Friend Property Xpath As String Implements IXmlType.Xpath
             Public ReadOnly Property Parameter As New List(Of IXmlParameter) Implements IXmlType.Parameter
 
             Public Function GetParameterByName(name As String) As IXmlParameter Implements IXmlType.GetParameterByName

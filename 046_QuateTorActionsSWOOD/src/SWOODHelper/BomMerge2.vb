@@ -49,8 +49,8 @@ Namespace SWOODHelper
 
         Private _SolrotiaTaskIdSwood As String = ""
         <CategoryOrder("Global_Category_Input", CategoryOrderAttribute.CategoryPosition.Position01)>
-        <DisplayName(NameOf(BomMerge2_SolrotiaTaskIdSwood_DisplayName))>
-        <Description(NameOf(BomMerge2_SolrotiaTaskIdSwood_Description))>
+        <DisplayName(NameOf(BomMerge2_DpsTaskIdSwood_DisplayName))>
+        <Description(NameOf(BomMerge2_DpsTaskIdSwood_Description))>
         <PropertyOrder(2)>
         <Variable(False)>
         <RequiredAttribute()>
@@ -65,8 +65,8 @@ Namespace SWOODHelper
 
         Private _SolrotiaTaskIdSwx As String = ""
         <CategoryOrder("Global_Category_Input", CategoryOrderAttribute.CategoryPosition.Position01)>
-        <DisplayName(NameOf(BomMerge2_SolrotiaTaskIdSwx_DisplayName))>
-        <Description(NameOf(BomMerge2_SolrotiaTaskIdSwx_Description))>
+        <DisplayName(NameOf(BomMerge2_DpsTaskIdSwx_DisplayName))>
+        <Description(NameOf(BomMerge2_DpsTaskIdSwx_Description))>
         <PropertyOrder(3)>
         <Variable(False)>
         <RequiredAttribute()>
@@ -98,8 +98,8 @@ Namespace SWOODHelper
 
         Private _SolrotiaTaskId As String = ""
         <CategoryOrder("Global_Category_Output", CategoryOrderAttribute.CategoryPosition.Position03)>
-        <DisplayName(NameOf(BomMerge2_SolrotiaTaskId_DisplayName))>
-        <Description(NameOf(BomMerge2_SolrotiaTaskId_Description))>
+        <DisplayName(NameOf(BomMerge2_DpsTaskId_DisplayName))>
+        <Description(NameOf(BomMerge2_DpsTaskId_Description))>
         <PropertyOrder(1)>
         <Variable(False)>
         <RequiredAttribute()>
@@ -115,7 +115,7 @@ Namespace SWOODHelper
         Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
 
             If String.IsNullOrEmpty(SolrotiaTaskId) Then
-                Throw New ApplicationException(Language.Global_Msg_NoSolrotiaTaksId)
+                Throw New ApplicationException(Language.Global_Msg_NoDpsTaksId)
             End If
 
             'XML-Pfad aus dem Context lesen

@@ -47,19 +47,19 @@ Namespace SWOODHelper
             ' External DTDs and entities are not fetched while the file loads.
             xdoc.XmlResolver = Nothing
             xdoc.Load(filename)
-            ' An XPath on the document matches only a root element named exactly SOLROTIA. Names are
-            ' case-sensitive.
-            Dim nodeSolrotia As XmlElement = xdoc.SelectSingleNode("SOLROTIA")
+            ' An XPath on the document matches only a root element named exactly DPS, the root
+            ' OptionsModel reads. Names are case-sensitive.
+            Dim nodeSolrotia As XmlElement = xdoc.SelectSingleNode("DPS")
             If nodeSolrotia Is Nothing Then
-                Throw New ApplicationException($"XML hat das falsche Format: Der oberste Knoten heißt nicht SOLROTIA")
+                Throw New ApplicationException($"XML hat das falsche Format: Der oberste Knoten heißt nicht DPS")
             Else
                 ' Exactly one Optionen child is required. Zero or several throw.
                 Dim anz As Integer = nodeSolrotia.SelectNodes("Optionen").Count
                 Select Case anz
                     Case 0
-                        Throw New ApplicationException($"XML hat das falsche Format: Die XML hat unter dem Knoten SOLROTIA kein Knoten 'SWOODHelper'")
+                        Throw New ApplicationException($"XML hat das falsche Format: Die XML hat unter dem Knoten DPS kein Knoten 'Optionen'")
                     Case Is > 1
-                        Throw New ApplicationException($"XML hat das falsche Format: Die XML hat unter dem Knoten SOLROTIA mehr als einen Knoten 'SWOODHelper")
+                        Throw New ApplicationException($"XML hat das falsche Format: Die XML hat unter dem Knoten DPS mehr als einen Knoten 'Optionen'")
                 End Select
             End If
 

@@ -80,7 +80,7 @@ Namespace SWOODHelper
 
             Dim solrotiaTaskIdStr = context.Variable.Resolve(SolrotiaTaskId)
             ' The task id selects every row read below, so nothing can be exported without it.
-            If String.IsNullOrEmpty(solrotiaTaskIdStr) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+            If String.IsNullOrEmpty(solrotiaTaskIdStr) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
 
             ' DirectCast throws if the variable holds anything other than a Dictionary(Of String,
             ' Object); a missing value arrives as Nothing and is rejected by the next check.
@@ -116,9 +116,9 @@ Namespace SWOODHelper
                  Let pc = Group.FirstOrDefault _
                  Select New StdXml2.MetaDataParentChild2(md, pc, erp)).ToList
 
-            ' A root is an entry with no parent row, or one whose SolrotiaGuid is no other entry's
-            ' SolrotiaGuidChild.
-            Dim mdpcParentList As List(Of StdXml2.MetaDataParentChild2) = (From x In mdpcList Where x.pc Is Nothing OrElse Not (From y In mdpcList Where y.pc IsNot Nothing AndAlso y.SolrotiaGuidChild.Equals(x.SolrotiaGuid)).Any).ToList()
+            ' A root is an entry with no parent row, or one whose DpsGuid is no other entry's
+            ' DpsGuidChild.
+            Dim mdpcParentList As List(Of StdXml2.MetaDataParentChild2) = (From x In mdpcList Where x.pc Is Nothing OrElse Not (From y In mdpcList Where y.pc IsNot Nothing AndAlso y.DpsGuidChild.Equals(x.DpsGuid)).Any).ToList()
 
             TraverseData(mdpcList, mdpcParentList, rootElement, xmlDoc, erp)
 

@@ -66,7 +66,7 @@ Namespace SWOODHelper
             If String.IsNullOrEmpty(xmlSchnittlisteFileNameWithPath) Then Throw New ApplicationException(String.Format(My.Resources.Language.SwoodXmlImport_Msg_NoXmlFileInVariable, XmlFile))
 
             Dim solrotiaTaskIdStr = context.Variable.Resolve(SolrotiaTaskId)
-            If String.IsNullOrEmpty(solrotiaTaskIdStr) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+            If String.IsNullOrEmpty(solrotiaTaskIdStr) Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
 
             ' DirectCast throws if the variable holds another type; Nothing is caught by the check
             ' that follows.

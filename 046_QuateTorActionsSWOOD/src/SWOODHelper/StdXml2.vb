@@ -85,7 +85,7 @@ Partial Friend MustInherit Class StdXml2
         End Sub
 
         Public Property Name As String Implements IXmlParameterGroup2.Name
-        Friend Property Xpath As String
+        Friend Property Xpath As String Implements IXmlParameterGroup2.Xpath
         Public ReadOnly Property Parameter As New List(Of IXmlParameter2) Implements IXmlParameterGroup2.Parameter
 
         Public Function GetParameterByName(name As String) As IXmlParameter2 Implements IXmlParameterGroup2.GetParameterByName
@@ -180,18 +180,18 @@ Partial Friend MustInherit Class StdXml2
         ''' These codes must match the Zeilentyp values recognised by GetRowType(zeilentyp,
         ''' dateitypSWX).
         ''' </summary>
-        Friend ReadOnly Property Projektdaten As String = "PA"
-        Friend ReadOnly Property Positionsdaten As String = "P"
-        Friend ReadOnly Property Teiledaten As String = "T"
+        Friend ReadOnly Property Projektdaten As String = "PA" Implements IXmlZeilentyp2.Projektdaten
+        Friend ReadOnly Property Positionsdaten As String = "P" Implements IXmlZeilentyp2.Positionsdaten
+        Friend ReadOnly Property Teiledaten As String = "T" Implements IXmlZeilentyp2.Teiledaten
         Public ReadOnly Property TeiledatenBelaege As String = "TB" Implements IXmlZeilentyp2.TeiledatenBelaege
         Public ReadOnly Property TeiledatenDokumente As String = "TD" Implements IXmlZeilentyp2.TeiledatenDokumente
         Public ReadOnly Property TeiledatenKanten As String = "TK" Implements IXmlZeilentyp2.TeiledatenKanten
-        Friend ReadOnly Property TeiledatenLayer As String = "TL"
+        Friend ReadOnly Property TeiledatenLayer As String = "TL" Implements IXmlZeilentyp2.TeiledatenLayer
         Public ReadOnly Property TeiledatenOberflaechen As String = "TO" Implements IXmlZeilentyp2.TeiledatenOberflaechen
         Public ReadOnly Property TeiledatenProfile As String = "TP" Implements IXmlZeilentyp2.TeiledatenProfile
         Public ReadOnly Property TeiledatenProgramme As String = "TC" Implements IXmlZeilentyp2.TeiledatenProgramme
         Public ReadOnly Property TeiledatenReportoptionen As String = "TRO" Implements IXmlZeilentyp2.TeiledatenReportoptionen
-        Friend ReadOnly Property TeiledatenTraeger As String = "TT"
+        Friend ReadOnly Property TeiledatenTraeger As String = "TT" Implements IXmlZeilentyp2.TeiledatenTraeger
     End Class
 
     Friend Class XmlPreprocessor2
@@ -376,15 +376,15 @@ Partial Friend MustInherit Class StdXml2
 
     Private _settings As New List(Of IXmlParameterSettings2)
 
-    Friend ReadOnly Property HerkunftZeile As IXmlHerkunftZeile2 = New XmlHerkunftZeile2
+    Friend ReadOnly Property HerkunftZeile As IXmlHerkunftZeile2 = New XmlHerkunftZeile2 Implements IStdXml2.HerkunftZeile
     Friend ReadOnly Property Zeilentyp As IXmlZeilentyp2 = New XmlZeilentyp2
     ''' <summary>
     ''' Preprocessor, Documents and AdditionalLines are assigned only after the SWOODHelper node has
     ''' been read.
     ''' </summary>
-    Friend ReadOnly Property Preprocessor As IXmlPreprocessor2
-    Friend ReadOnly Property Documents As IXmlDocuments2
-    Friend ReadOnly Property AdditionalLines As IXmlAdditionalLines2
+    Friend ReadOnly Property Preprocessor As IXmlPreprocessor2 Implements IStdXml2.Preprocessor
+    Friend ReadOnly Property Documents As IXmlDocuments2 Implements IStdXml2.Documents
+    Friend ReadOnly Property AdditionalLines As IXmlAdditionalLines2 Implements IStdXml2.AdditionalLines
 
     ''' <summary>
     ''' The name is matched case-insensitively and the first entry wins on duplicates. An unknown

@@ -128,7 +128,7 @@ Public Class SwoodXmlImport2
 
         Dim taskId As String = context.Variable.Resolve(Me.SolrotiaTaskId)
         If String.IsNullOrEmpty(taskId) Then
-            Throw New ApplicationException(My.Resources.Language.Global_Msg_NoSolrotiaTaksId)
+            Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
         End If
 
         Dim datasourceValue = CType(context.Variable.Get(Me.Datasource), Dictionary(Of String, Object))

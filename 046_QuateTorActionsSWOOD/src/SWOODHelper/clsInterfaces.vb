@@ -9,6 +9,14 @@ Friend Interface IStdXml2
 
   Function TableLink(name As String) As IXmlTableLinkItem2
 
+  ReadOnly Property HerkunftZeile As IXmlHerkunftZeile2
+
+  ReadOnly Property Preprocessor As IXmlPreprocessor2
+
+  ReadOnly Property Documents As IXmlDocuments2
+
+  ReadOnly Property AdditionalLines As IXmlAdditionalLines2
+
 End Interface
 Friend Interface IXmlAdditionalLines2
 
@@ -141,6 +149,8 @@ Friend Interface IXmlParameterGroup2
 
   Function GetParameterByName(name As String) As IXmlParameter2
 
+  Property Xpath As String
+
 End Interface
 Friend Interface IXmlParameterSettings2
 
@@ -209,6 +219,16 @@ Friend Interface IXmlTableLinkItem2
 
 End Interface
 Friend Interface IXmlZeilentyp2
+
+  ReadOnly Property Projektdaten As String
+
+  ReadOnly Property Positionsdaten As String
+
+  ReadOnly Property Teiledaten As String
+
+  ReadOnly Property TeiledatenLayer As String
+
+  ReadOnly Property TeiledatenTraeger As String
 
   ReadOnly Property TeiledatenBelaege As String
 

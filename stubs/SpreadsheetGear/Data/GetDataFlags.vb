@@ -6,6 +6,7 @@ Namespace SpreadsheetGear.Data
         None = 0
         NoColumnHeaders = 1
         FormattedText = 2
+        NoColumnTypes = 4
     End Enum
 
 End Namespace

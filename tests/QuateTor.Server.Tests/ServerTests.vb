@@ -1,0 +1,110 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Reflection
+Imports SOLROTIA.FrameWork.Common.SOLROTIATools
+Imports Xunit
+
+''' <summary>
+''' The job server as the service runs it: its licence check refuses, and behind it (as once licensed)
+''' QuateTorServerLib's own polling claims the queued JOBLIST rows, runs their jobs and closes them, and
+''' its job timer queues a timed job. SQL Server is the stand-in, in-process on a free port.
+''' </summary>
+Public Class ServerTests
+    Implements IDisposable
+
+    Private Const Instance As String = "ServerTests"
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "server-tests-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _sql As New Global.SqlServer.TdsServer(0, Path.Combine(_dir, "data"))
+    ' The server's own way to its settings file, <instance>.config.
+    Private ReadOnly _config As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software\QuateTor Server", Instance & ".config")
+
+    Public Sub New()
+        _sql.Start()
+        Directory.CreateDirectory(Path.GetDirectoryName(_config))
+        File.WriteAllText(_config, $"<?xml version=""1.0"" encoding=""utf-8""?><configuration><appSettings><add key=""Server"" value=""127.0.0.1,{_sql.Port}"" /><add key=""Database"" value=""Jobs"" /><add key=""User"" value=""sa"" /><add key=""Password"" value="""" /><add key=""License"" value="""" /></appSettings></configuration>")
+        Dim ex As Exception = Nothing
+        Assert.Equal(Database.Result.OK, Database.Create($"127.0.0.1,{_sql.Port}", "Jobs", False, "sa", "", Database.SolrotiaTool.Server, ex))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _sql.Stop()
+        SqlConnection.ClearAllPools()
+        File.Delete(_config)
+        Try
+            Directory.Delete(_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    Private Function Query(sql As String) As DataTable
+        Using cn As New SqlConnection($"Data Source=127.0.0.1,{_sql.Port};User ID=sa;Password=;Initial Catalog=Jobs"), da As New SqlDataAdapter(sql, cn)
+            Dim dt As New DataTable
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    ''' <summary>A job writing "trigger parameter" lines, one per job parameter, to out.txt; with fail, a step that throws.</summary>
+    Private Sub Job(name As String, Optional fail As Boolean = False)
+        Dim steps = "<Action><ID>1</ID><Parent></Parent><Title>Each</Title><Enabled>True</Enabled><IgnoreError>False</IgnoreError><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>ForEachList</ActionType><ActionGuid>{67AFFEBA-22BB-4D7B-936D-ECCE76C3DB9E}</ActionGuid><Properties><Liste>%PARAMETER%</Liste><Variable>%P%</Variable></Properties></Action>" &
+            $"<Action><ID>2</ID><Parent>1</Parent><Title>Write</Title><Enabled>True</Enabled><IgnoreError>False</IgnoreError><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>WriteFile</ActionType><ActionGuid>{{6426B5EC-DA7D-469E-9CD3-63A91269747B}}</ActionGuid><Properties><FilePath>{Path.Combine(_dir, "out.txt")}</FilePath><Text>%TRIGGER% %P%</Text><Append>True</Append><LineBreak>True</LineBreak></Properties></Action>"
+        If fail Then steps = "<Action><ID>3</ID><Parent></Parent><Title>Fail</Title><Enabled>True</Enabled><IgnoreError>False</IgnoreError><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>ThrowError</ActionType><ActionGuid>{76B06198-314F-4D6A-AA22-057EBDE72ADE}</ActionGuid><Properties><Message>broken</Message></Properties></Action>"
+        File.WriteAllText(Path.Combine(_dir, "jobs", name & ".dpsjob"), $"<?xml version=""1.0"" encoding=""UTF-8""?><SOLROTIAJob JobName="""" Culture=""en-US"" Version=""7"">{steps}</SOLROTIAJob>")
+    End Sub
+
+    ''' <summary>Queues three jobs and a due timer, sees the licence check refuse, then starts the server behind it.</summary>
+    Private Function StartServer() As QuateTor.QuateTorServerLib
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        Job("Stamp") : Job("Timed") : Job("Broken", True)
+        ' The global values as the options dialog writes them.
+        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
+        db.SetConfigValue("WORKDIR", "GLOBAL", Path.Combine(_dir, "work"))
+        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        db.SetConfigValue("TIMERINTERVALL", "GLOBAL", "500")
+        ' A timer due every minute since 2020 for Timed, as the timer editor saves it.
+        db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""01/01/2020 00:00:00"" Every=""1"" Repeat=""3"" Parameter=""&lt;:tick:&gt;"" Machine="""" /></QuateTorTimer>")
+        Query("INSERT INTO JOBLIST (JOB_TYP, JOB_NAME, JOB_PARAMETER, JOB_FROMUSER, JOB_STATE, JOB_PRIORITY) VALUES ('CUST', 'Stamp', '<:one:><:two:>', 'me', 0, 5), ('CUST', 'Broken', '', 'me', 0, 1), ('CUST', 'Missing', '', 'me', 0, 1)")
+
+        Dim server As New QuateTor.QuateTorServerLib(Instance, True)
+        Dim licensed = GetType(QuateTor.QuateTorServerLib).GetMethod("IsLicenseValid", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Assert.False(CBool(licensed.Invoke(server, Nothing)))
+
+        ' Behind the check, as Service.OnStart goes on once licensed.
+        Assert.True(server.StartServerOnce())
+        Return server
+    End Function
+
+    Private Shared Sub StopServer(server As QuateTor.QuateTorServerLib)
+        For Each timerName In {"TimerLookForJobs", "JobTimer"}
+            CType(GetType(QuateTor.QuateTorServerLib).GetProperty(timerName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(server), QuateTor.ServerTimer).Stop()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TimerQueuesItsDueJobForAnyMachine()
+        Dim server = StartServer()
+        StopServer(server)
+        Dim timed = Query("SELECT JOB_TYP, JOB_PARAMETER, JOB_PRIORITY, JOB_FROMMACHINE FROM JOBLIST WHERE JOB_NAME = 'Timed' AND JOB_FROMUSER = 'QuateTorServerTimer'")
+        Assert.Equal("CUST <:tick:> 999 ", String.Join(" ", timed.Rows.Cast(Of DataRow).Single().ItemArray))
+    End Sub
+
+    <Fact>
+    Public Sub QueuedAndTimedJobsArePickedUpRunAndClosed()
+        Dim server = StartServer()
+        Dim rows As DataTable = Nothing
+        For i = 1 To 150
+            rows = Query("SELECT JOB_NAME, JOB_FROMUSER, JOB_STATE, JOB_RETCODE FROM JOBLIST ORDER BY JOB_ID")
+            If rows.Rows.Count = 4 AndAlso rows.Rows.Cast(Of DataRow).All(Function(r) r("JOB_STATE").ToString = "2") Then Exit For
+            Threading.Thread.Sleep(200)
+        Next
+        StopServer(server)
+
+        Dim states = rows.Rows.Cast(Of DataRow).Select(Function(r) $"{r("JOB_NAME")} {r("JOB_FROMUSER")} {r("JOB_STATE")} {r("JOB_RETCODE")}").ToList()
+        Assert.Equal({"Stamp me 2 True", "Broken me 2 False", "Missing me 2 False", "Timed QuateTorServerTimer 2 True"}, states)
+        ' The timer's row, queued before the first poll with priority 999, is claimed first (ORDER BY JOB_PRIORITY DESC).
+        Assert.Equal({"JOBBOXDB tick", "JOBBOXDB one", "JOBBOXDB two"}, File.ReadAllLines(Path.Combine(_dir, "out.txt")))
+        ' Each job's work folder WORKDIR/JOB/<id> is gone after the job.
+        Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(_dir, "work", "JOB")))
+    End Sub
+
+End Class
