@@ -4,7 +4,7 @@ Imports System.Windows.Input
 Imports System.Windows.Interop
 Imports SOLROTIA.FrameWork.Common
 
-Partial Public Class i
+Partial Public Class LoadMain
     Inherits ViewBox.WindowBase.WindowBase
 
 #Region "Fields"
@@ -184,7 +184,7 @@ Partial Public Class i
             If Not scvm Is Nothing Then
                 If scvm.IsStructuredClass = True Then
                     Try
-                        Dim g As ViewBox.Controls.StructureGrid = i.FindVisualChild(Of ViewBox.Controls.StructureGrid)(Me.ClassArea)
+                        Dim g As ViewBox.Controls.StructureGrid = LoadMain.FindVisualChild(Of ViewBox.Controls.StructureGrid)(Me.ClassArea)
                         If Not g Is Nothing Then
                             g.Focus()
                         End If
@@ -192,7 +192,7 @@ Partial Public Class i
                     End Try
                 Else
                     Try
-                        Dim g As ViewBox.Controls.FilterGrid2 = i.FindVisualChild(Of ViewBox.Controls.FilterGrid2)(Me.ClassArea)
+                        Dim g As ViewBox.Controls.FilterGrid2 = LoadMain.FindVisualChild(Of ViewBox.Controls.FilterGrid2)(Me.ClassArea)
                         If Not g Is Nothing Then
                             g.Focus()
                         End If
@@ -210,7 +210,7 @@ Partial Public Class i
                 ' Kombination View waehlen
                 If ccvm.DetailViewVisibility = Visibility.Visible Then
                     Try
-                        Dim g As ViewBox.Controls.ConnectedAreaGrid = i.FindVisualChild(Of ViewBox.Controls.ConnectedAreaGrid)(Me.TabControlLinkArea)
+                        Dim g As ViewBox.Controls.ConnectedAreaGrid = LoadMain.FindVisualChild(Of ViewBox.Controls.ConnectedAreaGrid)(Me.TabControlLinkArea)
                         If Not g Is Nothing Then
                             g.Focus()
                         End If
@@ -220,7 +220,7 @@ Partial Public Class i
                     ' Klassen View waehlen
                     If ccvm.DataVisibilty = Visibility.Visible Then
                         Try
-                            Dim g As ViewBox.Controls.FilterGrid2 = i.FindVisualChild(Of ViewBox.Controls.FilterGrid2)(Me.TabControlLinkArea)
+                            Dim g As ViewBox.Controls.FilterGrid2 = LoadMain.FindVisualChild(Of ViewBox.Controls.FilterGrid2)(Me.TabControlLinkArea)
                             If Not g Is Nothing Then
                                 g.Focus()
                             End If

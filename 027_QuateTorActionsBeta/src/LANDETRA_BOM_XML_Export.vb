@@ -359,7 +359,7 @@ Public Class LANDETRA_BOM_XML_Export
 
 
     ''' <summary>
-    ''' Puts the alias names, in order, as captions on the columns after the key columns; the
+    ''' Puts the alias names, in order, as captions on Attribute01 and the columns after it; the
     ''' extra-property loop relies on these captions. If the second column is neither DPSGUID
     ''' nor DPSGUIDParent, captions start at column 0. An alias list longer than the remaining
     ''' columns throws.
@@ -370,9 +370,9 @@ Public Class LANDETRA_BOM_XML_Export
 
         'Welches Feld ist das 2te Spalte?
         If String.Compare(dt.Columns(1).ColumnName, "DPSGUID", True) = 0 Then
-            startIndex = 2
+            startIndex = dt.Columns.IndexOf("Attribute01")
         ElseIf String.Compare(dt.Columns(1).ColumnName, "DPSGUIDParent", True) = 0 Then
-            startIndex = 3
+            startIndex = dt.Columns.IndexOf("Attribute01")
         End If
 
         For I As Integer = 0 To aliasSet.Count - 1

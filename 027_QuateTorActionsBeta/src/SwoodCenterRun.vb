@@ -173,7 +173,7 @@ Public Class SwoodCenterRun
 
             sharedData.m_ClientJobID = _taskID
 
-            Jobs = New SharedJobsQueries
+            If Jobs Is Nothing Then Jobs = New SharedJobsQueries
             Dim SJQ As SharedJobQuery = New SharedJobQuery With {.QueryType = QueryType_e.QT_CreatePartsJob, .m_JobData = sharedData}
             sharedData = Nothing
             ' SavejobsProperty

@@ -102,10 +102,12 @@ Public Class clsWebRequest
             Dim oTask As Task = RequestWeb()
 
             ' Blocks the calling thread, checking every 10 ms. The async code uses
-            ' ConfigureAwait(False), so it does not need the caller's context to resume.
-            While oTask.IsCompleted = False Or oTask.IsFaulted = True
+            ' ConfigureAwait(False), so it does not need the caller's context to resume. A failed
+            ' request (e.g. no server at the address) is thrown here.
+            While oTask.IsCompleted = False
                 System.Threading.Thread.Sleep(10)
             End While
+            If oTask.IsFaulted Then Throw oTask.Exception.InnerException
 
             oResponse = msResponse
             Return mfSuccess

@@ -284,7 +284,7 @@ Friend Class EditListStringAndVariableTypeConverter
                 LstConditions.SelectionMode = SelectionMode.One
                 LstConditions.BackColor = Color.White
                 Try
-                    Dim instance = CType(CObj(context).instance, CustomPropertyGrid.CustomClass)
+                    Dim instance = CType(context.Instance, CustomPropertyGrid.CustomClass)
                     Dim List = instance(instance.IndexOf(context.PropertyDescriptor.Name)).List
                     For Each item In List
                         LstConditions.Items.Add(CustomPropertyGrid.GetString(item))
@@ -354,7 +354,7 @@ Friend Class EditListStringTypeConverter
                 LstConditions.SelectionMode = SelectionMode.One
                 LstConditions.BackColor = Color.White
                 Try
-                    Dim instance = CType(CObj(context).instance, CustomPropertyGrid.CustomClass)
+                    Dim instance = CType(context.Instance, CustomPropertyGrid.CustomClass)
                     ' The allowed values come from the entry that matches the edited property's
                     ' name.
                     Dim List = instance(instance.IndexOf(context.PropertyDescriptor.Name)).List

@@ -5,7 +5,7 @@ Imports QuateTor.Interfaces
 <Action("{907F818D-4FA3-4078-A606-EEDF07744CF3}", Title:="MaterialExport_Title", Description:="MaterialExport_Description", Name:="MaterialExport_V2",
                Category:="Global_Category_Swood", Position:=5, AllowSubAction:=False, UseTimeout:=False)>
 <Obsolete("Use MaterialExport (first version) instead. Fehlentwicklung durch Missverständnis.")>
-Friend Class MaterialExportV2
+Public Class MaterialExportV2
     Implements IAction
     Private Const CImportHelperName As String = "DPS.Swood.MaterialImporter.exe"
 

@@ -24,7 +24,7 @@ Namespace EFICAD.SWOOD.SWOODCenter.SharedInterfaces
         End Sub
 
         ''' <summary>Records each query and marks it as handled, with the status "Created".</summary>
-        Public Function ExecuteJobsQueries(queries As SharedJobsQueries) As Integer Implements ICommunicationService.ExecuteJobsQueries
+        Public Function ExecuteJobsQueries(ByRef queries As SharedJobsQueries) As Integer Implements ICommunicationService.ExecuteJobsQueries
             If queries Is Nothing Then Return 0
             SyncLock Received
                 For i As Integer = 1 To queries.Count

@@ -7,8 +7,8 @@ Namespace EFICAD.SWOOD.SWOODCenter.SharedInterfaces
     End Enum
 
     Public Interface ICommunicationService
-        ''' <summary>Runs the queries and fills in their status; 0 when all went through. Nothing only tests the connection.</summary>
-        Function ExecuteJobsQueries(queries As SharedJobsQueries) As Integer
+        ''' <summary>Runs the queries and fills in their status (ByRef: remoting hands the filled-in queries back); 0 when all went through. Nothing only tests the connection.</summary>
+        Function ExecuteJobsQueries(ByRef queries As SharedJobsQueries) As Integer
     End Interface
 
     <Serializable> Public Class SharedJobData

@@ -6,10 +6,11 @@ Namespace SpreadsheetGear
 
     Partial Public Class IRange
 
-        ''' <summary>A cell or block by its A1 address ("B2", "A1:C3"), counted from this range.</summary>
+        ''' <summary>A cell or block by its A1 address ("B2", "A1:C3", whole columns "A:B"), counted from this range.</summary>
         Default Public ReadOnly Property Item(address As String) As IRange
             Get
                 Dim a = CellRangeAddress.ValueOf(address)
+                If a.FirstRow < 0 Then a = New CellRangeAddress(0, IWorksheet.LastRow, a.FirstColumn, a.LastColumn)
                 Return Me(a.FirstRow, a.FirstColumn, a.LastRow, a.LastColumn)
             End Get
         End Property

@@ -37,13 +37,14 @@ Namespace SpreadsheetGear
         End Function
     End Structure
 
-    ''' <summary>The workbooks' lock: one thread at a time changes them.</summary>
+    ''' <summary>The workbooks' lock (one for all sets here): one thread at a time changes them.</summary>
     Public Class IWorkbookSet
+        Private Shared ReadOnly _lock As New Object()
         Public Sub GetLock()
-            Threading.Monitor.Enter(Me)
+            Threading.Monitor.Enter(_lock)
         End Sub
         Public Sub ReleaseLock()
-            Threading.Monitor.Exit(Me)
+            Threading.Monitor.Exit(_lock)
         End Sub
     End Class
 
@@ -65,10 +66,11 @@ Namespace SpreadsheetGear
         Friend Sub New(sheet As IWorksheet)
             _sheet = sheet
         End Sub
-        ''' <summary>Freezes the rows above and the columns left of the active cell.</summary>
+        ''' <summary>Freezes the rows above and the columns left of the active cell (at A1 nothing is frozen).</summary>
         Public WriteOnly Property FreezePanes As Boolean
             Set(value As Boolean)
                 Dim a = If(_sheet.Sheet.ActiveCell, New NPOI.SS.Util.CellAddress(0, 0))
+                If a.Row = 0 AndAlso a.Column = 0 AndAlso _sheet.Sheet.PaneInformation Is Nothing Then Return
                 If value Then _sheet.Sheet.CreateFreezePane(a.Column, a.Row) Else _sheet.Sheet.CreateFreezePane(0, 0)
             End Set
         End Property

@@ -22,11 +22,12 @@ Namespace SqlServer
         ''' <summary>The context of a path: the document, or the node that nodes() handed on.</summary>
         Private Function Context(xml As Object) As XPathNavigator
             If xml Is Nothing OrElse IsDBNull(xml) Then Return Nothing
-            Dim doc As New XmlDocument
+            Dim doc As XPathDocument
             Try
-                doc.LoadXml(CStr(xml))
+                ' The xml type also holds fragments: text, several elements or nothing.
+                doc = New XPathDocument(XmlReader.Create(New IO.StringReader(CStr(xml)), New XmlReaderSettings With {.ConformanceLevel = ConformanceLevel.Auto}))
             Catch ex As XmlException
-                Return Nothing
+                Throw New SqlError(9400, "XML parsing: " & ex.Message)
             End Try
             Dim nav = doc.CreateNavigator()
             If CStr(xml).StartsWith(NodeMark) Then nav.MoveToChild(XPathNodeType.Element)
@@ -83,7 +84,7 @@ Namespace SqlServer
                         Case "time" : Return TimeText(text)
                     End Select
                 Catch ex As FormatException
-                    Return DBNull.Value
+                    Throw New SqlError(245, "Conversion failed when converting the value '" & text & "' to data type " & type & ".")
                 End Try
                 Return text
             End Function
@@ -101,11 +102,11 @@ Namespace SqlServer
             End Function
         End Class
 
-        ''' <summary>The time of day of a date, a time or a text holding one; NULL where there is none.</summary>
+        ''' <summary>The time of day of a date, a time or a text holding one.</summary>
         Private Function TimeText(value As Object) As Object
             If value Is Nothing OrElse IsDBNull(value) Then Return DBNull.Value
             Dim d As DateTime
-            If Not DateTime.TryParse(CStr(value), Invariant, Globalization.DateTimeStyles.AllowWhiteSpaces Or Globalization.DateTimeStyles.NoCurrentDateDefault, d) Then Return DBNull.Value
+            If Not DateTime.TryParse(CStr(value), Invariant, Globalization.DateTimeStyles.AllowWhiteSpaces Or Globalization.DateTimeStyles.NoCurrentDateDefault, d) Then Throw New SqlError(241, "Conversion failed when converting date and/or time from character string.")
             Return d.ToString(If(d.Ticks Mod TimeSpan.TicksPerSecond = 0, "HH:mm:ss", "HH:mm:ss.fffffff"), Invariant)
         End Function
 

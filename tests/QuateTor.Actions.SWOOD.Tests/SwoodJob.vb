@@ -54,7 +54,10 @@ Friend Class SwoodJob
             root.Add(steps(i))
         Next
         Dim file = Path.Combine(folder, "test.dpsjob")
-        root.Save(file)
+        ' Entitized line breaks keep the CR LF of multi-line properties (alias lists) through the job file.
+        Using w = Xml.XmlWriter.Create(file, New Xml.XmlWriterSettings With {.NewLineHandling = Xml.NewLineHandling.Entitize})
+            root.Save(w)
+        End Using
         Job = JobFile.Load(file, False)
         If Job.HasNotLoadedActions() Then Throw New InvalidOperationException("A step's action was not found.")
         Job.Async = False

@@ -19,6 +19,7 @@ Public Class WeldaToTests
     Private ReadOnly _messages As New List(Of String)
     Private ReadOnly _steps As New Queue(Of Tuple(Of String, Action(Of Form)))
     Private WithEvents _timer As New Timer With {.Interval = 100}
+    Private _idle As Integer
 
     Public Sub New()
         _server.Start()
@@ -61,6 +62,14 @@ Public Class WeldaToTests
             ' Run after this tick: a click may show a modal dialog, answered by later ticks.
             Dim action = _steps.Dequeue.Item2
             top.BeginInvoke(Sub() action(top))
+            _idle = 0
+        Else
+            ' A dialog that no step answers is closed after 10 s, so that the test fails, not hangs.
+            _idle += 1
+            If _idle > 100 Then
+                _messages.Add("unanswered " & top.Name)
+                top.Close()
+            End If
         End If
     End Sub
 
@@ -190,18 +199,21 @@ Public Class WeldaToTests
     <Fact>
     Public Sub SettingsDialogsEditDatabaseAndTriggerAndTestTheConnection()
         [Step]("frmSettings", Sub(f)
+                                  Ctl(Of TabControl)(f, "TabControl1").SelectedIndex = 1
                                   Ctl(Of Button)(f, "cmdNewDatabase").PerformClick()
+                                  Ctl(Of TabControl)(f, "TabControl1").SelectedIndex = 0
                                   Ctl(Of Button)(f, "cmdNew").PerformClick()
                                   Ctl(Of Button)(f, "cmdSave").PerformClick()
                               End Sub)
         [Step]("frmDatabaseSetting", Sub(f)
                                          Ctl(Of TextBox)(f, "txtDBSettingName").Text = "JobDB"
-                                         Ctl(Of TextBox)(f, "txtSQLServer").Text = "127.0.0.1,1"
-                                         Ctl(Of ComboBox)(f, "cboDatabase").Text = "QuateTor"
+                                         Ctl(Of TextBox)(f, "txtSQLServer").Text = Server
+                                         Ctl(Of ComboBox)(f, "cboDatabase").Text = "master"
                                          Ctl(Of TextBox)(f, "txtLoginname").Text = "sa"
                                          Ctl(Of TextBox)(f, "txtSQLPassword").Text = "x"
+                                         ' A database without the job table, then the server's database.
                                          Ctl(Of Button)(f, "cmdTest").PerformClick()
-                                         Ctl(Of TextBox)(f, "txtSQLServer").Text = Server
+                                         Ctl(Of ComboBox)(f, "cboDatabase").Text = "QuateTor"
                                          Ctl(Of Button)(f, "cmdTest").PerformClick()
                                          Ctl(Of Button)(f, "cmdOK").PerformClick()
                                      End Sub)

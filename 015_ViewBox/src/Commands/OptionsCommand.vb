@@ -6,7 +6,7 @@ Public Class OptionsCommand
 
   Public Sub Execute(parameter As Object) Implements ICommand.Execute
     ' Owned by the main window so the dialog stays above it; ShowDialog blocks until it is closed.
-    Dim Dlg As New OptionWindow With {.Owner = System.Windows.Application.Current.MainWindow}
+    Dim Dlg As New OptionsWindow With {.Owner = System.Windows.Application.Current.MainWindow}
     Dlg.ShowDialog()
   End Sub
 

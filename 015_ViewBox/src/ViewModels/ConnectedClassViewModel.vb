@@ -920,7 +920,7 @@ Namespace ViewModels
                 End If
             Else
                 _selectedStructuredItem = scnvm
-                _selectedClassSolrotiaGuid = scnvm.SolrotiaGuid
+                _selectedClassSolrotiaGuid = scnvm.DpsGuid
                 _selectedClassPreviewFile = scnvm("SOLROTIAPreview").ToString()
             End If
 

@@ -54,7 +54,7 @@ Namespace ViewModels
             ' Shows the settings dialog until initialization succeeds. Cancelling shuts down and
             ' leaves the constructor, so the class, commands and actions stay unset.
             Do While Not ViewBoxSettings.Initialize()
-                Dim viewBoxSetting = New ViewBoxSettingsWindow
+                Dim viewBoxSetting = New OptionsWindow
                 If Not viewBoxSetting.ShowDialog() = True Then
                     Application.Current.Shutdown()
                     Exit Sub
@@ -133,7 +133,7 @@ Namespace ViewModels
 
             Title = $"{_classClassArea.Name} - ViewBox"
 
-            Dim _dpsGuid As String = (TryCast(Application.Current, Application)).DpsGuid
+            Dim _dpsGuid As String = (TryCast(Application.Current, Application)).SolrotiaGuid
             If _dpsGuid.Length > 0 Then
                 ' Doubling single quotes escapes the value for an SQL string literal. For example,
                 ' a'b becomes 'a''b'.
@@ -223,7 +223,7 @@ Namespace ViewModels
                 If Me.SelectedClassItems IsNot Nothing Then
                     For Each drv As DataRowView In Me.SelectedClassItems
                         ' A DBNull index value becomes an empty string.
-                        selectedRows.DpsGuids.Add(drv.Row(_classClassArea.Datasource.Index).ToString)
+                        selectedRows.SolrotiaGuids.Add(drv.Row(_classClassArea.Datasource.Index).ToString)
                     Next
                 End If
                 GlobalEventHubs.EventHub.Publish(selectedRows)
@@ -233,7 +233,7 @@ Namespace ViewModels
                     GlobalEventHubs.EventHub.Publish(selectedRows)
                 Else
                     Dim selectedRows = New SelectedRows With {.Area = ActionInformation.CallingEnum.ClassArea, .ClassGuid = Me.SelectedStructuredClass.SelectedStructuredItem.Class.Guid}
-                    selectedRows.DpsGuids.Add(Me.SelectedStructuredClass.SelectedStructuredItem("DPSStructuredIndex").ToString)
+                    selectedRows.SolrotiaGuids.Add(Me.SelectedStructuredClass.SelectedStructuredItem("SOLROTIAStructuredIndex").ToString)
                     GlobalEventHubs.EventHub.Publish(selectedRows)
                 End If
             End If

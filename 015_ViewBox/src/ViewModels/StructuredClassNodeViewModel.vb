@@ -34,10 +34,10 @@ Namespace ViewModels
         End If
       Else
         Dim dtStructure As New DataTable
-        dtStructure.Columns.Add("DPSStructuredKey", GetType(String)).ExtendedProperties.Add("Visible", True)
-        dtStructure.Columns.Add("DPSStructuredIndex", GetType(String)).ExtendedProperties.Add("Visible", False)
-        dtStructure.Columns.Add("DPSPreview", GetType(String)).ExtendedProperties.Add("Visible", False)
-        dtStructure.Columns.Add("DPSConnectedGUID", GetType(String)).ExtendedProperties.Add("Visible", False)
+        dtStructure.Columns.Add("SOLROTIAStructuredKey", GetType(String)).ExtendedProperties.Add("Visible", True)
+        dtStructure.Columns.Add("SOLROTIAStructuredIndex", GetType(String)).ExtendedProperties.Add("Visible", False)
+        dtStructure.Columns.Add("SOLROTIAPreview", GetType(String)).ExtendedProperties.Add("Visible", False)
+        dtStructure.Columns.Add("SOLROTIAConnectedGUID", GetType(String)).ExtendedProperties.Add("Visible", False)
         Row = dtStructure.NewRow()
       End If
     End Sub
@@ -193,7 +193,7 @@ Namespace ViewModels
         ' Reads the index copied in CreateNodeFromData. A blank row holds DBNull here, which gives
         ' an empty string.
         If Row IsNot Nothing Then
-          Return Row("DPSStructuredIndex").ToString
+          Return Row("SOLROTIAStructuredIndex").ToString
         Else
           Return String.Empty
         End If
@@ -327,7 +327,7 @@ Namespace ViewModels
                 Dim isConnected = False
                 ' A connection value matching none of the cases leaves isConnected False, so the
                 ' row is skipped.
-                Select Case connectedRow("DPSConnection")
+                Select Case connectedRow("SOLROTIAConnection")
                   Case ConnectionEnum.Source
                     ' Keeps the row only if its connection kind's flag is set in the main class's
                     ' Connections bitmask.
@@ -371,16 +371,16 @@ Namespace ViewModels
           fld = GetAttributeFieldForAliasAttribute(cc, dt, sci.KeyColumn)
         End If
         If Not String.IsNullOrEmpty(fld) AndAlso dt.Columns.Contains(fld) Then
-          structureRow("DPSStructuredKey") = row(fld).ToString
+          structureRow("SOLROTIAStructuredKey") = row(fld).ToString
         End If
       End If
       ' Unchecked: row must contain the datasource's Index column, or the indexer throws.
-      structureRow("DPSStructuredIndex") = row(sci.Class.Datasource.Index).ToString
+      structureRow("SOLROTIAStructuredIndex") = row(sci.Class.Datasource.Index).ToString
       If (Not String.IsNullOrEmpty(sci.Class.Datasource.Preview)) AndAlso dt.Columns.Contains(sci.Class.Datasource.Preview) Then
-        structureRow("DPSPreview") = row(sci.Class.Datasource.Preview).ToString
+        structureRow("SOLROTIAPreview") = row(sci.Class.Datasource.Preview).ToString
       End If
       ' When cc is given, row must carry DPSConnectedGUID.
-      If cc IsNot Nothing Then structureRow("DPSConnectedGUID") = row("DPSConnectedGUID").ToString
+      If cc IsNot Nothing Then structureRow("SOLROTIAConnectedGUID") = row("SOLROTIAConnectedGUID").ToString
 
       For Each col As StructuredClassColumn In sci.Columns
         Dim fld As String = col.Field
@@ -421,14 +421,14 @@ Namespace ViewModels
     ''' <summary>
     ''' Maps a field name to the attribute column that holds it. For example, a column with
     ''' Attribute 3 whose AliasName or Name equals colScField, compared case-sensitively, gives
-    ''' "DPSAttribute3". The first match present in dtConnected wins, and no match returns an empty
+    ''' "SOLROTIAAttribute3". The first match present in dtConnected wins, and no match returns an empty
     ''' string, which callers treat as no field. cc must not be Nothing.
     ''' </summary>
     Private Shared Function GetAttributeFieldForAliasAttribute(cc As ConnectedClass, dtConnected As DataTable, colScField As String) As String
       For Each c As Column In cc.Columns.List
         If c.Attribute > 0 Then
           If c.AliasName.Equals(colScField) OrElse c.Name.Equals(colScField) Then
-            Dim fldName As String = $"DPSAttribute{c.Attribute}"
+            Dim fldName As String = $"SOLROTIAAttribute{c.Attribute}"
             If dtConnected.Columns.Contains(fldName) Then
               Return fldName
             End If

@@ -57,10 +57,10 @@ Partial Public Class StructuredClassViewModel
             ' The four helper columns come first and only the key is visible; the main class
             ' columns follow in their Order, each carrying its column object in
             ' ExtendedProperties.
-            StructureDataTable.Columns.Add("DPSStructuredKey", GetType(String)).ExtendedProperties.Add("Visible", True)
-            StructureDataTable.Columns.Add("DPSStructuredIndex", GetType(String)).ExtendedProperties.Add("Visible", False)
-            StructureDataTable.Columns.Add("DPSPreview", GetType(String)).ExtendedProperties.Add("Visible", False)
-            StructureDataTable.Columns.Add("DPSConnectedGUID", GetType(String)).ExtendedProperties.Add("Visible", False)
+            StructureDataTable.Columns.Add("SOLROTIAStructuredKey", GetType(String)).ExtendedProperties.Add("Visible", True)
+            StructureDataTable.Columns.Add("SOLROTIAStructuredIndex", GetType(String)).ExtendedProperties.Add("Visible", False)
+            StructureDataTable.Columns.Add("SOLROTIAPreview", GetType(String)).ExtendedProperties.Add("Visible", False)
+            StructureDataTable.Columns.Add("SOLROTIAConnectedGUID", GetType(String)).ExtendedProperties.Add("Visible", False)
 
             For Each col In Me.StructuredClass.MainClass.Columns.OrderBy(Function(c) c.Order)
                 Dim dc As DataColumn
@@ -190,6 +190,8 @@ Partial Public Class StructuredClassViewModel
     End Property
 
     Private _connectedClasses As ObservableCollection(Of ConnectedClassViewModel)
+    Private _emptyConnectedClasses As ObservableCollection(Of ConnectedClassViewModel)
+    Private _selectedConnectedClass As ConnectedClassViewModel
     Public Property ConnectedClasses As ObservableCollection(Of ConnectedClassViewModel)
         Get
             ' Never returns Nothing; an empty collection is created on first read.
@@ -302,7 +304,7 @@ Partial Public Class StructuredClassViewModel
                                 ' Connections is a bit set: 1 shows children, 2 equal, 4 parents.
                                 ' For example, 5 shows children and parents but hides equal rows.
                                 ' Any other DPSConnection value adds no node.
-                                Select Case dr2("DPSConnection")
+                                Select Case dr2("SOLROTIAConnection")
                                     Case ConnectionEnum.Child
                                         hasdata = (CInt(Me.StructuredClass.Connections) And 1) > 0
                                     Case ConnectionEnum.Parents

@@ -188,7 +188,7 @@ Public Class ViewBoxSettingsViewModel
             Return
         End If
         For Each w In Application.Current.Windows
-            If TypeOf (w) Is Settings Then
+            If TypeOf (w) Is OptionsWindow Then
                 w.close
             End If
         Next

@@ -32,7 +32,7 @@ Class VariableListTypeConverter
             Try
                 ' Any failure here, such as an instance that is not a CustomClass, leaves an empty
                 ' list instead of breaking the editor.
-                list = CType(CObj(context).instance, CustomPropertyGrid.CustomClass).Job.UsedVariables
+                list = CType(context.Instance, CustomPropertyGrid.CustomClass).Job.UsedVariables
             Catch ex As Exception
                 list = New List(Of String)
             End Try
