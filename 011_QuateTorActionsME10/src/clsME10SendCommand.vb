@@ -38,7 +38,7 @@ Public Class clsME10SendCommand
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_MISSING)
             End If
             ' The named variable must hold a DdeClient. Any other type throws InvalidCastException
-            ' here; an unset one gives Nothing, which the next check catches.
+            ' here; an unset one is filled with a new connection to the ME10 service.
             Dim ME10 = DirectCast(ME10Connection.Get(context, Me.Connection), DdeClient)
             If ME10 Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.GLOBAL_ME10_OBJECT_ERROR)

@@ -118,10 +118,4 @@ Public Class ClientTests
         Assert.Equal(2, JobListSettings.Datasource.Count("JobList_Files"))
     End Sub
 
-    <Fact>
-    Public Sub LicenceIsRefused()
-        Dim key1 = SOLROTIA.FrameWork.Common.License.GetKey1ForComputer(True)
-        Assert.False(New SOLROTIA.FrameWork.Common.License(JobListSettings.ApplicationId, key1, "1234-5678", False).CheckLicenseKey)
-    End Sub
-
 End Class

@@ -58,6 +58,24 @@ Public Class ResolverTests
         Assert.Equal({"1:Large:1"}, Formats(Run("Alternative", "", 1, {420, 594})))
     End Sub
 
+    ''' <summary>A named output group (any case) replaces the user's standard one; an unknown name fails.</summary>
+    <Fact>
+    Public Sub NamedOutputGroupIsUsed()
+        Dim cfg = MakeConfiguration()
+        Dim og As New OutputGroup(cfg) With {.Name = "Plot"}
+        cfg.OutputGroups.Add(og)
+        og.Assignments.First(Function(a) a.InputFormat.Name = "A4").OutputFormat = cfg.OutputFormats(1)
+        Dim file = IO.Path.GetTempFileName()
+        cfg.Save(file)
+        Dim prep As New PrintPreparations With {.User = "tester", .OutputGroup = "plot"}
+        Assert.True(prep.Load(file))
+        Dim doc As New Document({210, 297})
+        prep.Run(doc)
+        Assert.Equal({"1:Large:1"}, Formats(doc))
+        prep.OutputGroup = "none"
+        Assert.Contains("none", Assert.ThrowsAny(Of Exception)(Sub() prep.Run(New Document({210, 297}))).Message)
+    End Sub
+
     <Fact>
     Public Sub UnknownControlOrPageSizeFails()
         Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Run("Nothing such", "", 1, {210, 297}))

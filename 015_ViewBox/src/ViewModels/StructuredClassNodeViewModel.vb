@@ -379,7 +379,7 @@ Namespace ViewModels
       If (Not String.IsNullOrEmpty(sci.Class.Datasource.Preview)) AndAlso dt.Columns.Contains(sci.Class.Datasource.Preview) Then
         structureRow("SOLROTIAPreview") = row(sci.Class.Datasource.Preview).ToString
       End If
-      ' When cc is given, row must carry DPSConnectedGUID.
+      ' When cc is given, row must carry SOLROTIAConnectedGUID.
       If cc IsNot Nothing Then structureRow("SOLROTIAConnectedGUID") = row("SOLROTIAConnectedGUID").ToString
 
       For Each col As StructuredClassColumn In sci.Columns

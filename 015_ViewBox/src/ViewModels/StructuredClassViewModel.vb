@@ -303,7 +303,7 @@ Partial Public Class StructuredClassViewModel
                                 Dim hasdata As Boolean = False
                                 ' Connections is a bit set: 1 shows children, 2 equal, 4 parents.
                                 ' For example, 5 shows children and parents but hides equal rows.
-                                ' Any other DPSConnection value adds no node.
+                                ' Any other SOLROTIAConnection value adds no node.
                                 Select Case dr2("SOLROTIAConnection")
                                     Case ConnectionEnum.Child
                                         hasdata = (CInt(Me.StructuredClass.Connections) And 1) > 0

@@ -20,6 +20,14 @@ Namespace Printing
 ''' format and redrawn at that format's configured scaling into a temporary PDF. It is then printed
 ''' with that format's printer, tray, colour and orientation.
 ''' </summary>
+<Interfaces.Action("{6E785235-2AA8-4C5D-A856-F541A7192791}", _
+    Name:="PrintPdf", _
+    Title:="PrintPdf_Title", _
+    Description:="PrintPdf_Description", _
+    Category:="Print_Category", _
+    Position:=5, _
+    AllowSubAction:=False _
+)> _
 Public Class PrintPdf
     Implements IAction
 
@@ -676,7 +684,9 @@ Public Class PrintPdf
                 Continue For
             End If
 
+            Dim pageInScaledFile As Integer = 0
             For Each pageNumberAndSheetFormat In printjob.PageNumbersAndSheetFormats
+                pageInScaledFile += 1
                 ' VB keeps this variable's value across loop iterations when a Case does not
                 ' assign it. Every format name added in GetPreparedPrintJobs has a Case here, so
                 ' it is always set; a new format needs its own Case.
@@ -700,8 +710,8 @@ Public Class PrintPdf
                 End Select
                 If allSettingsSuccessfullySet Then
                     ' One Print call per page, so each page can go to the printer and tray of its
-                    ' own format. The key is the page number found in the source PDF.
-                    pdfPrint.Pages = pageNumberAndSheetFormat.Key.ToString()
+                    ' own format. The scaled copy holds only the matched pages, in this order.
+                    pdfPrint.Pages = pageInScaledFile.ToString()
                     resultStatus = pdfPrint.Print(printjob.Filepath, "")
                     resultStatusList.Add(resultStatus)
                 End If
