@@ -25,7 +25,10 @@ Friend Class JobRun
             root.Add(steps(i))
         Next
         Dim file As String = Path.Combine(Path.GetTempPath(), "sw-" & Guid.NewGuid().ToString("N") & ".dpsjob")
-        root.Save(file)
+        ' Entitized line breaks keep the CR LF of multi-line properties (alias lists) through the job file.
+        Using w = Xml.XmlWriter.Create(file, New Xml.XmlWriterSettings With {.NewLineHandling = Xml.NewLineHandling.Entitize})
+            root.Save(w)
+        End Using
         Job = JobFile.Load(file, False)
         Job.Async = False
         AddHandler Job.Completed, Sub(sender, e) Completed = e

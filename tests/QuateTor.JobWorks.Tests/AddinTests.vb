@@ -8,9 +8,8 @@ Imports Sw = SolidWorks.Interop.sldworks
 Imports SwConst = SolidWorks.Interop.swconst
 
 ''' <summary>
-''' What of the add-in runs here. ConnectToSW itself reads its settings through code that shows
-''' WPF message boxes, which Mono cannot load; the document events and the command group it
-''' builds are tried with the host stand-in.
+''' The add-in with the host stand-in: connected as the host connects it, a configured job runs on a
+''' document event; the document events and the command group it builds.
 ''' </summary>
 Public Class AddinTests
     Implements ISubscriber(Of GlobalEventHubs.PartSaveNotification)
@@ -19,6 +18,58 @@ Public Class AddinTests
 
     Private Sub Receive(subject As GlobalEventHubs.PartSaveNotification) Implements ISubscriber(Of GlobalEventHubs.PartSaveNotification).Receive
         _saved.Add(subject)
+    End Sub
+
+    ''' <summary>Answers the add-in's dialogs as a user: starts the trial it offers, closes the about box (keeping its text).</summary>
+    Private Shared Sub Answer(dialogs As List(Of String))
+        For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible).ToArray()
+            Dim yes = f.Controls.OfType(Of Windows.Forms.Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+            dialogs.Add(String.Join(" ", f.Controls.Cast(Of Windows.Forms.Control).Select(Function(c) c.Text)))
+            If yes IsNot Nothing Then yes.PerformClick() Else f.Close()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ConnectedAddinRunsThePartSaveJob()
+        Dim dir = Path.Combine(Path.GetTempPath(), "jw-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        ' The user's settings name the shared settings folder; the engine is found where the installer put it.
+        Dim local = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SOLROTIA", "JobWorks", "Settings.config")
+        Directory.CreateDirectory(Path.GetDirectoryName(local))
+        Call <Settings><SettingsPath><%= dir %></SettingsPath></Settings>.Save(local)
+        Using New QuateTor.Interop.Job(True, AppDomain.CurrentDomain.BaseDirectory)
+        End Using
+        ' The event job of saved parts, configured as the settings dialog does: it stamps the part with the trigger.
+        Call <SOLROTIAJob Version="7">
+                 <Action><ID>1</ID><Parent></Parent><Title>Stamp</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.SolidWorks</AssemblyName><ActionType>WriteProperty</ActionType>
+                     <Properties><Name>Stamp</Name><Val>%TRIGGER%</Val><Typ>Text</Typ></Properties></Action>
+             </SOLROTIAJob>.Save(Path.Combine(dir, "stamp.dpsjob"))
+        Call New PartDocumenEventJobs(Nothing) With {.SaveDocumentJob = "stamp.dpsjob"}.Save()
+        Call New AssemblyDocumenEventJobs(Nothing) With {.SaveDocumentJob = "stamp.dpsjob"}.Save()
+        Dim part = Path.Combine(dir, "P.SLDPRT"), asm = Path.Combine(dir, "A.SLDASM")
+        Call <Document Type="1"><Configuration Name="Default"/></Document>.Save(part)
+        Call <Document Type="2"><Configuration Name="Default"/></Document>.Save(asm)
+
+        Dim dialogs As New List(Of String)
+        Using timer As New Windows.Forms.Timer With {.Interval = 300, .Enabled = True}
+            AddHandler timer.Tick, Sub(s, e) Answer(dialogs)
+            Dim host As New Sw.SldWorksClass()
+            Dim addin As New Global.QuateTor.JobWorks.SwAddin()
+            Assert.True(addin.ConnectToSW(host, 7))
+            ' The trial was asked for and refused (about box): the add-in goes on with its limited functions.
+            Assert.Equal("Yes No", dialogs(0))
+            Dim errors, warnings As Integer
+            For Each file In {part, asm}
+                Assert.True(host.OpenDoc6(file, 0, 1, "", errors, warnings).Save3(1, errors, warnings))
+            Next
+            Assert.Contains(XElement.Load(part).Elements("Property"), Function(p) p.@Name = "Stamp" AndAlso p.@Value = "SOLIDWORKS")
+            ' Event jobs of assemblies are a full function.
+            Assert.Empty(XElement.Load(asm).Elements("Property"))
+            ' The host stand-in is no COM object: the add-in's last step, releasing it, refuses it.
+            Assert.Throws(Of ArgumentException)(Function() addin.DisconnectFromSW())
+            host.ExitApp()
+        End Using
+        File.Delete(local)
     End Sub
 
     <Fact>

@@ -17,7 +17,7 @@ Friend NotInheritable Class EventJobsSettings
                 ' does nothing.
                 Config.ReadClassProperties(Me)
             Catch ex As Exception
-                MessageBox.Show(String.Format(My.Resources.Language.MainSettings_ErrorSavingSettings, ex.Message), My.Resources.Language.MainSettings_ErrorSavingSettingsCaption, MessageBoxButton.OK, MessageBoxImage.Error)
+                MainSettings.ShowSettingsError(ex)
             End Try
         End Sub
 

@@ -19,7 +19,7 @@ Friend NotInheritable Class MainSettings
                 Config = New Settings(Settings.Destination.LocalAppData, "JobWorks", "Settings")
                 Config.ReadClassProperties(Me)
             Catch ex As Exception
-                MessageBox.Show(String.Format(My.Resources.Language.MainSettings_ErrorSavingSettings, ex.Message), My.Resources.Language.MainSettings_ErrorSavingSettingsCaption, MessageBoxButton.OK, MessageBoxImage.Error)
+                ShowSettingsError(ex)
             End Try
         End Sub
 
@@ -56,7 +56,7 @@ Friend NotInheritable Class MainSettings
                 Config = New Settings(path)
                 Config.ReadClassProperties(Me)
             Catch ex As Exception
-                MessageBox.Show(String.Format(My.Resources.Language.MainSettings_ErrorSavingSettings, ex.Message), My.Resources.Language.MainSettings_ErrorSavingSettingsCaption, MessageBoxButton.OK, MessageBoxImage.Error)
+                ShowSettingsError(ex)
             End Try
         End Sub
 
@@ -310,6 +310,11 @@ Friend NotInheritable Class MainSettings
     End Property
 
 #End Region
+
+    ''' <summary>The WPF message box in a method of its own, so that the settings load where WPF is missing.</summary>
+    Friend Shared Sub ShowSettingsError(ex As Exception)
+        MessageBox.Show(String.Format(My.Resources.Language.MainSettings_ErrorSavingSettings, ex.Message), My.Resources.Language.MainSettings_ErrorSavingSettingsCaption, MessageBoxButton.OK, MessageBoxImage.Error)
+    End Sub
 
     Friend Shared Sub Save()
         LocalSettings.Save()
