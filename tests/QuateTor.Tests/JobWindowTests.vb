@@ -131,4 +131,47 @@ Public Class JobWindowTests
         f.Close()
     End Sub
 
+    ''' <summary>Paste from file inserts a saved job's steps with their shape; the Enabled and Ignore
+    ''' error check boxes write to the step (a disabled step greys its children); a step dragged to
+    ''' the top moves there.</summary>
+    <Fact>
+    Public Sub PasteFromFileEnableIgnoreErrorAndMove()
+        Dim file = Path.Combine(Path.GetTempPath(), "qt-paste-" & Guid.NewGuid().ToString("N") & ".dpsjob")
+        Dim g = NewJobForm()
+        AddStep(g, IfThenElse)
+        g.Job.JobFile = file
+        g.JobSave(False)
+        g.Close()
+
+        Dim f = NewJobForm()
+        Dim a = AddStep(f, SetVariable)
+        Dim b = AddStep(f, SetVariable)
+        Dim tree = Field(Of AdvTree)(f, "atJob")
+        tree.SelectedNodes.Clear()
+        Using AnswerFileDialog(file)
+            f.EditPasteFromFile()
+        End Using
+        Dim items = f.Job.ActionItems
+        Assert.Equal(5, items.Count)
+        Dim pasted = items.Single(Function(i) i.Action.Guid = IfThenElse)
+        Assert.Equal(2, items.Where(Function(i) i.Parent = pasted.ID).Count())
+
+        Dim node = Function(i As ActionItem) AllNodes(tree.Nodes).First(Function(n) n.DataKey Is i)
+        Dim check = Sub(i As ActionItem, column As String) GetType(AdvTree).GetMethod("ToggleCheck", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tree, {node(i).Cells(tree.Columns.IndexOf(column)), eTreeAction.Mouse})
+        check(pasted, "colJobEnabled")
+        Assert.False(pasted.Enabled)
+        Assert.All(node(pasted).Nodes.Cast(Of Node), Sub(n) Assert.Same(node(pasted).Style, n.Style))
+        check(b, "colJobIgnoreError")
+        Assert.True(b.IgnoreError)
+
+        tree.SelectedNode = node(b)
+        tree.DropNodes({node(b)}, Nothing, -1, False)
+        Assert.Same(b, items(0))
+        Assert.Same(a, items(1))
+        Assert.True(f.JobSaveEnabled)
+        f.JobSaveEnabled = False
+        f.Close()
+        IO.File.Delete(file)
+    End Sub
+
 End Class

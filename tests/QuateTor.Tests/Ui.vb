@@ -8,8 +8,13 @@ Friend Module Ui
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
     Public Function Field(Of T)(target As Object, name As String) As T
-        Dim f = target.GetType().GetField(name, Flags)
-        If f Is Nothing Then f = target.GetType().GetField("_" & name, Flags)
+        Dim type = target.GetType()
+        Dim f = type.GetField(name, Flags)
+        If f Is Nothing Then f = type.GetField("_" & name, Flags)
+        While f Is Nothing
+            type = type.BaseType
+            f = type.GetField(name, Flags)
+        End While
         Return CType(f.GetValue(target), T)
     End Function
 
@@ -56,11 +61,12 @@ Friend Module Ui
         Next
     End Function
 
-    ''' <summary>Answers every message box that opens (No unless told) and keeps its title and text.</summary>
+    ''' <summary>Answers every message box that opens (No unless told) and keeps its title and text;
+    ''' file dialogs are left to AnswerFileDialog.</summary>
     Public Function AnswerDialogs(seen As List(Of String), Optional answer As DialogResult = DialogResult.No) As Timer
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
-                               For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                               For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.GetType().Name <> "DialogForm").ToList()
                                    seen.Add(d.Text & ": " & String.Join(" ", d.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(d)))))
                                    d.DialogResult = answer
                                Next
