@@ -101,8 +101,9 @@ Public Class FilterGrid
 
 
         'Suspend
-        dgvFilter.Columns.Clear()
+        ' Rows first: Mono's Columns.Clear fails while the filter row holds the current cell.
         dgvFilter.Rows.Clear()
+        dgvFilter.Columns.Clear()
 
         'Spalten neu erzeugen (Filter)
         For Each gridColumn As DataGridViewColumn In dgvData.Columns
@@ -522,8 +523,9 @@ Public Class FilterGrid
             Beep()
         Else
             ' Clearing the undo buffer after a valid filter means a later Undo only returns to
-            ' this accepted text.
-            DirectCast(dgvFilter.EditingControl, TextBox).ClearUndo()
+            ' this accepted text. Mono's EndEdit above leaves edit mode, so there may be no editing
+            ' control.
+            TryCast(dgvFilter.EditingControl, TextBox)?.ClearUndo()
 
             'Datasource
             Dim data As DataTable

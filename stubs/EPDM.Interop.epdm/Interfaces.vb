@@ -60,7 +60,7 @@ Namespace EPDM.Interop.epdm
         ReadOnly Property CurrentState As IEdmState5
         Sub Refresh()
         Function GetLocalPath(folderId As Integer) As String
-        Function GetLocalVersionNo(localPath As String) As Integer
+        Function GetLocalVersionNo(ByRef poPathOrFolderID As Object) As Integer
         Sub LockFile(folderId As Integer, hParentWnd As Integer, Optional flags As Integer = 0)
         Sub UnlockFile(hParentWnd As Integer, comment As String, Optional flags As Integer = 0, Optional callback As Object = Nothing)
         Sub GetFileCopy(hParentWnd As Integer, Optional version As Object = 0, Optional pathOrFolderId As Object = Nothing, Optional flags As Integer = 0, Optional newName As String = "")

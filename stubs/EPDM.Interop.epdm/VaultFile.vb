@@ -97,9 +97,15 @@ Namespace EPDM.Interop.epdm
             Return Path.Combine(Store.LocalPath(Store.GetFolder(folderId)), Rec.Name)
         End Function
 
-        ''' <summary>The version of the local copy, 0 when there is none.</summary>
-        Public Function GetLocalVersionNo(localPath As String) As Integer Implements IEdmFile5.GetLocalVersionNo
-            Return If(File.Exists(localPath), Rec.LocalVersion, 0)
+        ''' <summary>
+        ''' The version of the local copy, -1 when there is none. poPathOrFolderID names the copy as the
+        ''' real API takes it: the ID of a folder of the file, the file's full path, or its folder's path
+        ''' ending in a separator.
+        ''' </summary>
+        Public Function GetLocalVersionNo(ByRef poPathOrFolderID As Object) As Integer Implements IEdmFile5.GetLocalVersionNo
+            Dim localPath As String = If(TypeOf poPathOrFolderID Is String, CStr(poPathOrFolderID), GetLocalPath(CInt(poPathOrFolderID)))
+            If localPath.EndsWith("\") OrElse localPath.EndsWith("/") Then localPath = Path.Combine(localPath.TrimEnd("\"c, "/"c), Rec.Name)
+            Return If(File.Exists(localPath), Rec.LocalVersion, -1)
         End Function
 
         Private Sub CheckLockOwner()

@@ -66,9 +66,9 @@ Public Class AddinTests
         refs.CreateReferences()
         asm.UnlockFile(0, "references")
 
-        ' Add file, as OnCmd 1130 does after its options window (WPF) with all levels chosen.
+        ' Add file, as OnCmd 1130 does after its options window (WPF) with all levels as built (the local versions).
         Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
-        Dim options As New AddOptions(JobList.ConnectiontypeNames, _db.Folder, "anna") With {.TopOnly = EPDMstructure.AllLevel, .LastVersion = EPDMVersion.LastVersion}
+        Dim options As New AddOptions(JobList.ConnectiontypeNames, _db.Folder, "anna") With {.TopOnly = EPDMstructure.AllLevel, .LastVersion = EPDMVersion.AsBuilt}
         options.SelectedExtensions.AddRange({"SLDASM", "SLDPRT"})
         Dim epdm As New EpdmLib(_vault, options, ds.Read("select * from JobList_Files where 1 = 0", True), ds)
         Dim documents As New References(epdm)

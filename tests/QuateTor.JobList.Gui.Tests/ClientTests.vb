@@ -8,12 +8,12 @@ Imports Xunit
 ''' (under xvfb). The client's form itself first shows the trial notice of the licence, which the
 ''' licence stand-in always refuses; these are the controls it shows behind it.
 ''' </summary>
-Public Class ClientTests
+Partial Public Class ClientTests
     Implements IDisposable
 
     Private ReadOnly _db As New JobListDatabase
     Private ReadOnly _form As New Form With {.Width = 900, .Height = 600}
-    Private _grid As New FilterGrid With {.Dock = DockStyle.Top, .Height = 250}
+    Private ReadOnly _grid As New FilterGrid With {.Dock = DockStyle.Top, .Height = 250}
     Private ReadOnly _parameters As New ParameterGrid With {.Dock = DockStyle.Fill}
     Private _job, _paint As Job
 
@@ -41,16 +41,12 @@ Public Class ClientTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        _closer.Dispose()
         _form.Close()
         _db.Dispose()
     End Sub
 
     Private Sub Reload()
-        ' A new grid each time: Mono's grid fails to rebind after rows of its view changed.
-        _form.Controls.Remove(_grid)
-        _grid = New FilterGrid With {.Dock = DockStyle.Top, .Height = 250}
-        _form.Controls.Add(_grid)
-        Application.DoEvents()
         _grid.Initialize(JobList.Columns, JobList.ColumnsQuateTorServer, JobList.ReadJobListWithColumns("anna"), FilterGrid.DataType.JobList, "anna")
     End Sub
 
