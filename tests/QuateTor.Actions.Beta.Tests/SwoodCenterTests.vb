@@ -37,7 +37,7 @@ Public Class SwoodCenterTests
                      sent.Select(Function(q) q.m_JobData.m_SCJobArtCode & ":" & String.Join(",", q.m_JobData.m_Variables.Select(Function(v) $"{v.Item1}={v.Item2}").OrderBy(Function(s) s))).OrderBy(Function(s) s))
         Assert.All(sent, Sub(q) Assert.Equal({QueryType_e.QT_CreatePartsJob, True, "/tmp/copies"}, {q.QueryType, q.m_QueryProperties("ARTICLECOPY"), q.m_QueryProperties("ARTICLECOPY_PATH")}))
         ' the status the center gave back is logged
-        Dim log = Directory.GetFiles(Path.Combine(QuateTor.QuateTorConfiguration.BinDirectory, "Logs"), job.LogFileId & "*.dpslog").Single
+        Dim log = Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software", "QuateTor", "Log"), job.LogFileId & "*.dpslog").Single
         Assert.Contains("SWOOD Center Status: Created", File.ReadAllText(log))
     End Sub
 

@@ -28,15 +28,20 @@ Public Class FlowJobsTests
         Assert.Equal("Wert 1 ist keine Zahl.", job("zwölf").Error)
     End Sub
 
+    ''' <summary>SelectCase hands its value to its Case branches, which compare it as a number by their operator.</summary>
     <Fact>
-    Public Sub SelectCaseRunsMatchingStatement()
-        Dim run As New JobRun(
-            Act("SetVariable", "Name", "%S%", "Value", "b"),
-            [Step]("QuateTor.Actions.Common", "SelectCase", {"Art", 0, "Wert", "%S%"},
-                   [Step]("QuateTor.Actions.Common", "Statement", {"Wert", "s|0|a"}, Act("SetVariable", "Name", "%R%", "Value", "A")),
-                   [Step]("QuateTor.Actions.Common", "Statement", {"Wert", "s|0|b"}, Act("SetVariable", "Name", "%R%", "Value", "B"))))
+    Public Sub SelectCaseRunsMatchingCase()
+        Dim job = Function(n As String, caseValue As String) New JobRun(
+            Act("SetVariable", "Name", "%N%", "Value", n),
+            [Step]("QuateTor.Actions.Common", "SelectCase", {"Art", 1, "Wert", "%N%"},
+                   [Step]("QuateTor.Actions.Common", "SelectCaseStatement", {"Vergleichsoperator", "<", "Wert", caseValue}, Act("SetVariable", "Name", "%R%", "Value", "klein")),
+                   [Step]("QuateTor.Actions.Common", "SelectCaseStatement", {"Vergleichsoperator", ">=", "Wert", caseValue}, Act("SetVariable", "Name", "%R%", "Value", "groß"))))
+        Dim run = job("9", "10")
         Assert.Null(run.Error)
-        Assert.Equal("B", run.Var("%R%"))
+        Assert.Equal("klein", run.Var("%R%"))
+        Assert.Contains("Fall: 9 >= 10 := False", run.Log)
+        Assert.Equal("groß", job("12", "10").Var("%R%"))
+        Assert.Equal("Der Wert 'zehn' konnte nicht mit dem Wert von Select Case verglichen werden.", job("9", "zehn").Error)
     End Sub
 
     ''' <summary>The loop counts from Start, Count times; SetVariable appends each counter to a list.</summary>

@@ -76,7 +76,7 @@ Public Class EngineTests
         Assert.Equal("stop", e.Error.Message)
         Assert.Equal({True, False, False, True, False, False}, job.ActionItems.Select(Function(ai) ai.Succeed).ToArray)
         Assert.Equal("bad T1!", job.ActionItems(1).Message)
-        Dim log = Path.Combine(QuateTorConfiguration.BinDirectory, "Logs", job.LogFileId & " ERROR.dpslog")
+        Dim log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software", "QuateTor", "Log", job.LogFileId & " ERROR.dpslog")
         Dim text = IO.File.ReadAllText(log)
         Assert.Contains("Trigger: T1", text)
         Assert.Contains("Set B  #4", text)
@@ -151,7 +151,7 @@ Public Class EngineTests
         Assert.Equal({"go"}, CType(job.RunContext.Variable.Get("R"), List(Of Object)).ToArray)
         Assert.True(job.ActionItems(0).Succeed)
         Assert.Contains("none.dpsjob", e.Error.Message)
-        Dim text = IO.File.ReadAllText(Path.Combine(QuateTorConfiguration.BinDirectory, "Logs", job.LogFileId & " ERROR.dpslog"))
+        Dim text = IO.File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software", "QuateTor", "Log", job.LogFileId & " ERROR.dpslog"))
         Assert.Contains("Sub step", text)
     End Sub
 

@@ -38,7 +38,7 @@ Public Class JobWindowTests
             Assert.True(WaitFor(Function() ended))
             Assert.Contains(dialogs, Function(d) d.Contains("not licensed"))
             Assert.All(f.Job.ActionItems, Sub(i) Assert.True(i.Succeed, i.Message))
-            Dim log = IO.File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Logs", f.Job.LogFileId & ".dpslog"))
+            Dim log = IO.File.ReadAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software", "QuateTor", "Log", f.Job.LogFileId & ".dpslog"))
             Assert.Contains("Hello World", log)
             Assert.True(CInt(CObj(Field(Of Object)(f, "NlogViewer")).Count) > 0)
             f.Close()
@@ -46,8 +46,8 @@ Public Class JobWindowTests
         IO.File.Delete(file)
     End Sub
 
-    ''' <summary>An If/Then/Else step gets its True and False statements as children; an action dropped
-    ''' on a statement goes in as its first child.</summary>
+    ''' <summary>An If/Then/Else step gets its True and False statements as children, a Select/Case step its
+    ''' Case; an action dropped on a statement goes in as its first child.</summary>
     <Fact>
     Public Sub IfStepGetsStatementsAndTakesDroppedChild()
         Dim f = NewJobForm()
@@ -64,6 +64,9 @@ Public Class JobWindowTests
         Assert.Equal(4, items.Count)
         Assert.Equal(items(2).ID, items(3).Parent)
         Assert.Equal(SetVariable, items(3).Action.Guid)
+        ' Select/Case gets its Case branch as child.
+        Dim caseStep = AddStep(f, "{8E604B47-F479-47EF-80BE-92BBE0EDA7D9}")
+        Assert.Equal("{C73B22D2-BCC7-4BEC-B0E9-B629CE5DC7BE}", items.Single(Function(s) s.Parent = caseStep.ID).Action.Guid)
         f.JobSaveEnabled = False
         f.Close()
     End Sub

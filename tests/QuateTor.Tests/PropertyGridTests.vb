@@ -92,7 +92,13 @@ Public Class PropertyGridTests
         End Using
         Assert.Equal(book, reader.ExcelFilepath)
 
-        CObj(AddStep(f, RunScript).ActionInstance).FilePath = script
+        Dim runScriptStep = CObj(AddStep(f, RunScript).ActionInstance)
+        SelectRow(grid, "FilePath")
+        Assert.Equal("Skriptdatei", grid.SelectedGridItem.Label)
+        Using AnswerFileDialog(script)
+            Invoke(Field(Of Control)(grid, "property_grid_view"), "DialogButtonClicked", Nothing, EventArgs.Empty)
+        End Using
+        Assert.Equal(script, runScriptStep.FilePath)
         SelectRow(grid, "FilePath")
         Assert.True(Field(Of Button)(f, "cmdEditor").Enabled)
         Dim t As New Timer With {.Interval = 100}
