@@ -37,7 +37,13 @@ Public Class WatcherServiceSettings
 
     Private Shared Sub SetFileAccess(file As String)
         Dim fi = New FileInfo(file)
-        Dim fs = fi.GetAccessControl()
+        Dim fs As FileSecurity
+        Try
+            fs = fi.GetAccessControl()
+        Catch ex As PlatformNotSupportedException
+            ' No file ACLs here (Mono): the file keeps the rights it was created with.
+            Return
+        End Try
         ' Despite the variable name, the SID is Authenticated Users, not Everyone.
         Dim everyone = New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing)
         ' Grants Read to all authenticated users, so processes under other accounts can read the

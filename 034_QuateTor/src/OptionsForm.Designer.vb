@@ -74,7 +74,7 @@ Partial Class OptionsForm
         Me.lblGlobalTimeout = New System.Windows.Forms.Label()
         Me.txtGlobalTimeout = New System.Windows.Forms.TextBox()
         Me.TabPageJobTimer = New System.Windows.Forms.TabPage()
-        Me.ElementHost1 = New System.Windows.Forms.Integration.ElementHost()
+        Me.ElementHost1 = CreateTimeplanerHost()
         Me.tpAddJobTimer = New System.Windows.Forms.TabPage()
         Me.ListBox1 = New System.Windows.Forms.ListBox()
         Me.LabelInfoJobSelect = New System.Windows.Forms.Label()
@@ -591,7 +591,6 @@ Partial Class OptionsForm
         Me.ElementHost1.Size = New System.Drawing.Size(730, 378)
         Me.ElementHost1.TabIndex = 0
         Me.ElementHost1.Text = "andrDocumentMa"
-        Me.ElementHost1.Child = Nothing
         '
         'tpAddJobTimer
         '
@@ -739,8 +738,8 @@ Partial Class OptionsForm
     Friend WithEvents colValue As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colStatic As System.Windows.Forms.DataGridViewCheckBoxColumn
     Friend WithEvents TabPageJobTimer As TabPage
-    Friend WithEvents ElementHost1 As Integration.ElementHost
-    Friend JobTimeplaner1 As JobTimeplaner
+    Friend WithEvents ElementHost1 As Control
+    Friend JobTimeplaner1 As Object
     Friend WithEvents LabelInfoJobSelect As Label
     Friend WithEvents ListBox1 As ListBox
     Private WithEvents cmdEditDatabaseCancel As Button

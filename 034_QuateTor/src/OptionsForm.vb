@@ -25,7 +25,7 @@ Public Class OptionsForm
     Private _myjobTimer As QuateTorTimer
     Private _testtimerlist As TimerList
     Private _listofJobTimerFromDB As List(Of QuateTorTimer)
-    Private _mycontrol As JobTimeplaner
+    Private _mycontrol As Object
     Private _cmNew As ContextMenu
     Private _cmDelete As ContextMenu
     Private _myclickedNodes As TreeNode
@@ -60,8 +60,7 @@ Public Class OptionsForm
         node.Nodes("nodeRuntimeLocal").Text = My.Resources.Language.Options_nodeRuntimeLocal
         node = Nothing
 
-        Dim ucMyJobTimeplaner = New JobTimeplaner
-        ElementHost1.Child = ucMyJobTimeplaner
+        NewJobTimeplaner()
 
         _cmNew = New ContextMenu
         _cmNew.MenuItems.Add(New MenuItem(My.Resources.Language.JobTimer_Neu, AddressOf Add1_Click))
@@ -511,11 +510,10 @@ Public Class OptionsForm
                     ' editor control.
                     For Each timer As QuateTorTimer In _listofJobTimerFromDB
                         If timer.JobName = e.Node.Text Then
-                            _mycontrol = New JobTimeplaner()
+                            _mycontrol = NewJobTimeplaner()
 
-                            _mycontrol.ShowMyJob(timer)
+                            _mycontrol?.ShowMyJob(timer)
                             _myjobTimer = timer
-                            ElementHost1.Child = _mycontrol
                             Exit For
                         End If
 
@@ -819,8 +817,7 @@ Public Class OptionsForm
 
         _myjobTimer = newTimer
 
-        _mycontrol = New JobTimeplaner
-        ElementHost1.Child = _mycontrol
+        _mycontrol = NewJobTimeplaner()
         ListBox1.Items.RemoveAt(index)
 
         _listofJobTimerFromDB.Add(newTimer)
@@ -850,11 +847,14 @@ Public Class OptionsForm
 
         ''' <summary>
         ''' The theme is set in CreateHandle so it is applied again whenever the handle is
-        ''' recreated.
+        ''' recreated. Without uxtheme (Mono) the tree keeps its plain look.
         ''' </summary>
         Protected Overrides Sub CreateHandle()
             MyBase.CreateHandle()
-            SetWindowTheme(Handle, "explorer", Nothing)
+            Try
+                SetWindowTheme(Handle, "explorer", Nothing)
+            Catch ex As DllNotFoundException
+            End Try
         End Sub
 
         <Runtime.InteropServices.DllImport("uxtheme.dll",

@@ -74,7 +74,13 @@ Public Class QuateTorServerSettings
 
     Private Sub SetFileAccess(file As String)
         Dim fi As New FileInfo(file)
-        Dim fs As System.Security.AccessControl.FileSecurity = fi.GetAccessControl()
+        Dim fs As System.Security.AccessControl.FileSecurity
+        Try
+            fs = fi.GetAccessControl()
+        Catch ex As PlatformNotSupportedException
+            ' No file ACLs here (Mono): the file keeps the rights it was created with.
+            Return
+        End Try
         Dim IDtoAdd As New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing)
         fs.AddAccessRule(New FileSystemAccessRule(IDtoAdd, FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow))
         fi.SetAccessControl(fs)

@@ -7,7 +7,7 @@ Imports Xunit
 ''' <summary>
 ''' The job server as the service runs it: its licence check refuses, and behind it (as once licensed)
 ''' QuateTorServerLib's own polling claims the queued JOBLIST rows, runs their jobs and closes them, and
-''' its job timer queues a timed job. SQL Server is the stand-in, in-process on a free port.
+''' its job timer queues a timed job; a failed job is mailed; the options dialog saves the settings. SQL Server is the stand-in, in-process on a free port.
 ''' </summary>
 Public Class ServerTests
     Implements IDisposable
@@ -88,9 +88,8 @@ Public Class ServerTests
         Assert.Equal("CUST <:tick:> 999 ", String.Join(" ", timed.Rows.Cast(Of DataRow).Single().ItemArray))
     End Sub
 
-    <Fact>
-    Public Sub QueuedAndTimedJobsArePickedUpRunAndClosed()
-        Dim server = StartServer()
+    ''' <summary>Waits until the four jobs of StartServer are closed, then stops the server.</summary>
+    Private Function WaitForJobs(server As QuateTor.QuateTorServerLib) As DataTable
         Dim rows As DataTable = Nothing
         For i = 1 To 150
             rows = Query("SELECT JOB_NAME, JOB_FROMUSER, JOB_STATE, JOB_RETCODE FROM JOBLIST ORDER BY JOB_ID")
@@ -98,6 +97,12 @@ Public Class ServerTests
             Threading.Thread.Sleep(200)
         Next
         StopServer(server)
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub QueuedAndTimedJobsArePickedUpRunAndClosed()
+        Dim rows = WaitForJobs(StartServer())
 
         Dim states = rows.Rows.Cast(Of DataRow).Select(Function(r) $"{r("JOB_NAME")} {r("JOB_FROMUSER")} {r("JOB_STATE")} {r("JOB_RETCODE")}").ToList()
         Assert.Equal({"Stamp me 2 True", "Broken me 2 False", "Missing me 2 False", "Timed QuateTorServerTimer 2 True"}, states)
@@ -105,6 +110,120 @@ Public Class ServerTests
         Assert.Equal({"JOBBOXDB tick", "JOBBOXDB one", "JOBBOXDB two"}, File.ReadAllLines(Path.Combine(_dir, "out.txt")))
         ' Each job's work folder WORKDIR/JOB/<id> is gone after the job.
         Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(_dir, "work", "JOB")))
+    End Sub
+
+    ''' <summary>A small SMTP server on 127.0.0.1 that takes one mail and keeps the recipients and the data.</summary>
+    Private Class SmtpListener
+        Private ReadOnly _listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Private ReadOnly _session As Task
+        Public ReadOnly Recipients As New List(Of String)
+        Public ReadOnly Data As New Text.StringBuilder
+
+        Public Sub New()
+            _listener.Start()
+            _session = Task.Run(Sub() Serve())
+        End Sub
+
+        Public ReadOnly Property Port As Integer
+            Get
+                Return DirectCast(_listener.LocalEndpoint, Net.IPEndPoint).Port
+            End Get
+        End Property
+
+        Private Sub Serve()
+            Using client = _listener.AcceptTcpClient(), stream = client.GetStream(), reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
+                writer.WriteLine("220 localhost")
+                Do
+                    Dim line As String = reader.ReadLine()
+                    If line Is Nothing Then Exit Do
+                    Dim command As String = line.ToUpperInvariant()
+                    If command.StartsWith("RCPT TO:") Then Recipients.Add(line.Substring(8).Trim("<"c, ">"c, " "c))
+                    If command = "DATA" Then
+                        writer.WriteLine("354 go on")
+                        Do
+                            line = reader.ReadLine()
+                            If line = "." Then Exit Do
+                            Data.AppendLine(line)
+                        Loop
+                        writer.WriteLine("250 queued")
+                    ElseIf command = "QUIT" Then
+                        writer.WriteLine("221 bye")
+                        Exit Do
+                    Else
+                        writer.WriteLine("250 ok")
+                    End If
+                Loop
+            End Using
+            _listener.Stop()
+        End Sub
+
+        Public Sub Wait()
+            _session.Wait(30000)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub FailedJobIsMailedToTheAdmin()
+        Dim smtp As New SmtpListener()
+        ' The mail settings as global values, the server pointed at the listener.
+        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
+        db.SetConfigValue("SENDINFOIFFALSE", "GLOBAL", "1")
+        db.SetConfigValue("MAIL_ADMINADDRESS", "GLOBAL", "admin@example.org")
+        db.SetConfigValue("MAIL_SENDER", "GLOBAL", "server@example.org")
+        db.SetConfigValue("MAIL_SMTP", "GLOBAL", "127.0.0.1")
+        db.SetConfigValue("MAIL_SMTP_PORT", "GLOBAL", smtp.Port.ToString())
+        ' The server's own logging, from its QuateTor.Server.exe.config (the test runner reads the engine's NLog.config).
+        NLog.LogManager.Configuration = New NLog.Config.XmlLoggingConfiguration(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QuateTor.Server.exe.config"))
+        Dim server = StartServer()
+        smtp.Wait()
+        WaitForJobs(server)
+        Dim brokenId = Query("SELECT JOB_ID FROM JOBLIST WHERE JOB_NAME = 'Broken'").Rows(0)(0)
+        Assert.Equal({"admin@example.org"}, smtp.Recipients)
+        Dim mail = smtp.Data.ToString()
+        Assert.Contains($"Subject: QuateTor Server: Fehler im Job {brokenId}", mail)
+        ' The job's log, found where the server's logging writes it, goes with the mail.
+        Assert.Contains($"name={brokenId}.dpslog", mail)
+    End Sub
+
+    ''' <summary>The options dialog, opened as the start window opens it: its global page is read from the database, edited and saved with OK.</summary>
+    <Fact>
+    Public Sub OptionsFormSavesTheSettings()
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        Using form As New QuateTor.OptionsForm(New QuateTor.QuateTorServerSettings(Instance), Environment.MachineName)
+            form.Show()
+            Dim control = Function(name As String) form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+            Dim tree = CType(control("tvOptions"), TreeView)
+            tree.SelectedNode = tree.Nodes("nodeRuntime").Nodes("nodeRuntimeGlobal")
+            CType(control("txtJobpath"), TextBox).Text = Path.Combine(_dir, "jobs")
+            CType(control("txtTimerintervall"), NumericUpDown).Value = 2
+            CType(control("txtGlobalTimeout"), TextBox).Text = "90"
+            CType(control("cmdOK"), Button).PerformClick()
+            Assert.Equal(DialogResult.OK, form.DialogResult)
+        End Using
+        Dim settings As New QuateTor.QuateTorServerSettings(Instance)
+        Assert.Equal(90, settings.GlobalTimeout)
+        Dim interval = "", jobPath = ""
+        Dim db As New QuateTor.QuateTorDatabase(settings)
+        db.GetConfigValue("TIMERINTERVALL", "GLOBAL", interval, "")
+        db.GetConfigValue("JOBPATH", "GLOBAL", jobPath, "")
+        Assert.Equal({"2000", Path.Combine(_dir, "jobs")}, {interval, jobPath})
+    End Sub
+
+    ''' <summary>A daily timer queues its job at its minute, not before, and not again while that row waits.</summary>
+    <Fact>
+    Public Sub DailyTimerQueuesItsJobAtItsTime()
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        Job("Timed")
+        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
+        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""01/01/2020 06:30:00"" Every=""1"" Repeat=""1"" Parameter="""" Machine="""" /></QuateTorTimer>")
+        Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
+        Dim queued = Function() Query("SELECT JOB_GETDATE, JOB_GETTIME FROM JOBLIST WHERE JOB_NAME = 'Timed'").Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)} {r(1)}").ToArray()
+        timers.Tick(#3/4/2024 6:29:59 AM#)
+        Assert.Empty(queued())
+        timers.Tick(#3/4/2024 6:30:20 AM#)
+        timers.Tick(#3/4/2024 6:30:40 AM#)
+        Assert.Equal({"04.03.2024 06:30"}, queued())
     End Sub
 
 End Class
