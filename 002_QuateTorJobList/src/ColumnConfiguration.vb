@@ -22,7 +22,7 @@ Public Class ColumnConfiguration
             New DataGridViewTextBoxColumn With {.DataPropertyName = "Name", .HeaderText = My.Resources.Language.ColumnConfiguration_dgvColumns_colName, .ReadOnly = True},
             New DataGridViewCheckBoxColumn With {.DataPropertyName = "Visible", .HeaderText = My.Resources.Language.ColumnConfiguration_dgvColumns_colVisible},
             New DataGridViewTextBoxColumn With {.DataPropertyName = "SortOrder", .HeaderText = My.Resources.Language.ColumnConfiguration_dgvColumns_colSortOrder},
-            New DataGridViewComboBoxColumn With {.DataPropertyName = "SortType", .HeaderText = My.Resources.Language.ColumnConfiguration_dgvColumns_colSortType,
+            New DataGridViewComboBoxColumn With {.CellTemplate = New ComboBoxValueCell, .DataPropertyName = "SortType", .HeaderText = My.Resources.Language.ColumnConfiguration_dgvColumns_colSortType,
                                                  .DataSource = sortTypes, .DisplayMember = "DisplayMember", .ValueMember = "ValueMember", .ValueType = GetType(Column.SortTypeEnum)})
         Controls.Add(dgvColumns)
         Controls.Add(New Label With {.Text = My.Resources.Language.ColumnConfiguration_lblCaption, .Dock = DockStyle.Top, .Height = 20, .Font = New Font(Font, FontStyle.Bold)})

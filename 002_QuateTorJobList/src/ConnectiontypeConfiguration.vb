@@ -29,6 +29,7 @@ Public Class ConnectiontypeConfiguration
         Me.lblCaption.Text = My.Resources.Language.ConnectiontypeConfiguration_lblCaption
         Me.colName.HeaderText = My.Resources.Language.ConnectiontypeConfiguration_dgvColumns_colName
         Me.colStandardjob.HeaderText = My.Resources.Language.ConnectiontypeConfiguration_dgvColumns_colStandardjob
+        Me.colStandardjob.CellTemplate = New ComboBoxValueCell
     End Sub
 
 #End Region
@@ -222,7 +223,8 @@ Public Class ConnectiontypeConfiguration
         If TypeOf dgvConnectiontypes.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
             ' Checkbox edits are written into JobGuids on validation. Changed is raised only when
             ' membership actually changes.
-            Dim isChecked As Boolean = dgvConnectiontypes.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+            ' The edited value: Mono raises CellValidated before it writes it to the cell.
+            Dim isChecked As Boolean = dgvConnectiontypes.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue
             Dim rowObject As Connectiontype = TryCast(dgvConnectiontypes.Rows(e.RowIndex).DataBoundItem, Connectiontype)
             Dim columnObject As String = dgvConnectiontypes.Columns(e.ColumnIndex).Tag
 

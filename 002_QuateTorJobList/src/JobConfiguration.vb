@@ -22,6 +22,8 @@ Public Class JobConfiguration
         Me.colRequired.HeaderText = My.Resources.Language.JobConfiguration_dgvParameters_colRequired
         Me.colCell.HeaderText = My.Resources.Language.JobConfiguration_dgvParameters_colCell
         Me.colCellAutosize.HeaderText = My.Resources.Language.JobConfiguration_dgvParameters_colCellAutosize
+        Me.colParameterOrder.CellTemplate = New ComboBoxValueCell
+        Me.colControlType.CellTemplate = New ComboBoxValueCell
     End Sub
 
     Public Function EndEdit(ByVal message As Boolean) As Boolean
@@ -350,6 +352,8 @@ Public Class JobConfiguration
 
         Select Case e.ColumnIndex
             Case colParameterOrder.Index
+                ' Mono raises CellValidated before it writes the edited value to the parameter.
+                param.ExportOrder = CInt(Val(dgvParameters.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue))
                 ' The edited parameter is locked so it keeps the chosen position and the others
                 ' move around it. A blank choice (0) locks nothing and only closes gaps.
                 Dim lockedCols As New List(Of Parameter)

@@ -8,7 +8,7 @@ Imports Xunit
 ''' the trial notice of the licence (the licence stand-in refuses every key); these are the commands
 ''' behind it, called as its menu calls them.
 ''' </summary>
-Public Class AdminTests
+Partial Public Class AdminTests
     Implements IDisposable
 
     Private ReadOnly _db As New JobListDatabase
