@@ -110,18 +110,8 @@ Public Class Addin
                         End If
 
                     Case MsgBoxResult.No
-                        Dim testDlg As New Microsoft.Win32.OpenFileDialog()
-                        testDlg.Title = My.Resources.Language.FileDialogConfig_Title
-                        testDlg.Filter = My.Resources.Language.FileDialogConfig_Filter
-                        testDlg.ShowReadOnly = False
-                        testDlg.ValidateNames = True
-                        testDlg.CheckFileExists = True
-                        If Not String.IsNullOrEmpty(newPath) Then
-                            testDlg.InitialDirectory = newPath
-                        End If
-
-                        If testDlg.ShowDialog().GetValueOrDefault() Then
-                            Dim path As String = IO.Path.GetDirectoryName(testDlg.FileName)
+                        Dim path As String = SelectFileFolder(My.Resources.Language.FileDialogConfig_Title, My.Resources.Language.FileDialogConfig_Filter, newPath)
+                        If path <> "" Then
 
                             ' The folder of the picked file must hold a valid global config.
                             ' Otherwise the command stops and nothing is saved.
@@ -131,7 +121,6 @@ Public Class Addin
                             JobListSettings.Save()
 
                         End If
-                        testDlg = Nothing
                     Case MsgBoxResult.Cancel
                         Exit Sub
                 End Select
@@ -182,13 +171,7 @@ Public Class Addin
                                 options.SelectedExtensions.Add(extension.ToUpper)
                             Next
 
-                            Dim addWindow = New MainWindow(options)
-                            ' The vault window becomes the owner, so the dialog centres on it
-                            ' and stays in front.
-                            Dim interopHelper As New Interop.WindowInteropHelper(addWindow) With {.Owner = CType(poCmd.mlParentWnd, IntPtr)}
-                            addWindow.ShowDialog()
-
-                            If Not addWindow.DialogResult Then
+                            If Not ShowAddWindow(options, poCmd.mlParentWnd) Then
                                 Exit Sub
                             End If
                             ' The user's choices are saved before any file is processed, so
@@ -199,9 +182,7 @@ Public Class Addin
                             JobListUserSettings.ConsolidateFiles = options.ConsolidateFiles
                             JobListUserSettings.Save()
 
-                            Dim progressDlg = New ProgressWindow()
-                            Dim progressInteropHelper As New Interop.WindowInteropHelper(progressDlg) With {.Owner = CType(poCmd.mlParentWnd, IntPtr)}
-                            progressDlg.Show()
+                            Dim progressDlg = ShowProgressWindow(poCmd.mlParentWnd)
 
                             ' Only the column layout of JobList_Files is needed. The rows are
                             ' filled from the references.
@@ -261,6 +242,48 @@ Public Class Addin
     End Sub
 
     ''' <summary>
+    ''' The WPF file dialog of the config file and the programs, in a method of its own so that
+    ''' the commands run where WPF is missing. Returns the picked file's folder, or "" when the
+    ''' dialog is cancelled.
+    ''' </summary>
+    Private Function SelectFileFolder(title As String, filter As String, initialDirectory As String) As String
+        Dim testDlg As New Microsoft.Win32.OpenFileDialog()
+        testDlg.Title = title
+        testDlg.Filter = filter
+        testDlg.ShowReadOnly = False
+        testDlg.ValidateNames = True
+        testDlg.CheckFileExists = True
+        If Not String.IsNullOrEmpty(initialDirectory) Then
+            testDlg.InitialDirectory = initialDirectory
+        End If
+
+        If testDlg.ShowDialog().GetValueOrDefault() Then
+            Return IO.Path.GetDirectoryName(testDlg.FileName)
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' The WPF windows of Add file, in methods of their own so that OnCmd runs where WPF is
+    ''' missing: the options window (its DialogResult) and the progress window (shown).
+    ''' </summary>
+    Private Function ShowAddWindow(options As AddOptions, parentWnd As Integer) As Boolean?
+        Dim addWindow = New MainWindow(options)
+        ' The vault window becomes the owner, so the dialog centres on it
+        ' and stays in front.
+        Dim interopHelper As New Interop.WindowInteropHelper(addWindow) With {.Owner = CType(parentWnd, IntPtr)}
+        addWindow.ShowDialog()
+        Return addWindow.DialogResult
+    End Function
+
+    Private Function ShowProgressWindow(parentWnd As Integer) As Object
+        Dim progressDlg = New ProgressWindow()
+        Dim progressInteropHelper As New Interop.WindowInteropHelper(progressDlg) With {.Owner = CType(parentWnd, IntPtr)}
+        progressDlg.Show()
+        Return progressDlg
+    End Function
+
+    ''' <summary>
     ''' Looks for the viewer first in the given folder, then in the locally stored program
     ''' folder, then asks the user. Returns the folder, or "" when the dialog is cancelled. A
     ''' picked folder is not saved.
@@ -278,23 +301,7 @@ Public Class Addin
 
         'Prüfen ob eine gültige .exe für JobList im Vaultlocal Ordner liegt 
         If String.IsNullOrEmpty(pathToProgram) OrElse Not (IO.File.Exists(IO.Path.Combine(pathToProgram, "QuateTor.JobList.Gui.exe"))) Then
-            Dim testDlg As New Microsoft.Win32.OpenFileDialog()
-            testDlg.Title = My.Resources.Language.FileDialogGui_Title
-            testDlg.Filter = My.Resources.Language.FileDialogGui_Filter
-            testDlg.ShowReadOnly = False
-            testDlg.ValidateNames = True
-            testDlg.CheckFileExists = True
-            If Not String.IsNullOrEmpty(pathToProgram) Then
-                testDlg.InitialDirectory = pathToProgram
-            End If
-
-            If testDlg.ShowDialog().GetValueOrDefault() Then
-                Return IO.Path.GetDirectoryName(testDlg.FileName)
-            Else
-                testDlg = Nothing
-            End If
-
-
+            Return SelectFileFolder(My.Resources.Language.FileDialogGui_Title, My.Resources.Language.FileDialogGui_Filter, pathToProgram)
         Else
             Return pathToProgram
         End If
@@ -319,22 +326,7 @@ Public Class Addin
 
         'Prüfen ob eine gültige .exe für JobList im Vaultlocal Ordner liegt 
         If String.IsNullOrEmpty(pathToProgram) OrElse Not (IO.File.Exists(IO.Path.Combine(pathToProgram, "QuateTor.JobList.Admin.exe"))) Then
-            Dim testDlg As New Microsoft.Win32.OpenFileDialog()
-            testDlg.Title = My.Resources.Language.FileDialogAdmin_Title
-            testDlg.Filter = My.Resources.Language.FileDialogAdmin_Filter
-            testDlg.ShowReadOnly = False
-            testDlg.ValidateNames = True
-            testDlg.CheckFileExists = True
-            If Not String.IsNullOrEmpty(pathToProgram) Then
-                testDlg.InitialDirectory = pathToProgram
-            End If
-
-            If testDlg.ShowDialog().GetValueOrDefault() Then
-                Return IO.Path.GetDirectoryName(testDlg.FileName)
-            Else
-                testDlg = Nothing
-            End If
-
+            Return SelectFileFolder(My.Resources.Language.FileDialogAdmin_Title, My.Resources.Language.FileDialogAdmin_Filter, pathToProgram)
         Else
             Return pathToProgram
         End If

@@ -85,4 +85,68 @@ Public Class AddinTests
         Assert.Equal(2, JobList.ReadJobListWithColumns("anna").Rows.Count)
     End Sub
 
+    ''' <summary>
+    ''' The vault menu's commands as the vault client runs them, with the program folder set on this
+    ''' computer (stand-in programs that wait) and the global configuration in the vault dictionary.
+    ''' Add file runs up to its options window, a WPF window, which cannot open here.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuCommandsStartTheJobListProgramsOfTheProgramFolder()
+        Dim addin As IEdmAddIn5 = New Global.QuateTor.JobList.Addin.Addin
+        addin.GetAddInInfo(New EdmAddInInfo, _vault, New EdmCmdMgr)
+        Dim programs = Directory.CreateDirectory(Path.Combine(_db.Folder, "programs")).FullName
+        For Each exe In {"QuateTor.JobList.Gui.exe", "QuateTor.JobList.Admin.exe"}
+            File.WriteAllText(Path.Combine(programs, exe), "#!/bin/sh" & vbLf & "sleep 20" & vbLf)
+            Process.Start("chmod", "+x " & Path.Combine(programs, exe)).WaitForExit()
+        Next
+        JobListSettings.PathToProgram = programs
+        JobListSettings.Save()
+        _vault.GetDictionary("QuateTor.JobList", True).StringSetAt("JobListGlobalConfigPath", _db.Folder)
+        JobListSettings.PathToConfig = ""
+        JobListSettings.Save()
+        Dim part = AddFile("bolt.sldprt", "Bolt M8")
+        Dim started As New List(Of Process)
+        Dim messages As New List(Of String)
+        Dim closer As New Timer With {.Interval = 100}
+        AddHandler closer.Tick, Sub()
+                                    For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name.Contains("MessageBox")).ToList
+                                        messages.Add(CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                        box.Close()
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            For Each cmd In {1130, 1140, 1150}
+                addin.OnCmd(New EdmCmd With {.mpoVault = _vault, .meCmdType = EdmCmdType.EdmCmd_Menu, .mlCmdID = cmd},
+                            {New EdmCmdData With {.mlObjectID1 = part.ID, .mlObjectID3 = _vault.RootFolder.ID, .mbsStrData1 = part.Name}})
+            Next
+            ' The dictionary's configuration is this computer's now.
+            Assert.Equal(_db.Folder, JobListSettings.PathToConfig)
+            ' Add file: the database and the program are there; the options window is not.
+            Assert.Contains("PresentationFramework", Assert.Single(messages))
+            For Each args In {"QuateTor.JobList.Gui.exe" & vbNullChar & "anna", "QuateTor.JobList.Admin.exe" & vbNullChar & "/Vault" & vbNullChar & "Test"}
+                Dim commandLine = programs & Path.DirectorySeparatorChar & args & vbNullChar
+                Dim p As Process = Nothing
+                For i = 1 To 100
+                    p = Process.GetProcesses().FirstOrDefault(Function(x) AddinTests.CommandLine(x).EndsWith(commandLine))
+                    If p IsNot Nothing Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.NotNull(p)
+                started.Add(p)
+            Next
+        Finally
+            closer.Stop()
+            started.ForEach(Sub(p) p.Kill())
+        End Try
+    End Sub
+
+    Private Shared Function CommandLine(p As Process) As String
+        Try
+            Return File.ReadAllText($"/proc/{p.Id}/cmdline")
+        Catch
+            Return ""
+        End Try
+    End Function
+
 End Class
