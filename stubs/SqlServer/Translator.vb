@@ -237,7 +237,78 @@ Namespace SqlServer
                 Next
                 Return list
             End If
+            If first = "UPDATE" Then s = UpdateFrom(s)
             Return New List(Of String) From {Translate(s, session)}
+        End Function
+
+        ''' <summary>T-SQL's "UPDATE x SET .. FROM a x [INNER] JOIN b y ON c [WHERE w]", x a table of the FROM (by its
+        ''' alias or name), as SQLite's "UPDATE a AS x SET .. FROM b AS y WHERE (c) AND (w)": x leaves the FROM, the ON
+        ''' conditions of inner joins go to the WHERE, and the SET columns lose their "x." prefix.</summary>
+        Private Function UpdateFrom(s As List(Of Token)) As List(Of Token)
+            Dim depth = 0, setAt = -1, fromAt = -1, whereAt = s.Count
+            For i = 1 To s.Count - 1
+                If s(i).IsOp("(") Then depth += 1
+                If s(i).IsOp(")") Then depth -= 1
+                If depth <> 0 Then Continue For
+                If s(i).Upper = "SET" AndAlso setAt < 0 Then setAt = i
+                If s(i).Upper = "FROM" AndAlso setAt > 0 AndAlso fromAt < 0 Then fromAt = i
+                If s(i).Upper = "WHERE" AndAlso fromAt > 0 AndAlso whereAt = s.Count Then whereAt = i
+            Next
+            If setAt < 2 OrElse fromAt < 0 Then Return s
+            ' the FROM's tables, each with the join words before it and its ON condition
+            Dim joins = {"INNER", "LEFT", "RIGHT", "FULL", "CROSS", "OUTER", "JOIN"}
+            Dim sources As New List(Of (Join As List(Of Token), Table As List(Of Token), [On] As List(Of Token)))
+            sources.Add((New List(Of Token), New List(Of Token), Nothing))
+            depth = 0
+            For i = fromAt + 1 To whereAt - 1
+                Dim t = s(i), cur = sources.Last()
+                If t.IsOp("(") Then depth += 1
+                If t.IsOp(")") Then depth -= 1
+                Dim joinWord = depth = 0 AndAlso (t.IsOp(",") OrElse joins.Contains(t.Upper))
+                If joinWord AndAlso cur.Table.Count = 0 Then
+                    cur.Join.Add(t)
+                ElseIf joinWord AndAlso t.Upper <> "OUTER" Then
+                    sources.Add((New List(Of Token) From {t}, New List(Of Token), Nothing))
+                ElseIf depth = 0 AndAlso t.Upper = "ON" AndAlso cur.On Is Nothing Then
+                    sources(sources.Count - 1) = (cur.Join, cur.Table, New List(Of Token))
+                Else
+                    Call If(cur.On, cur.Table).Add(t)
+                End If
+            Next
+            Dim target = s(setAt - 1).Name
+            Dim k = sources.FindIndex(Function(x) x.Table.Count > 0 AndAlso x.Table.Last().Name.Equals(target, StringComparison.OrdinalIgnoreCase))
+            If k < 0 Then Return s
+            Dim inner = Function(j As List(Of Token)) Not j.Any(Function(x) {"LEFT", "RIGHT", "FULL"}.Contains(x.Upper))
+            Dim conditions As New List(Of List(Of Token))
+            Dim result = Words("UPDATE")
+            Dim table = sources(k).Table
+            result.AddRange(table)
+            If table.Count > 1 AndAlso Not table(table.Count - 2).IsOp(".") AndAlso table(table.Count - 2).Upper <> "AS" Then result.Insert(result.Count - 1, New Token(TokenKind.Word, "AS"))
+            If sources(k).On IsNot Nothing Then conditions.Add(sources(k).On)
+            sources.RemoveAt(k)
+            result.Add(s(setAt))
+            For Each item In Items(s, setAt + 1, fromAt)
+                If result.Last().Upper <> "SET" Then result.Add(New Token(TokenKind.Op, ","))
+                result.AddRange(If(item.Count > 2 AndAlso item(0).Name.Equals(target, StringComparison.OrdinalIgnoreCase) AndAlso item(1).IsOp("."), item.Skip(2), item))
+            Next
+            For i = 0 To sources.Count - 1
+                result.AddRange(If(i = 0, Words("FROM"), If(inner(sources(i).Join), Words(","), sources(i).Join)))
+                result.AddRange(sources(i).Table)
+                If sources(i).On Is Nothing Then Continue For
+                If i > 0 AndAlso Not inner(sources(i).Join) Then
+                    result.AddRange(Words("ON"))
+                    result.AddRange(sources(i).On)
+                Else
+                    conditions.Add(sources(i).On)
+                End If
+            Next
+            If whereAt < s.Count Then conditions.Add(s.Skip(whereAt + 1).ToList())
+            For i = 0 To conditions.Count - 1
+                result.AddRange(Words(If(i = 0, "WHERE", "AND"), "("))
+                result.AddRange(conditions(i))
+                result.Add(New Token(TokenKind.Op, ")"))
+            Next
+            Return result
         End Function
 
         Private Function Words(ParamArray texts As String()) As List(Of Token)

@@ -43,6 +43,33 @@ Public Class SwoodHostTests
         Assert.NotNull(report(False).Error)
     End Sub
 
+    ''' <summary>BomImport: the report of the open assembly (its message box answered OK), the SWOOD import and the BOM table
+    ''' into the task; the SWOOD row of the same Attribute01/02 (the assembly) overwrites all attributes of its BOM row.</summary>
+    <Fact>
+    Public Sub BomImportJoinsTheReportIntoTheBom()
+        Dim dir = TempDir()
+        Dim asm = Path.Combine(dir, "Schrank.SLDASM"), template = Path.Combine(dir, "bom.sldbomtbt")
+        File.WriteAllText(asm, $"<Document Type=""2""><Property Name=""Name"" Type=""30"" Value=""Schrank""/><Property Name=""Konfiguration"" Type=""30"" Value=""Standard""/>
+            <Property Name=""Kunde"" Type=""30"" Value=""Meier""/><Configuration Name=""Standard""/><Component Name=""Seite-1"" Path=""{Path.Combine(dir, "Seite.SLDPRT")}"" Configuration=""Standard""/></Document>")
+        File.WriteAllText(template, "")
+        Dim host As New SldWorksClass
+        host.LoadAddIn(AddinFile)
+        host.OpenDoc6(asm, 2, 0, "", 0, 0)
+        Dim box As String = Nothing
+        Answer(Sub(f)
+                   box = f.Text
+                   CType(f.AcceptButton, Windows.Forms.Button).PerformClick()
+               End Sub)
+        Dim run As New SwoodJob(dir, DatasourceStep(),
+            Sw("BomImport", "ReportPath", Path.Combine(dir, "report"), "SwoodMetaDataAlias", "Dateiname" & vbCrLf & "Konfigurationsname", "CreateBomTable", "Always",
+               "BomTableTemplate", template, "BomTableMainAssemblyProperties", "Name" & vbCrLf & "Konfiguration" & vbCrLf & "Kunde",
+               "BomTableMetaDataAlias", "PART NUMBER" & vbCrLf & "ITEM NO." & vbCrLf & "QTY.", "BomTableParentChildAlias", "QTY.", "Datasource", "%DS%", "DpsTaskId", "%TASK%"))
+        host.ExitApp()
+        Assert.Null(run.Error)
+        Assert.Equal("Create report", box)
+        Assert.Equal({"Schrank:Standard:", "Seite:1:1"}, Rows("MetaData", CStr(run.Var("TASK"))).Rows.Cast(Of DataRow).Select(Function(r) $"{r("Attribute01")}:{r("Attribute02")}:{r("Attribute03")}").ToArray)
+    End Sub
+
     ''' <summary>MaterialImport reads the SWOOD library (helper, mode 1) into rows by the alias sets;
     ''' MaterialExport writes the rows back as the library (helper, mode 0): Overwrite keeps only what the rows hold.</summary>
     <Fact>
