@@ -622,7 +622,7 @@ Public Class AdminForm
 
         End Select
         newNode.Image = pict
-        node.Nodes.Add(newNode)
+        NodeAddWithFolders(node, newNode, TryCast(item, Action)?.Folder)
 
         Return newNode
     End Function
@@ -654,7 +654,7 @@ Public Class AdminForm
             Case TypeOf item Is Icon
 
                 ' check for usage in 
-                If IconUsed(NodeClasses, CType(item, Icon)) Then
+                If IconUsed(NodeClasses, CType(item, Icon)) OrElse IconUsed(NodeActions, CType(item, Icon)) Then
                     MsgBox(Language.Msg_IconInUse, MsgBoxStyle.Information, Language.Global_Title)
 
                 ElseIf MsgBox(Language.Msg_DeleteIcon,
@@ -927,7 +927,7 @@ Public Class AdminForm
         If node.Nodes _
             .Cast(Of Object) _
             .Select(Function(n) CType(n, Node)) _
-            .Where(Function(n) n.Tag IsNot Nothing AndAlso (TypeOf n.Tag Is Icon AndAlso TryCast(n.Tag, Icon) Is ico)).Count() > 0 Then
+            .Where(Function(n) n.Tag IsNot Nothing AndAlso (TypeOf n.Tag Is Icon AndAlso TryCast(n.Tag, Icon) Is ico OrElse ico.Guid.Equals(If(TryCast(n.Tag, [Class])?.IconGuid, TryCast(n.Tag, Action)?.IconGuid)))).Count() > 0 Then
             ' icon used: 
             Return True
         ElseIf node IsNot Nothing AndAlso
