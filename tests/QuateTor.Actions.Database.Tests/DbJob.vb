@@ -9,6 +9,7 @@ Imports SOLROTIA.FrameWork.Common.DPSTools
 ''' for a test run through the engine.
 ''' </summary>
 Friend Class DbJob
+    Inherits JobRun
 
     Public Shared ReadOnly Server As String
     Public Const Database As String = "QuateTor"
@@ -22,18 +23,12 @@ Friend Class DbJob
         If Global.SOLROTIA.FrameWork.Common.DPSTools.Database.Create(Server, Database, False, "sa", "x", Global.SOLROTIA.FrameWork.Common.DPSTools.Database.SolrotiaTool.Server, ex) <> 0 Then Throw ex
     End Sub
 
-    Public ReadOnly Job As Job
-    Public [Error] As Exception
-
-    ''' <summary>A step: its assembly, action type and properties (name, value, ...).</summary>
-    Public Shared Function [Step](assembly As String, type As String, ParamArray props As Object()) As XElement
-        Dim p As New XElement("Properties")
-        For i = 0 To props.Length - 1 Step 2
-            p.Add(New XElement(CStr(props(i)), Convert.ToString(props(i + 1), Globalization.CultureInfo.InvariantCulture)))
-        Next
-        Return New XElement("Action", New XElement("Title", type), New XElement("Enabled", "True"),
-                            New XElement("AssemblyName", assembly), New XElement("ActionType", type), p)
-    End Function
+    ''' <summary>The error the job ended with, Nothing when it ended well.</summary>
+    Public Shadows ReadOnly Property [Error] As Exception
+        Get
+            Return Completed?.Error
+        End Get
+    End Property
 
     ''' <summary>The Datasource step of the database actions, pointing at the replacement.</summary>
     Public Shared Function DatasourceStep() As XElement
@@ -43,38 +38,7 @@ Friend Class DbJob
 
     ''' <summary>Writes the steps as a .dpsjob file in the folder and runs it through the engine.</summary>
     Public Sub New(folder As String, ParamArray steps As XElement())
-        Dim root As New XElement("SOLROTIAJob", New XAttribute("Version", "7"), New XAttribute("Culture", "en-US"))
-        For i = 0 To steps.Length - 1
-            steps(i).AddFirst(New XElement("ID", i + 1), New XElement("Parent", ""))
-            root.Add(steps(i))
-        Next
-        Dim file = Path.Combine(folder, "test.dpsjob")
-        ' Line breaks inside property values are kept as written (CR LF), as in a job file saved on Windows.
-        Using w = Xml.XmlWriter.Create(file, New Xml.XmlWriterSettings With {.NewLineHandling = Xml.NewLineHandling.Entitize, .Indent = True})
-            root.Save(w)
-        End Using
-        Job = JobFile.Load(file, False)
-        ' A job file holds passwords encrypted: they are set on the loaded steps as the editor would.
-        For i = 0 To steps.Length - 1
-            Dim instance = Job.ActionItems(i).ActionInstance
-            For Each p In steps(i).Element("Properties").Elements()
-                Dim pi = instance.GetType().GetProperty(p.Name.LocalName)
-                If pi?.GetCustomAttributes(GetType(ComponentModel.PasswordPropertyTextAttribute), True).Length > 0 Then pi.SetValue(instance, p.Value)
-            Next
-        Next
-        Job.Async = False
-        AddHandler Job.Completed, Sub(s, e) [Error] = e.Error
-        Job.Run()
+        MyBase.New(Load(folder, steps))
     End Sub
-
-    Public Function Var(name As String) As Object
-        Return Job.RunContext.Variable.Get(name)
-    End Function
-
-    Public Shared Function TempDir() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "qt-db-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
 
 End Class

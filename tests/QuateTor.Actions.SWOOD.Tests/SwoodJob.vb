@@ -9,6 +9,7 @@ Imports SOLROTIA.FrameWork.Common.DPSTools
 ''' engine. The test data (SWOOD XML, control files) lies in out/SwoodTestData.
 ''' </summary>
 Friend Class SwoodJob
+    Inherits JobRun
 
     Public Shared ReadOnly Server As String
     Public Const Database As String = "Swood"
@@ -23,21 +24,16 @@ Friend Class SwoodJob
         If Global.SOLROTIA.FrameWork.Common.DPSTools.Database.Create(Server, Database, False, "sa", "x", Global.SOLROTIA.FrameWork.Common.DPSTools.Database.DpsTool.Swood, ex) <> 0 Then Throw ex
     End Sub
 
-    Public ReadOnly Job As Job
-    Public [Error] As Exception
+    ''' <summary>The error the job ended with, Nothing when it ended well.</summary>
+    Public Shadows ReadOnly Property [Error] As Exception
+        Get
+            Return Completed?.Error
+        End Get
+    End Property
 
     ''' <summary>A step of the SWOOD actions: its action type and properties (name, value, ...).</summary>
-    Public Shared Function Sw(type As String, ParamArray props As Object()) As XElement
+    Public Shared Shadows Function Sw(type As String, ParamArray props As Object()) As XElement
         Return [Step]("QuateTor.Actions.SWOOD", type, props)
-    End Function
-
-    Public Shared Function [Step](assembly As String, type As String, ParamArray props As Object()) As XElement
-        Dim p As New XElement("Properties")
-        For i = 0 To props.Length - 1 Step 2
-            p.Add(New XElement(CStr(props(i)), Convert.ToString(props(i + 1), Globalization.CultureInfo.InvariantCulture)))
-        Next
-        Return New XElement("Action", New XElement("Title", type), New XElement("Enabled", "True"),
-                            New XElement("AssemblyName", assembly), New XElement("ActionType", type), p)
     End Function
 
     ''' <summary>The Datasource step of the database actions, pointing at the replacement (variable DS).</summary>
@@ -48,26 +44,8 @@ Friend Class SwoodJob
 
     ''' <summary>Writes the steps as a .dpsjob file in the folder and runs it through the engine.</summary>
     Public Sub New(folder As String, ParamArray steps As XElement())
-        Dim root As New XElement("SOLROTIAJob", New XAttribute("Version", "7"), New XAttribute("Culture", "en-US"))
-        For i = 0 To steps.Length - 1
-            steps(i).AddFirst(New XElement("ID", i + 1), New XElement("Parent", ""))
-            root.Add(steps(i))
-        Next
-        Dim file = Path.Combine(folder, "test.dpsjob")
-        ' Entitized line breaks keep the CR LF of multi-line properties (alias lists) through the job file.
-        Using w = Xml.XmlWriter.Create(file, New Xml.XmlWriterSettings With {.NewLineHandling = Xml.NewLineHandling.Entitize})
-            root.Save(w)
-        End Using
-        Job = JobFile.Load(file, False)
-        If Job.HasNotLoadedActions() Then Throw New InvalidOperationException("A step's action was not found.")
-        Job.Async = False
-        AddHandler Job.Completed, Sub(s, e) [Error] = e.Error
-        Job.Run()
+        MyBase.New(Load(folder, steps))
     End Sub
-
-    Public Function Var(name As String) As Object
-        Return Job.RunContext.Variable.Get(name)
-    End Function
 
     ''' <summary>The rows of a task as the SQL Server replacement holds them.</summary>
     Public Shared Function Rows(table As String, task As String) As DataTable
@@ -77,12 +55,6 @@ Friend Class SwoodJob
             da.Fill(dt)
         End Using
         Return dt
-    End Function
-
-    Public Shared Function TempDir() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "qt-swood-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Return dir
     End Function
 
 End Class

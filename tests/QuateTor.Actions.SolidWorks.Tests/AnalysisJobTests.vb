@@ -81,9 +81,8 @@ Public Class AnalysisJobTests
                  <Component Name="Nut-1" Path="Nut.SLDPRT"/><Component Name="Nut-2" Path="Nut.SLDPRT"/>
              </Document>.Save(asm)
         File.WriteAllText(template, "")
-        Dim datasource = JobRun.Sw("Datasource", "Connector", "MicrosoftSqlServer", "Server", Server, "Database", "QuateTor",
-                                   "IntegratedSecurity", "False", "User", "sa", "Password", "x", "Datasource", "%DS%")
-        datasource.Element("AssemblyName").Value = "QuateTor.Actions.Database"
+        Dim datasource = JobRun.Step("QuateTor.Actions.Database", "Datasource", "Connector", "MicrosoftSqlServer", "Server", Server, "Database", "QuateTor",
+                                     "IntegratedSecurity", "False", "User", "sa", "Password", "x", "Datasource", "%DS%")
         Dim run As New JobRun(datasource, JobRun.Sw("OpenSWX", "AddIns", "False"), JobRun.Sw("OpenDoc", "FilePath", asm),
                               JobRun.Sw("BomTableToTempDb", "Datasource", "%DS%", "CreateBomTable", "Always", "BomTableTemplate", template,
                                         "BomType", "IndentedNumberingTypeDetailed", "MainAssemblyProperties", "Project",

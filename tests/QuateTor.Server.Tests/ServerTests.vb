@@ -112,56 +112,6 @@ Public Class ServerTests
         Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(_dir, "work", "JOB")))
     End Sub
 
-    ''' <summary>A small SMTP server on 127.0.0.1 that takes one mail and keeps the recipients and the data.</summary>
-    Private Class SmtpListener
-        Private ReadOnly _listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Private ReadOnly _session As Task
-        Public ReadOnly Recipients As New List(Of String)
-        Public ReadOnly Data As New Text.StringBuilder
-
-        Public Sub New()
-            _listener.Start()
-            _session = Task.Run(Sub() Serve())
-        End Sub
-
-        Public ReadOnly Property Port As Integer
-            Get
-                Return DirectCast(_listener.LocalEndpoint, Net.IPEndPoint).Port
-            End Get
-        End Property
-
-        Private Sub Serve()
-            Using client = _listener.AcceptTcpClient(), stream = client.GetStream(), reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
-                writer.WriteLine("220 localhost")
-                Do
-                    Dim line As String = reader.ReadLine()
-                    If line Is Nothing Then Exit Do
-                    Dim command As String = line.ToUpperInvariant()
-                    If command.StartsWith("RCPT TO:") Then Recipients.Add(line.Substring(8).Trim("<"c, ">"c, " "c))
-                    If command = "DATA" Then
-                        writer.WriteLine("354 go on")
-                        Do
-                            line = reader.ReadLine()
-                            If line = "." Then Exit Do
-                            Data.AppendLine(line)
-                        Loop
-                        writer.WriteLine("250 queued")
-                    ElseIf command = "QUIT" Then
-                        writer.WriteLine("221 bye")
-                        Exit Do
-                    Else
-                        writer.WriteLine("250 ok")
-                    End If
-                Loop
-            End Using
-            _listener.Stop()
-        End Sub
-
-        Public Sub Wait()
-            _session.Wait(30000)
-        End Sub
-    End Class
-
     <Fact>
     Public Sub FailedJobIsMailedToTheAdmin()
         Dim smtp As New SmtpListener()
@@ -175,7 +125,7 @@ Public Class ServerTests
         ' The server's own logging, from its QuateTor.Server.exe.config (the test runner reads the engine's NLog.config).
         NLog.LogManager.Configuration = New NLog.Config.XmlLoggingConfiguration(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QuateTor.Server.exe.config"))
         Dim server = StartServer()
-        smtp.Wait()
+        smtp.Wait(30000)
         WaitForJobs(server)
         Dim brokenId = Query("SELECT JOB_ID FROM JOBLIST WHERE JOB_NAME = 'Broken'").Rows(0)(0)
         Assert.Equal({"admin@example.org"}, smtp.Recipients)
