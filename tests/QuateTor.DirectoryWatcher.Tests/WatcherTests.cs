@@ -20,6 +20,8 @@ namespace DirectoryWatcher.Tests {
                 Directory.CreateDirectory(Path.GetDirectoryName(settings));
                 File.WriteAllText(settings, "<?xml version=\"1.0\" encoding=\"utf-8\"?><configuration><appSettings><add key=\"License\" value=\"\" /></appSettings></configuration>");
             }
+            // The engine folder as the editor's start records it (QuateTor.Interop.config), where the watcher's quiet 035 finds the engine.
+            Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "QuateTor.Lib.dll")).GetType("QuateTor.QuateTorConfiguration").GetMethod("UpdateInteropPath").Invoke(null, new object[] { "" });
         }
 
         public void Dispose() {
