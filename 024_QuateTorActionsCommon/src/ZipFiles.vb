@@ -147,7 +147,7 @@ Public Class ZipFiles
         Dim pathDirInfo = New DirectoryInfo(pathToDirectory)
 
         For Each fileInfo In pathDirInfo.GetFiles("*.*", SearchOption.AllDirectories)
-            filesDictionary.Add(fileInfo.FullName.Replace(pathDirInfo.Parent.FullName + "\", ""), fileInfo.FullName)
+            filesDictionary.Add(fileInfo.FullName.Replace(pathDirInfo.Parent.FullName + Path.DirectorySeparatorChar, ""), fileInfo.FullName)
         Next
     End Sub
 

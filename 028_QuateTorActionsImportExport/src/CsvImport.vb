@@ -8,7 +8,8 @@ Imports System.Drawing.Design
 Imports System.ComponentModel.Design
 
 ''' <summary>
-''' Each data line of the file becomes one MetaData row and one ParentChild row.
+''' The file becomes one MetaData row, and each data line of it one MetaData row and one
+''' ParentChild row below the file.
 ''' </summary>
 <Action("{701EB8F8-9334-4467-B358-06FD7AC3CDC4}",
   Name:="CsvImport",
@@ -247,6 +248,12 @@ DefaultValue("""")>
       ' At most 50 characters of the file name are kept, and every row of one file shares it as
       ' its parent key.
       If substitutePartProductKey.Length > 50 Then substitutePartProductKey = substitutePartProductKey.Substring(0, 50)
+
+      ' The file itself gets a MetaData row, so the parent that every data row names exists.
+      Dim fileMetaDataRow As DataRow = sCsvContentMetaData.NewRow()
+      fileMetaDataRow("GUID") = sTaskId
+      fileMetaDataRow("DPSGUID") = substitutePartProductKey
+      sCsvContentMetaData.Rows.Add(fileMetaDataRow)
 
       ' rowNumber is 1-based and counts data rows only, since a header line never reaches
       ' sourceTable.

@@ -93,6 +93,20 @@ Public Class FileJobsTests
         Assert.Equal("Es wurde keine Archivdatei angegeben.", New JobRun(Act("ZipFiles", "FilePaths", a)).Error)
     End Sub
 
+    ''' <summary>A folder in the list is packed under its own name with what is under it, beside a loose file.</summary>
+    <Fact>
+    Public Sub ZipFolderJob()
+        Dim dir As String = TempDir(), aus As String = Path.Combine(dir, "aus")
+        IO.File.WriteAllText(Path.Combine(Directory.CreateDirectory(Path.Combine(dir, "Projekt", "Teile")).FullName, "c.txt"), "C")
+        IO.File.WriteAllText(Path.Combine(dir, "Projekt", "p.txt"), "P")
+        IO.File.WriteAllText(Path.Combine(dir, "lose.txt"), "L")
+        Dim run As New JobRun(Act("ZipFiles", "FilePaths", Path.Combine(dir, "lose.txt") & "," & Path.Combine(dir, "Projekt"), "ZipFile", Path.Combine(dir, "archiv")),
+                              Act("UnzipFile", "ZipFile", Path.Combine(dir, "archiv.zip"), "Path", aus))
+        Assert.Null(run.Error)
+        Assert.Equal({"Projekt/Teile/c.txt", "Projekt/p.txt", "lose.txt"},
+                     Directory.GetFiles(aus, "*", SearchOption.AllDirectories).Select(Function(f) f.Substring(aus.Length + 1).Replace("\", "/")).OrderBy(Function(f) f, StringComparer.Ordinal))
+    End Sub
+
     ''' <summary>A sheet is read as formatted German text, starting at A1, with generated column names.</summary>
     <Fact>
     Public Sub ReadExcelFileJob()

@@ -64,12 +64,26 @@ Public Class ImportExportJobsTests
         Dim bom = XDocument.Load(Path.Combine(out, "T1__0.xml"))
         Assert.Equal({"ASM-1 Frame 1", "P-10 Bolt 4", "P-11 Plate 2"}, bom.Descendants("bomrow").Select(Function(r) String.Join(" ", r.Elements("bomcell").Select(Function(c) c.@value))))
         Dim rps = XDocument.Load(Path.Combine(out, "rps.xml"))
-        Assert.Equal({"C-1 Washer; M8", "C-2 Nut"}, rps.Root.Elements("File").Select(Function(f) f.@FileName & " " & f.@Description))
+        ' The CSV file's own MetaData row, without values, comes first.
+        Assert.Equal({" ", "C-1 Washer; M8", "C-2 Nut"}, rps.Root.Elements("File").Select(Function(f) f.@FileName & " " & f.@Description))
         ' The imported file is gone; a task id that is in use already is refused.
         Assert.False(File.Exists(Path.Combine(dir, "bom.xml")))
         WriteBomXml(Path.Combine(dir, "bom.xml"))
         Dim again As New DbJob(dir, DatasourceStep(), Ie("PdmpXmlImport", "Datasource", "%DS%", "DpsTaskId", "T1", "XmlFile", "bom.xml", "MetaDataAlias", Aliases))
         Assert.Equal("The task id is already used.", again.Error.Message)
+    End Sub
+
+    ''' <summary>A CSV file of several rows sorted into levels: the file on top (level 1), its rows below it (level 2).</summary>
+    <Fact>
+    Public Sub CsvImportSortJob()
+        Dim dir = TempDir()
+        File.WriteAllText(Path.Combine(dir, "teile.csv"), String.Join(Environment.NewLine, "Number;Name", "C-1;Washer", "C-2;Nut", "C-3;Bolt"))
+        Dim run As New DbJob(dir, DatasourceStep(),
+            Ie("CsvImport", "Datasource", "%DS%", "DpsTaskId", "S1", "CsvFile", "teile.csv", "TextEncoding", "Utf8WithoutBom"),
+            Ie("Sorter", "SqlServer", Server, "SqlDatabase", DbJob.Database, "SqlUser", "sa", "SqlPassword", "x", "SolrotiaTaskId", "S1"),
+            Query("L", "SELECT COALESCE(Attribute02, DPSGUID), Level FROM MetaData WHERE GUID = 'S1' ORDER BY Level, Attribute02"))
+        Assert.Null(run.Error)
+        Assert.Equal({"teile 1", "C-1 2", "C-2 2", "C-3 2"}, Rows(run, "L"))
     End Sub
 
     ''' <summary>

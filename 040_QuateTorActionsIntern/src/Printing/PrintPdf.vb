@@ -847,9 +847,8 @@ Public Class PrintPdf
                 ' XPdfForm.PageNumber is one-based, matching the stored key.
                 pdfSharpPrintVersion.PageNumber = pageNumberAndSheetFormat.Key
                 Dim page = tempPdfFile.Pages.Add()
-                ' Every page starts as landscape; only A4 pages are switched to portrait after
-                ' their size is set.
-                page.Orientation = PageOrientation.Landscape
+                ' Setting the size makes the page portrait, so the orientation follows it: A4 pages
+                ' stay portrait, every other format is turned to landscape.
                 Select Case pageNumberAndSheetFormat.Value.Name
                     Case DinA0
                         page.Size = GetSelectedScaling(DinA0)
@@ -861,8 +860,8 @@ Public Class PrintPdf
                         page.Size = GetSelectedScaling(DinA3)
                     Case DinA4
                         page.Size = GetSelectedScaling(DinA4)
-                        page.Orientation = PageOrientation.Portrait
                 End Select
+                page.Orientation = If(pageNumberAndSheetFormat.Value.Name = DinA4, PageOrientation.Portrait, PageOrientation.Landscape)
 
                 Dim current As XGraphics = XGraphics.FromPdfPage(page)
                 ' The source page is stretched to fill the whole target page. A formats share a
