@@ -1,7 +1,8 @@
 ''' <summary>
 ''' A combo box cell over a DataTable of DisplayMember/ValueMember rows that shows the text of its value
 ''' and keeps the value of the text chosen, as the combo box cell of .NET does; Mono's shows and keeps
-''' the value as text.
+''' the value as text. Its list is the column's, as .NET's column hands a new DataSource on to its cells;
+''' Mono's keeps it in the template alone, so a cell edited later would offer the list it was made with.
 ''' </summary>
 Friend Class ComboBoxValueCell
     Inherits DataGridViewComboBoxCell
@@ -11,6 +12,12 @@ Friend Class ComboBoxValueCell
         Dim row = table?.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) Object.Equals(r(fromMember).ToString, If(value, "").ToString))
         Return If(row Is Nothing, value, row(toMember))
     End Function
+
+    Public Overrides Sub InitializeEditingControl(rowIndex As Integer, initialFormattedValue As Object, dataGridViewCellStyle As DataGridViewCellStyle)
+        Dim column = TryCast(OwningColumn, DataGridViewComboBoxColumn)
+        If column IsNot Nothing AndAlso column.DataSource IsNot DataSource Then DataSource = column.DataSource
+        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+    End Sub
 
     Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As ComponentModel.TypeConverter, valueTypeConverter As ComponentModel.TypeConverter) As Object
         Return Lookup(formattedValue, DisplayMember, ValueMember)

@@ -22,7 +22,7 @@ Partial Class ConnectiontypeConfiguration
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.dgvConnectiontypes = New System.Windows.Forms.DataGridView()
+        Me.dgvConnectiontypes = New NewRowGrid()
         Me.colName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colStandardjob = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.lblCaption = New System.Windows.Forms.Label()

@@ -189,4 +189,40 @@ Partial Public Class AdminTests
         Assert.Equal({saved.Guid}, JobList.Connectiontypes.Single.JobGuids)
     End Sub
 
+    <Fact>
+    Public Sub NewConnectiontypeAndExportOrdersOneTwoThreeAreSaved()
+        JobList.SaveJob(New Job With {.Name = "Weld", .dt = "Weld"})
+        Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
+        Using closer = Answering(), form As New AdminForm
+            form.Show()
+            Application.DoEvents()
+            Dim tree = Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources")
+            tree.SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
+            Application.DoEvents()
+            Dim parameters = Field(Of DataGridView)(Field(Of JobConfiguration)(form, "JobConfiguration1"), "dgvParameters")
+            For i = 1 To 3
+                Edit(parameters, i - 1, 2, i.ToString)
+            Next
+
+            ' Connection types on a fresh install: typed into the grid's new row, Enter, and the next typed
+            ' where Enter left the current cell.
+            tree.SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeConnecttypes")
+            Application.DoEvents()
+            Dim types = Field(Of DataGridView)(Field(Of ConnectiontypeConfiguration)(form, "ConnectiontypeConfiguration1"), "dgvConnectiontypes")
+            types.Focus()
+            types.CurrentCell = types.Rows(types.NewRowIndex).Cells(0)
+            For Each typed In {"dwg", "pdf"}
+                types.BeginEdit(False)
+                types.EditingControl.Text = typed
+                types.GetType.GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(types, {Keys.Enter})
+                Application.DoEvents()
+            Next
+            Invoke(form, "tsbSave_Click")
+            form.Close()
+        End Using
+        Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
+        Assert.Equal({1, 2, 3}, JobList.Jobs.Single.Parameters.Take(3).Select(Function(p) p.ExportOrder))
+        Assert.Equal({"DWG", "PDF"}, JobList.Connectiontypes.Select(Function(c) c.Name))
+    End Sub
+
 End Class
