@@ -206,6 +206,7 @@ Public Class SwAddin
 		_uiManager = New SolidWorksUiManager(SwApp, _addinId)
 		_uiManager.Initialize(_ioService, _jobs)
 		_uiManager.Activate()
+		AddTaskPane()
 		' This restores the tab visibility saved on disconnect. The keys are swDocumentTypes_e
 		' values stored as integers, and a tab that is not found is skipped.
 		For Each part In AppSettings.MainSettings.TabVisibilties
@@ -229,6 +230,7 @@ Public Class SwAddin
 		Next
 		AppSettings.MainSettings.TabVisibilties = visibleTabState
 		AppSettings.MainSettings.Save()
+		RemoveTaskPane()
 		_uiManager.Remove()
 		_uiManager = Nothing
 		DetachEventHandler()
@@ -260,6 +262,7 @@ Public Class SwAddin
 		' The ProgID must match the registered task pane control, and the result must be a
 		' TaskPaneViewHost or the cast throws.
 		MyTaskPaneHost = DirectCast(_myTaskPaneView.AddControl("JobWorks.SwTaskPane", ""), TaskPaneViewHost)
+		MyTaskPaneHost.SetAddin(Me, _jobs)
 
 	End Sub
 

@@ -34,15 +34,16 @@ Namespace SOLROTIA.FrameWork.Common
             End Get
         End Property
 
-        ''' <summary>Asks for a key for this computer and keeps it when CheckLicenseKey accepts it.</summary>
-        Public Function Register(ByVal culture As Globalization.CultureInfo, ByVal owner As IWin32Window) As Boolean
+        ''' <summary>Asks for a key for this computer and keeps it when CheckLicenseKey accepts it; owner is what the
+        ''' caller has (a window, a view model, an add-in, or Nothing): a window owns the message.</summary>
+        Public Function Register(ByVal culture As Globalization.CultureInfo, ByVal owner As Object) As Boolean
             Dim key = Microsoft.VisualBasic.Interaction.InputBox(_name & Environment.NewLine & "Computer: " & _key1 & Environment.NewLine & Environment.NewLine & "Key:", "Register", _serialNumber)
             If String.IsNullOrEmpty(key) Then Return False
             If New License(_name, _key1, key).CheckLicenseKey() Then
                 _sn = key
                 Return True
             End If
-            MessageBox.Show(owner, "The key is not valid for this computer.", "Register", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(TryCast(owner, IWin32Window), "The key is not valid for this computer.", "Register", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         End Function
 

@@ -13,11 +13,16 @@ Namespace SOLROTIA.FrameWork.SolidWorks
             Using clsidKey = Registry.ClassesRoot.OpenSubKey(progId & "\CLSID")
                 Dim clsid = CStr(clsidKey?.GetValue(""))
                 If String.IsNullOrEmpty(clsid) Then Return Nothing
-                Using server = Registry.ClassesRoot.OpenSubKey("CLSID\" & clsid & "\InprocServer32")
-                    Dim codeBase = CStr(server?.GetValue("CodeBase"))
-                    If String.IsNullOrEmpty(codeBase) Then Return Nothing
-                    Return New Uri(codeBase).LocalPath
-                End Using
+                Return GetPathToClassDll(clsid)
+            End Using
+        End Function
+
+        ''' <summary>The file registered for a class id ("{...}"), or Nothing.</summary>
+        Friend Shared Function GetPathToClassDll(clsid As String) As String
+            Using server = Registry.ClassesRoot.OpenSubKey("CLSID\" & clsid & "\InprocServer32")
+                Dim codeBase = CStr(server?.GetValue("CodeBase"))
+                If String.IsNullOrEmpty(codeBase) Then Return Nothing
+                Return New Uri(codeBase).LocalPath
             End Using
         End Function
 

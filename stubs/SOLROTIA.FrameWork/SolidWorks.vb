@@ -8,10 +8,18 @@ Namespace SOLROTIA.FrameWork.SolidWorks
     ''' <summary>Starts and stops the CAD host.</summary>
     Public NotInheritable Class Application
 
-        ''' <summary>Starts the host (major version, 0 = the registered one) and makes it visible.</summary>
+        ''' <summary>Starts the host (major version, 0 = the registered one) with the add-ins registered with it
+        ''' (HKLM\SOFTWARE\SolidWorks\AddIns\{class id}, the file by the class's COM registration) and makes it visible.</summary>
         Public Shared Function Start(version As UInt16) As SldWorks
             Dim swApp = TryCast(RunningObjects.CreateObject(If(version = 0, "SldWorks.Application", "SldWorks.Application." & version)), SldWorks)
-            If swApp IsNot Nothing Then swApp.Visible = True
+            If swApp Is Nothing Then Return Nothing
+            Using registered = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\SolidWorks\AddIns")
+                For Each clsid In If(registered?.GetSubKeyNames(), New String() {})
+                    Dim file = Addin.GetPathToClassDll(clsid)
+                    If file IsNot Nothing Then swApp.LoadAddIn(file)
+                Next
+            End Using
+            swApp.Visible = True
             Return swApp
         End Function
 
@@ -46,14 +54,20 @@ Namespace SOLROTIA.FrameWork.SolidWorks
             AlreadyLoaded = 3
         End Enum
 
-        ''' <summary>The add-in object by its ProgId or class id; the host loads add-ins it knows on demand.</summary>
+        ''' <summary>The add-in object by its ProgId or class id; the host loads a registered add-in on demand.</summary>
         Public Shared Function GetAddin(progId As String, swApp As SldWorks, ByRef loadError As LoadAddinError) As Object
             If swApp Is Nothing Then
                 loadError = LoadAddinError.AddinNotLoaded
                 Return Nothing
             End If
             Dim addin = swApp.GetAddInObject(progId)
-            loadError = If(addin Is Nothing, LoadAddinError.AddinNotFound, LoadAddinError.NoError)
+            If addin IsNot Nothing Then
+                loadError = LoadAddinError.AlreadyLoaded
+                Return addin
+            End If
+            Dim file = If(GetPathToAddinDll(progId), GetPathToClassDll(progId))
+            If file IsNot Nothing AndAlso swApp.LoadAddIn(file) = 0 Then addin = swApp.GetAddInObject(progId)
+            loadError = If(addin IsNot Nothing, LoadAddinError.NoError, If(file Is Nothing, LoadAddinError.AddinNotFound, LoadAddinError.AddinNotLoaded))
             Return addin
         End Function
 

@@ -1,4 +1,5 @@
-' Stand-in for the CAD host's open specification (SolidWorks.Interop.sldworks DocumentSpecification).
+' Stand-in for the CAD host's open specification (SolidWorks.Interop.sldworks DocumentSpecification) and
+' the import options of a STEP file (ImportStepData) that GetImportFileData hands out for LoadFile4.
 Namespace SolidWorks.Interop.sldworks
 
     Partial Public Interface DocumentSpecification
@@ -28,6 +29,15 @@ Namespace SolidWorks.Interop.sldworks
         Public Property ViewOnly As Boolean Implements DocumentSpecification.ViewOnly
         Public Property [Error] As Integer Implements DocumentSpecification.Error
         Public Property Warning As Integer Implements DocumentSpecification.Warning
+    End Class
+
+    Partial Public Interface ImportStepData
+        Property MapConfigurationData As Boolean
+    End Interface
+
+    Partial Public Class ImportStepDataClass
+        Implements ImportStepData
+        Public Property MapConfigurationData As Boolean Implements ImportStepData.MapConfigurationData
     End Class
 
 End Namespace

@@ -1,6 +1,6 @@
 ' Stand-in for the CAD host's main window and its parts (SolidWorks.Interop.sldworks Frame, ModelWindow,
-' TaskpaneView, UserProgressBar). There is no window: the frame lists a model window per open document,
-' the status bar and progress bar keep their last text and position.
+' TaskpaneView, UserProgressBar). The main window is a hidden form whose handle owns the add-ins' dialogs;
+' the frame lists a model window per open document, the status bar and progress bar keep their last text and position.
 Namespace SolidWorks.Interop.sldworks
 
     Partial Public Interface IFrame
@@ -23,8 +23,12 @@ Namespace SolidWorks.Interop.sldworks
             _app = app
         End Sub
 
+        ''' <summary>The host's main window: a real window, never shown, that owns the add-ins' dialogs.</summary>
+        Private _window As Windows.Forms.Form
+
         Public Function GetHWnd() As Integer Implements IFrame.GetHWnd
-            Return 0
+            If _window Is Nothing Then _window = New Windows.Forms.Form With {.Text = "SOLIDWORKS", .ShowInTaskbar = False}
+            Return _window.Handle.ToInt32()
         End Function
 
         Public ReadOnly Property ModelWindows As Object Implements IFrame.ModelWindows

@@ -202,6 +202,7 @@ Namespace SolidWorks.Interop.sldworks
                     Return Nothing
                 End If
                 Documents.Add(doc)
+                _active = doc
                 RaiseEvent FileOpenPostNotify(fileName)
             End If
             If Not String.IsNullOrEmpty(configuration) Then doc.ShowConfiguration2(configuration)
@@ -218,7 +219,12 @@ Namespace SolidWorks.Interop.sldworks
             Return doc
         End Function
 
+        ''' <summary>The import options of a STEP file (.step, .stp); other files have none here.</summary>
         Public Function GetImportFileData(FileName As String) As Object Implements ISldWorks.GetImportFileData
+            Select Case IO.Path.GetExtension(If(FileName, "")).ToLowerInvariant()
+                Case ".step", ".stp"
+                    Return New ImportStepDataClass()
+            End Select
             Return Nothing
         End Function
 
@@ -327,8 +333,12 @@ Namespace SolidWorks.Interop.sldworks
             Return _commandManagers(Cookie)
         End Function
 
+        ''' <summary>The task panes the add-ins created, in order.</summary>
+        Public ReadOnly TaskpaneViews As New List(Of TaskpaneViewClass)
+
         Public Function CreateTaskpaneView2(Bitmap As String, ToolTip As String) As TaskpaneView Implements ISldWorks.CreateTaskpaneView2
-            Return New TaskpaneViewClass()
+            TaskpaneViews.Add(New TaskpaneViewClass())
+            Return TaskpaneViews.Last()
         End Function
 
         Public Property FrameLeft As Integer Implements ISldWorks.FrameLeft

@@ -15,7 +15,8 @@ Public Class SwoodCenterTests
 
     <Fact>
     Public Sub StartCenterThenRunSendsArticlesOfTask()
-        ' a host without the SWOOD add-in: refused before the server starts
+        ' a host without the SWOOD add-in (none registered, so none loads on demand): refused before the server starts
+        Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("EFIBOISSWCAD.EFIBOISSWCADAddIn", False)
         Dim run As New BetaJob(Load(Act("SwoodCenterStart")), New Dictionary(Of String, Object) From {{"SOLIDWORKS", New SldWorksClass()}})
         Assert.NotNull(run.Error)
 

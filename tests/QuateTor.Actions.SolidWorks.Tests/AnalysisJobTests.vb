@@ -1,6 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports System.Xml.Linq
+Imports Microsoft.Win32
 Imports SOLROTIA.FrameWork.Common
 Imports Xunit
 Imports Sw = SolidWorks.Interop.sldworks
@@ -126,6 +127,32 @@ Public Class AnalysisJobTests
         ' The report is never overwritten: a second check ends the job with an error.
         Assert.NotNull(check(False).Completed?.Error)
         host.ExitApp()
+    End Sub
+
+    ''' <summary>The design-check add-in registered as the host's installer does: the host started with add-ins has
+    ''' it loaded; started without, the check loads it by its ProgId. Either way the report is written.</summary>
+    <Fact>
+    Public Sub DesignCheckOfAHostStartedWithOrWithoutAddins()
+        Dim dir = Folder()
+        Dim part = Path.Combine(dir, "Check.SLDPRT"), standard = Path.Combine(dir, "std.xml")
+        Call <Document Type="1"><Configuration Name="Default"/></Document>.Save(part)
+        Call <Standard><Property Name="Number" Severity="Critical"/></Standard>.Save(standard)
+        Dim addin = GetType(Global.SWDesignChecker.SWDesignCheck), clsid = addin.GUID.ToString("B"), progId = "SWDesignChecker.SWDesignCheck.2024"
+        Dim check = Function(addIns As Boolean) New JobRun(JobRun.Sw("OpenSWX", "AddIns", addIns), JobRun.Sw("OpenDoc", "FilePath", part),
+                                                           JobRun.Sw("DesignChecker", "StandardFile", standard, "ReportDirectory", Path.Combine(dir, addIns.ToString())),
+                                                           JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
+        Registry.ClassesRoot.CreateSubKey($"CLSID\{clsid}\InprocServer32").SetValue("CodeBase", New Uri(addin.Assembly.Location).AbsoluteUri)
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\SolidWorks\AddIns\" & clsid).SetValue("", 0)
+        Try
+            Assert.Null(check(True).Completed?.Error)
+            Registry.ClassesRoot.CreateSubKey(progId & "\CLSID").SetValue("", clsid)
+            Assert.Null(check(False).Completed?.Error)
+            Assert.True(File.Exists(Path.Combine(dir, "True", "Check.xml")) AndAlso File.Exists(Path.Combine(dir, "False", "Check.xml")))
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\SolidWorks\AddIns\" & clsid, False)
+            Registry.ClassesRoot.DeleteSubKeyTree(progId, False)
+            Registry.ClassesRoot.DeleteSubKeyTree("CLSID\" & clsid, False)
+        End Try
     End Sub
 
     <Fact>

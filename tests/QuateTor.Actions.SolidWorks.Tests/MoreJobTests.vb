@@ -62,12 +62,13 @@ Public Class MoreJobTests
     Public Sub ExportsWithTheirOptions()
         Dim drw = Temp("D.SLDDRW", <Document Type="3"><Sheet Name="S1"/><Sheet Name="S2"/></Document>)
         Dim dir = Path.GetDirectoryName(drw)
+        ' The STEP file written is opened again (imported with the host's STEP import options).
         Dim run As New JobRun(JobRun.Sw("OpenSWX", "AddIns", "False"), JobRun.Sw("OpenDoc", "FilePath", drw),
                               JobRun.Sw("CreateTiff", "SolidWorks", "SOLIDWORKS", "Folder", dir),
                               JobRun.Sw("PDFExportOptions", "SolidWorks", "SOLIDWORKS", "GeometryDpi", "Dpi300"),
                               JobRun.Sw("SaveDoc", "FilePath", Path.Combine(dir, "D.pdf")),
                               JobRun.Sw("StepExportoptions"), JobRun.Sw("SaveDoc", "FilePath", Path.Combine(dir, "D.step")),
-                              JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
+                              JobRun.Sw("OpenDoc", "FilePath", Path.Combine(dir, "D.step")), JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
         Assert.Null(run.Completed?.Error)
         Assert.Equal(2, Directory.GetFiles(dir, "*.tif").Length)
         Assert.StartsWith("%PDF-", File.ReadAllText(Path.Combine(dir, "D.pdf")))

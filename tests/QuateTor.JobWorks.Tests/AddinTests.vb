@@ -9,7 +9,7 @@ Imports SwConst = SolidWorks.Interop.swconst
 
 ''' <summary>
 ''' The add-in with the host stand-in: connected as the host connects it, a configured job runs on a
-''' document event; the document events and the command group it builds.
+''' document event and the task pane holds the add-in; the document events and the command group it builds.
 ''' </summary>
 Public Class AddinTests
     Implements ISubscriber(Of GlobalEventHubs.PartSaveNotification)
@@ -19,6 +19,21 @@ Public Class AddinTests
     Private Sub Receive(subject As GlobalEventHubs.PartSaveNotification) Implements ISubscriber(Of GlobalEventHubs.PartSaveNotification).Receive
         _saved.Add(subject)
     End Sub
+
+    ''' <summary>The shared settings folder that the user's settings name (the add-in reads them once per process, so
+    ''' the tests share it); the engine is found where the installer put it.</summary>
+    Private Shared ReadOnly SettingsFolder As String = MakeSettingsFolder()
+
+    Private Shared Function MakeSettingsFolder() As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "jw-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim local = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SOLROTIA", "JobWorks", "Settings.config")
+        Directory.CreateDirectory(Path.GetDirectoryName(local))
+        Call <Settings><SettingsPath><%= dir %></SettingsPath></Settings>.Save(local)
+        Using New QuateTor.Interop.Job(True, AppDomain.CurrentDomain.BaseDirectory)
+        End Using
+        Return dir
+    End Function
 
     ''' <summary>Answers the add-in's dialogs as a user: starts the trial it offers, closes the about box (keeping its text).</summary>
     Private Shared Sub Answer(dialogs As List(Of String))
@@ -31,14 +46,7 @@ Public Class AddinTests
 
     <Fact>
     Public Sub ConnectedAddinRunsThePartSaveJob()
-        Dim dir = Path.Combine(Path.GetTempPath(), "jw-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        ' The user's settings name the shared settings folder; the engine is found where the installer put it.
-        Dim local = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "SOLROTIA", "JobWorks", "Settings.config")
-        Directory.CreateDirectory(Path.GetDirectoryName(local))
-        Call <Settings><SettingsPath><%= dir %></SettingsPath></Settings>.Save(local)
-        Using New QuateTor.Interop.Job(True, AppDomain.CurrentDomain.BaseDirectory)
-        End Using
+        Dim dir = SettingsFolder
         ' The event job of saved parts, configured as the settings dialog does: it stamps the part with the trigger.
         Call <SOLROTIAJob Version="7">
                  <Action><ID>1</ID><Parent></Parent><Title>Stamp</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.SolidWorks</AssemblyName><ActionType>WriteProperty</ActionType>
@@ -58,6 +66,15 @@ Public Class AddinTests
             Assert.True(addin.ConnectToSW(host, 7))
             ' The trial was asked for and refused (about box): the add-in goes on with its limited functions.
             Assert.Equal("Yes No", dialogs(0))
+            ' The host created the task pane's control by its ProgId; the add-in handed over itself and the jobs it loaded.
+            Dim pane = Assert.IsType(Of Global.QuateTor.JobWorks.UI.TaskPaneViewHost)(host.TaskpaneViews.Single().Control)
+            Dim field = Function(o As Object, name As String) o.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(o)
+            Assert.Same(addin, field(pane, "_swAddin"))
+            Assert.NotNull(field(pane, "_jobs"))
+            Assert.Same(field(addin, "__jobs"), field(pane, "_jobs"))
+            ' Shown in the host, the pane would hold the WPF view; Mono has no WPF and the pane says so.
+            pane.CreateControl()
+            Assert.Contains("WindowsFormsIntegration", pane.Controls.OfType(Of Windows.Forms.Label).Single().Text)
             Dim errors, warnings As Integer
             For Each file In {part, asm}
                 Assert.True(host.OpenDoc6(file, 0, 1, "", errors, warnings).Save3(1, errors, warnings))
@@ -67,9 +84,48 @@ Public Class AddinTests
             Assert.Empty(XElement.Load(asm).Elements("Property"))
             ' The host stand-in is no COM object: the add-in's last step, releasing it, refuses it.
             Assert.Throws(Of ArgumentException)(Function() addin.DisconnectFromSW())
+            Assert.Null(host.TaskpaneViews.Single().Control)
             host.ExitApp()
         End Using
-        File.Delete(local)
+    End Sub
+
+    ''' <summary>The open-document job of parts runs on the part just opened; the new-document job fails, and its
+    ''' error reaches the user as a message owned by the host's window.</summary>
+    <Fact>
+    Public Sub OpenJobRunsOnTheOpenedPartAndAFailedJobIsShown()
+        Dim dir = SettingsFolder
+        Call <SOLROTIAJob Version="7">
+                 <Action><ID>1</ID><Parent></Parent><Title>Stamp</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.SolidWorks</AssemblyName><ActionType>WriteProperty</ActionType>
+                     <Properties><Name>Opened</Name><Val>%TRIGGER%</Val><Typ>Text</Typ></Properties></Action>
+             </SOLROTIAJob>.Save(Path.Combine(dir, "opened.dpsjob"))
+        Call <SOLROTIAJob Version="7">
+                 <Action><ID>1</ID><Parent></Parent><Title>Fail</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>ThrowError</ActionType>
+                     <Properties><Message>broken</Message></Properties></Action>
+             </SOLROTIAJob>.Save(Path.Combine(dir, "broken.dpsjob"))
+        Call New PartDocumenEventJobs(Nothing) With {.OpenDocumentJob = "opened.dpsjob", .NewDocumentJob = "broken.dpsjob"}.Save()
+        Dim part = Path.Combine(dir, "Opened.SLDPRT")
+        Call <Document Type="1"><Configuration Name="Default"/></Document>.Save(part)
+
+        Dim dialogs As New List(Of String), titles As New List(Of String)
+        Using timer As New Windows.Forms.Timer With {.Interval = 300, .Enabled = True}
+            AddHandler timer.Tick, Sub(s, e)
+                                       titles.AddRange(Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible).Select(Function(x) x.Text))
+                                       Answer(dialogs)
+                                   End Sub
+            Dim host As New Sw.SldWorksClass()
+            Dim addin As New Global.QuateTor.JobWorks.SwAddin()
+            Assert.True(addin.ConnectToSW(host, 7))
+            titles.Clear()
+            Dim errors, warnings As Integer
+            Dim doc = host.OpenDoc6(part, 0, 1, "", errors, warnings)
+            Dim value As String = "", resolved As String = ""
+            Assert.True(doc.Extension.CustomPropertyManager("").Get4("Opened", False, value, resolved))
+            Assert.Equal("SOLIDWORKS", value)
+            host.NewDocument("part.prtdot", 0, 0, 0)
+            Assert.Equal("Run context error caption", titles.Last())
+            Assert.Throws(Of ArgumentException)(Function() addin.DisconnectFromSW())
+            host.ExitApp()
+        End Using
     End Sub
 
     <Fact>

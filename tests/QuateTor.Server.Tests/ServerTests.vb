@@ -159,6 +159,33 @@ Public Class ServerTests
         Assert.Equal({"2000", Path.Combine(_dir, "jobs")}, {interval, jobPath})
     End Sub
 
+    ''' <summary>Window mode: the start offers the trial, which has run out, then the register dialog; the
+    ''' Register menu command opens it again. Each time the key typed in is refused and no licence is stored.</summary>
+    <Fact>
+    Public Sub RegisterDialogRefusesTheKeyAtStartAndFromTheMenu()
+        Dim seen As New List(Of String)
+        Using t As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler t.Tick, Sub()
+                                   For Each d In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+                                       Dim box = d.Controls.OfType(Of TextBox).FirstOrDefault()
+                                       If box IsNot Nothing Then box.Text = "KEY-1234"
+                                       seen.Add(d.Text & If(box IsNot Nothing, " (key)", ""))
+                                       Dim yes = d.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                       If yes IsNot Nothing Then yes.PerformClick() Else CType(d.AcceptButton, Button).PerformClick()
+                                   Next
+                               End Sub
+            ' The start window (WPF) doesn't run here: the server is made as the service does and set to window mode.
+            Dim server As New QuateTor.QuateTorServerLib(Instance, True)
+            GetType(QuateTor.QuateTorServerLib).GetField("_RunsAsService", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(server, False)
+            Dim licensed = GetType(QuateTor.QuateTorServerLib).GetMethod("IsLicenseValid", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Assert.False(CBool(licensed.Invoke(server, Nothing)))
+            server.MenuRegisterCommand.Execute(Nothing)
+        End Using
+        ' The trial question, then twice the key asked for and refused.
+        Assert.Equal({"Register (key)", "Register", "Register (key)", "Register"}, seen.Skip(1))
+        Assert.Equal("", New QuateTor.QuateTorServerSettings(Instance).License)
+    End Sub
+
     ''' <summary>A daily timer queues its job at its minute, not before, and not again while that row waits.</summary>
     <Fact>
     Public Sub DailyTimerQueuesItsJobAtItsTime()

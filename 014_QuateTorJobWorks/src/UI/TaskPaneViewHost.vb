@@ -8,8 +8,16 @@ Namespace UI
 <ProgId("JobWorks.SwTaskPane")>
 Public Class TaskPaneViewHost
 
-    Private ReadOnly _swAddin As SwAddin
-    Private ReadOnly _jobs As Jobs.Jobs
+    Private _swAddin As SwAddin
+    Private _jobs As Jobs.Jobs
+
+    ''' <summary>
+    ''' The host creates the control by its ProgId (ITaskpaneView.AddControl); the add-in then hands
+    ''' over itself and its jobs with SetAddin.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+    End Sub
 
     Public Sub New(ByVal swAddin As SwAddin, jobs As Jobs.Jobs)
 
@@ -22,11 +30,25 @@ Public Class TaskPaneViewHost
 
     End Sub
 
+    Friend Sub SetAddin(swAddin As SwAddin, jobs As Jobs.Jobs)
+        _swAddin = swAddin
+        _jobs = jobs
+    End Sub
+
     ''' <summary>
     ''' The WPF view is built on Load, not in the constructor. The ElementHost bridges it into this
-    ''' Windows Forms control and fills the task pane.
+    ''' Windows Forms control and fills the task pane. Where WPF cannot run (Mono has neither WPF
+    ''' nor WindowsFormsIntegration) the pane only says so; the WPF types are named only in AddWpfView.
     ''' </summary>
     Private Sub JobworksTaskPaneView_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Try
+            AddWpfView()
+        Catch ex As Exception When TypeOf ex Is IO.FileNotFoundException OrElse TypeOf ex Is TypeLoadException
+            Me.Controls.Add(New Label With {.Dock = DockStyle.Fill, .Text = ex.Message})
+        End Try
+    End Sub
+
+    Private Sub AddWpfView()
         Dim wpfHost As New ElementHost
         wpfHost.Dock = DockStyle.Fill
         Me.Controls.Add(wpfHost)
