@@ -5,8 +5,11 @@ Public Class NativeTreeView
     Protected Overrides Sub CreateHandle()
         MyBase.CreateHandle()
         ' Runs after the base call because the window must exist first, and runs again whenever
-        ' the handle is recreated.
-        SetWindowTheme(Me.Handle, "explorer", Nothing)
+        ' the handle is recreated. Without uxtheme (Mono) the tree keeps its plain look.
+        Try
+            SetWindowTheme(Me.Handle, "explorer", Nothing)
+        Catch ex As DllNotFoundException
+        End Try
     End Sub
 
     <DllImport("uxtheme.dll", EntryPoint:="SetWindowTheme", CharSet:=CharSet.Unicode)>

@@ -36,4 +36,11 @@ Public Class InteropTests
             File.Delete(config)
         End Try
     End Sub
+
+    ''' <summary>The engine in out/ is the version QuateTor.Interop requires of it.</summary>
+    <Fact>
+    Public Sub EngineHasTheRequiredVersion()
+        Dim required As Version = Nothing, actual As Version = Nothing
+        Assert.True(QuateTor.Interop.QuateTorLib.CheckRequiredQuateTorLibVersion(AppDomain.CurrentDomain.BaseDirectory, required, actual), $"{actual} < {required}")
+    End Sub
 End Class

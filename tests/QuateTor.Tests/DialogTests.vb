@@ -36,20 +36,36 @@ Public Class DialogTests
         End Using
     End Sub
 
-    ''' <summary>OK in the options dialog writes the general options the runs use.</summary>
+    ''' <summary>Tools > Options shows the options dialog; OK writes the general options the runs use
+    ''' and saves them in the program's settings, where the next start reads them.</summary>
     <Fact>
     Public Sub OptionsDialogWritesGeneralOptions()
-        Dim timeout = Options.Environment.General.GlobalTimeout
-        Using dlg As New FormOptionen
-            Field(Of CheckBox)(dlg, "chkJobRunTracking").Checked = Not Options.Environment.General.JobRunTracking
-            Field(Of NumericUpDown)(dlg, "numGlobalTimeout").Value = timeout + 5
-            Dim tracking = Field(Of CheckBox)(dlg, "chkJobRunTracking").Checked
-            Invoke(dlg, "CmdOK_Click", dlg, EventArgs.Empty)
-            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+        Using mdi As New QuateTorMdi
+            mdi.Show()
+            Dim timeout = Options.Environment.General.GlobalTimeout
+            Dim tracking = Not Options.Environment.General.JobRunTracking
+            Dim t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   Dim dlg = Application.OpenForms.OfType(Of FormOptionen)().FirstOrDefault(Function(d) d.Visible)
+                                   If dlg Is Nothing Then Return
+                                   t.Stop()
+                                   Field(Of CheckBox)(dlg, "chkJobRunTracking").Checked = tracking
+                                   Field(Of NumericUpDown)(dlg, "numGlobalTimeout").Value = timeout + 5
+                                   CType(dlg.AcceptButton, Button).PerformClick()
+                               End Sub
+            t.Start()
+            Invoke(mdi, "Menü_Click", Field(Of Object)(mdi, "tsmOptions"), EventArgs.Empty)
+            t.Dispose()
             Assert.Equal(timeout + 5, Options.Environment.General.GlobalTimeout)
             Assert.Equal(tracking, Options.Environment.General.JobRunTracking)
+            QuateTor.My.MySettings.Default.Reload()
+            Assert.Equal(timeout + 5, QuateTor.My.MySettings.Default.GlobalTimeout)
+            Assert.Equal(tracking, QuateTor.My.MySettings.Default.JobLaufVerfolgung)
+            Options.Environment.General.GlobalTimeout = timeout
+            Options.Environment.General.JobRunTracking = Not tracking
+            Invoke(mdi, "WriteOptions")
+            mdi.Close()
         End Using
-        Options.Environment.General.GlobalTimeout = timeout
     End Sub
 
 End Class

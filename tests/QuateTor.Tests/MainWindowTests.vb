@@ -40,6 +40,28 @@ Public Class MainWindowTests
         IO.File.Delete(file)
     End Sub
 
+    ''' <summary>A term typed into the toolbar's search box (shown at its width) and Enter select the
+    ''' step whose title matches.</summary>
+    <Fact>
+    Public Sub SearchBoxFindsStep()
+        Dim dialogs As New List(Of String)
+        Using mdi As New QuateTorMdi, d1 = AnswerDialogs(dialogs)
+            mdi.Show()
+            Dim forms = Field(Of List(Of JobForm))(mdi, "_jobForms")
+            Assert.True(WaitFor(Function() forms.Count = 1 AndAlso mdi.ActiveMdiChild Is forms(0)))
+            Dim greeting = AddStep(forms(0), SetVariable)
+            greeting.Title = "Greeting"
+            AddStep(forms(0), SetVariable)
+            Dim box = Field(Of ToolStripTextBox)(mdi, "tstSearch")
+            Assert.Equal(200, box.Width)
+            box.Text = "greet"
+            Invoke(mdi, "tstSreach_KeyDown", box, New KeyEventArgs(Keys.Enter))
+            Assert.Same(greeting, Field(Of DevComponents.AdvTree.AdvTree)(forms(0), "atJob").SelectedNode.DataKey)
+            forms(0).JobSaveEnabled = False
+            mdi.Close()
+        End Using
+    End Sub
+
     ''' <summary>Types the key into the first input box that opens and presses OK; every other
     ''' dialog is closed with OK and its title kept.</summary>
     Private Shared Function AnswerKey(key As String, seen As List(Of String)) As Timer
