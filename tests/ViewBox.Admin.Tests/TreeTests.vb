@@ -102,4 +102,24 @@ Public Class TreeTests
         End Try
     End Sub
 
+    ''' <summary>A datasource made by Neu shows its server and database in the grid at once; typed in there,
+    ''' they are saved.</summary>
+    <Fact>
+    Public Sub NewDatasourceGetsServerAndDatabase()
+        Using form = Open()
+            Tree(form).SelectedNode = Field(Of Node)(form, "nodeDatasources")
+            Invoke(form, "tsmContextNew_Click", Nothing, EventArgs.Empty)
+            Dim ds = CType(Tree(form).SelectedNode.Tag, DatabaseSql)
+            Try
+                Dim grid = Field(Of PropertyGrid)(form, "PropertyGrid1")
+                SetProperty(grid, "Server", ViewBoxSettings.Server)
+                SetProperty(grid, "Database", "Other")
+                Assert.True(CBool(Invoke(form, "Save")))
+                Assert.Contains(">Other<", ViewBoxDb.Rows("SELECT Name, Data FROM ViewBox_Datasources").Rows.Cast(Of DataRow).Single(Function(r) CStr(r(0)) = ds.Name)(1).ToString())
+            Finally
+                DatasourceList.DeleteFromDb(ds)
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -12,11 +12,6 @@ Public Class GridsTests
             form.Controls.Add(grid)
             form.Show()
             Application.DoEvents()
-            ' Mono's grid leaves FirstDisplayedCell empty (the grid focuses the first row and brings selected
-            ' rows back with it): set here, and cells rather than rows are selected.
-            Dim data = CType(grid.Controls.Find("dgvData", True)(0), DataGridView)
-            AddHandler data.DataBindingComplete, Sub(s, e) If data.RowCount > 0 AndAlso data.ColumnCount > 0 Then data.FirstDisplayedCell = data.Rows(0).Cells(0)
-            data.SelectionMode = DataGridViewSelectionMode.CellSelect
             grid.Initialize(ViewBoxDb.Parts, "")
             Dim filter = CType(grid.Controls.Find("dgvFilter", True)(0), DataGridView)
             Dim rows = Function(column As String, value As String)
@@ -33,7 +28,8 @@ Public Class GridsTests
         End Using
     End Sub
 
-    ''' <summary>The link grid of A shows B, linked to A as its parent, on the parent tab.</summary>
+    ''' <summary>The link grid of A shows B, linked to A as its parent, on the parent tab, its cells
+    ''' filled; a reload (as after an action) keeps B selected.</summary>
     <Fact>
     Public Sub ConnectedGridShowsTheLinksOfARecord()
         ViewBoxDb.Init()
@@ -48,6 +44,10 @@ Public Class GridsTests
             Assert.EndsWith("(1)", tabs.TabPages("tabParent").Text)
             tabs.SelectedTab = tabs.TabPages("tabParent")
             Assert.Equal({"B"}, grid.BindingSource.Cast(Of DataRowView).Select(Function(r) r("DPSGUID")))
+            Dim cells = CType(grid.Controls.Find("dgvConnected", True)(0), DataGridView).Rows(0).Cells
+            Assert.Equal("Nut", cells("Name").FormattedValue)
+            grid.LoadData("A", True)
+            Assert.Equal({"B"}, grid.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, DataRowView)("DPSGUID")))
         End Using
     End Sub
 

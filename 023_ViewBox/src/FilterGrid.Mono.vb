@@ -1,0 +1,19 @@
+''' <summary>
+''' Where Mono's DataGridView differs from .NET's in what the grid's code relies on: Mono keeps
+''' FirstDisplayedCell empty until it is set, and after RefreshData binds new rows it still holds a
+''' cell of the old rows (column index -1), while Initialize and RefreshData read it to place the
+''' current cell in the first column shown. After the first binding and on each change of the
+''' selection (RefreshData clears and selects rows before it reads it) it is set here to the first
+''' cell shown, as .NET reports it.
+''' </summary>
+Partial Class FilterGrid
+
+    Private Sub dgvData_FirstDisplayedCell(sender As Object, e As EventArgs) Handles dgvData.DataBindingComplete, dgvData.SelectionChanged
+        Dim cell = dgvData.FirstDisplayedCell
+        Dim first = dgvData.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault
+        If dgvData.RowCount > 0 AndAlso first IsNot Nothing AndAlso (cell Is Nothing OrElse cell.RowIndex < 0 OrElse cell.ColumnIndex < 0) Then
+            dgvData.FirstDisplayedCell = dgvData.Rows(0).Cells(first.Index)
+        End If
+    End Sub
+
+End Class
