@@ -34,11 +34,7 @@ Partial Class ConnectedGrid
     End Sub
 
     Private Sub dgvConnected_FirstDisplayedCell(sender As Object, e As EventArgs) Handles dgvConnected.DataBindingComplete, dgvConnected.SelectionChanged
-        Dim cell = dgvConnected.FirstDisplayedCell
-        Dim first = dgvConnected.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault
-        If dgvConnected.RowCount > 0 AndAlso first IsNot Nothing AndAlso (cell Is Nothing OrElse cell.RowIndex < 0 OrElse cell.ColumnIndex < 0) Then
-            dgvConnected.FirstDisplayedCell = dgvConnected.Rows(0).Cells(first.Index)
-        End If
+        FilterGrid.KeepFirstDisplayedCell(dgvConnected)
     End Sub
 
 End Class

@@ -9,10 +9,15 @@
 Partial Class FilterGrid
 
     Private Sub dgvData_FirstDisplayedCell(sender As Object, e As EventArgs) Handles dgvData.DataBindingComplete, dgvData.SelectionChanged
-        Dim cell = dgvData.FirstDisplayedCell
-        Dim first = dgvData.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault
-        If dgvData.RowCount > 0 AndAlso first IsNot Nothing AndAlso (cell Is Nothing OrElse cell.RowIndex < 0 OrElse cell.ColumnIndex < 0) Then
-            dgvData.FirstDisplayedCell = dgvData.Rows(0).Cells(first.Index)
+        KeepFirstDisplayedCell(dgvData)
+    End Sub
+
+    ''' <summary>Sets the grid's FirstDisplayedCell to the first cell shown where Mono holds none or one of old rows.</summary>
+    Friend Shared Sub KeepFirstDisplayedCell(grid As DataGridView)
+        Dim cell = grid.FirstDisplayedCell
+        Dim first = grid.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault
+        If grid.RowCount > 0 AndAlso first IsNot Nothing AndAlso (cell Is Nothing OrElse cell.RowIndex < 0 OrElse cell.ColumnIndex < 0) Then
+            grid.FirstDisplayedCell = grid.Rows(0).Cells(first.Index)
         End If
     End Sub
 
