@@ -29,13 +29,19 @@ Public Class EditorTests
         Return tree.SelectedNode.Tag
     End Function
 
-    <Fact>
-    Public Sub EditorOpensEditsAndSavesAConfiguration()
+    ''' <summary>An empty configuration saved in a new folder, which becomes the current one.</summary>
+    Private Shared Function EmptyConfiguration() As String
         Dim dir = Path.Combine(Path.GetTempPath(), "prt-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Environment.CurrentDirectory = dir   ' the test runner's arguments are no file to open here
         Dim file = Path.Combine(dir, "rules.prtcfg")
         Assert.True(New PrintConfiguration().Save(file))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub EditorOpensEditsAndSavesAConfiguration()
+        Dim file = EmptyConfiguration()
 
         Using form As New AdminForm
             form.Show()
@@ -92,11 +98,7 @@ Public Class EditorTests
     ''' </summary>
     <Fact>
     Public Sub FormatsPickedInTheAssignmentGridsComeBackAfterReopening()
-        Dim dir = Path.Combine(Path.GetTempPath(), "prt-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Environment.CurrentDirectory = dir
-        Dim file = Path.Combine(dir, "rules.prtcfg")
-        Assert.True(New PrintConfiguration().Save(file))
+        Dim file = EmptyConfiguration()
 
         Using form As New AdminForm
             form.Show()
@@ -149,11 +151,7 @@ Public Class EditorTests
     ''' </summary>
     <Fact>
     Public Sub RenamingToAnExistingNameIsRefusedAndTheOldNameStays()
-        Dim dir = Path.Combine(Path.GetTempPath(), "prt-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
-        Environment.CurrentDirectory = dir
-        Dim file = Path.Combine(dir, "rules.prtcfg")
-        Assert.True(New PrintConfiguration().Save(file))
+        Dim file = EmptyConfiguration()
 
         Dim notices As New List(Of String)
         Using form As New AdminForm
