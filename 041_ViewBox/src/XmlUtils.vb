@@ -800,7 +800,7 @@ Friend Class XmlUtils
                                             obj = CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, sValue), [System].Enum)
                                         End If
                                     Case PropertyInfoEnum.Password
-                                        obj = Convert.ChangeType(Crypto.Decrypt(sValue, ""), itemType, System.Globalization.CultureInfo.InvariantCulture)
+                                        obj = Convert.ChangeType(Crypto.Decrypt(sValue, "dps$$4"), itemType, System.Globalization.CultureInfo.InvariantCulture)
                                     Case PropertyInfoEnum.List
                                         If propInfo.ListIndex = 0 Then
                                             Dim nIndex As Integer = CInt(ReadNodeTextAttribute(node, pi.Name, "Index", "0"))
@@ -840,7 +840,7 @@ Friend Class XmlUtils
                                             End Try
                                         End If
                                     Case PropertyInfoEnum.Password
-                                        pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(sValue, ""), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
+                                        pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(sValue, "dps$$4"), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
                                     Case PropertyInfoEnum.List
                                         If propInfo.ListIndex = 0 Then
                                             Dim nIndex As Integer = CInt(ReadNodeTextAttribute(prop, pi.Name, "Index", "0"))

@@ -72,9 +72,11 @@ Public Class AddinTests
             Assert.Same(addin, field(pane, "_swAddin"))
             Assert.NotNull(field(pane, "_jobs"))
             Assert.Same(field(addin, "__jobs"), field(pane, "_jobs"))
-            ' Shown in the host, the pane would hold the WPF view; Mono has no WPF and the pane says so.
+            ' Shown in the host, the pane would hold the WPF view; Mono has no WPF and the pane says so, in readable text.
             pane.CreateControl()
-            Assert.Contains("WindowsFormsIntegration", pane.Controls.OfType(Of Windows.Forms.Label).Single().Text)
+            Dim notice = pane.Controls.OfType(Of Windows.Forms.Label).Single()
+            Assert.Contains("WindowsFormsIntegration", notice.Text)
+            Assert.Equal(Drawing.SystemColors.ControlText, notice.ForeColor)
             Dim errors, warnings As Integer
             For Each file In {part, asm}
                 Assert.True(host.OpenDoc6(file, 0, 1, "", errors, warnings).Save3(1, errors, warnings))

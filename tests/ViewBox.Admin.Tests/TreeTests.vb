@@ -122,4 +122,26 @@ Public Class TreeTests
         End Using
     End Sub
 
+    ''' <summary>A datasource's password typed in the grid and saved is the datasource's password again
+    ''' when the admin starts anew.</summary>
+    <Fact>
+    Public Sub DatasourcePasswordKeptOverARestart()
+        Dim name As String
+        Using form = Open()
+            Tree(form).SelectedNode = Field(Of Node)(form, "nodeDatasources")
+            Invoke(form, "tsmContextNew_Click", Nothing, EventArgs.Empty)
+            name = CType(Tree(form).SelectedNode.Tag, DatabaseSql).Name
+            SetProperty(Field(Of PropertyGrid)(form, "PropertyGrid1"), "Password", "Geheim")
+            Assert.True(CBool(Invoke(form, "Save")))
+        End Using
+        Using form = Open()
+            Dim ds = CType([Select](form, "Datenquellen", name).Tag, DatabaseSql)
+            Try
+                Assert.Equal("Geheim", ds.Password)
+            Finally
+                DatasourceList.DeleteFromDb(ds)
+            End Try
+        End Using
+    End Sub
+
 End Class

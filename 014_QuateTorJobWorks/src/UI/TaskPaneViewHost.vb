@@ -44,7 +44,7 @@ Public Class TaskPaneViewHost
         Try
             AddWpfView()
         Catch ex As Exception When TypeOf ex Is IO.FileNotFoundException OrElse TypeOf ex Is TypeLoadException
-            Me.Controls.Add(New Label With {.Dock = DockStyle.Fill, .Text = ex.Message})
+            Me.Controls.Add(New Label With {.Dock = DockStyle.Fill, .ForeColor = SystemColors.ControlText, .Text = ex.Message})
         End Try
     End Sub
 
