@@ -1,6 +1,8 @@
 Friend Class XmlUtils
     Private Const CRootNode As String = "ViewBox"
     Private Const CVersion As String = "1"
+    ' Key of Password properties: written and read with the same one.
+    Private Const CPasswordKey As String = "dps$$4"
 #Region "Class"
 
     '-----------------------------------------------------------------------
@@ -800,7 +802,7 @@ Friend Class XmlUtils
                                             obj = CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, sValue), [System].Enum)
                                         End If
                                     Case PropertyInfoEnum.Password
-                                        obj = Convert.ChangeType(Crypto.Decrypt(sValue, "dps$$4"), itemType, System.Globalization.CultureInfo.InvariantCulture)
+                                        obj = Convert.ChangeType(Crypto.Decrypt(sValue, CPasswordKey), itemType, System.Globalization.CultureInfo.InvariantCulture)
                                     Case PropertyInfoEnum.List
                                         If propInfo.ListIndex = 0 Then
                                             Dim nIndex As Integer = CInt(ReadNodeTextAttribute(node, pi.Name, "Index", "0"))
@@ -840,7 +842,7 @@ Friend Class XmlUtils
                                             End Try
                                         End If
                                     Case PropertyInfoEnum.Password
-                                        pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(sValue, "dps$$4"), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
+                                        pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(sValue, CPasswordKey), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture), Nothing)
                                     Case PropertyInfoEnum.List
                                         If propInfo.ListIndex = 0 Then
                                             Dim nIndex As Integer = CInt(ReadNodeTextAttribute(prop, pi.Name, "Index", "0"))
@@ -952,7 +954,7 @@ Friend Class XmlUtils
                             Case PropertyInfoEnum.Enum
                                 node.AppendChild(xmlDoc.CreateTextNode(Convert.ToString(CType(Value, Long), System.Globalization.CultureInfo.InvariantCulture)))
                             Case PropertyInfoEnum.Password
-                                Value = Crypto.Encrypt(CType(Value, String), "dps$$4")
+                                Value = Crypto.Encrypt(CType(Value, String), CPasswordKey)
                                 node.AppendChild(xmlDoc.CreateTextNode(Convert.ToString(Value, System.Globalization.CultureInfo.InvariantCulture)))
                             Case PropertyInfoEnum.List
                                 Dim vKey As String = Convert.ToString(Value, System.Globalization.CultureInfo.InvariantCulture)
