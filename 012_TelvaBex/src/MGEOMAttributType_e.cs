@@ -21,11 +21,7 @@ namespace TelvaBex
         AttributType_CF2ACAD = 14,
         AttributType_CFEnroulement = 15,
         AttributType_CFSurfaceReglee = 16,
-        /// <summary>
-        /// Shares 16 with the previous member, so a switch cannot list both, and ToString for 16
-        /// may return either name.
-        /// </summary>
-        AttributType_UNIWIN = 16,
+        AttributType_UNIWIN = 17,
         AttributType_GLTransform = 18,
         AttributType_OffsetArete = 19,
         AttributType_SWSelArete = 20,
