@@ -245,11 +245,11 @@ Public Class ErpPreprocessor
           ' Only rows filled by the join at 158 have PosNrTmp set. This excludes the new project
           ' row and guarantees the metadata lookup at 245 finds a row.
           dvParentChild.RowFilter = String.Format("{0} IS NOT NULL", col.PosNrTmp)
-          Dim dvx = New DataView(dtParentChild)
+          Dim dvChildren = New DataView(dtParentChild)
           For Each rowView As DataRowView In dvParentChild
-            dvx.RowFilter = String.Format("{0}='{1}'", col.DpsGuidParent, rowView.Item(col.DpsGuidChild))
+            dvChildren.RowFilter = String.Format("{0}='{1}'", col.DpsGuidParent, rowView.Item(col.DpsGuidChild))
             ' A part line is added only where the child has no children of its own.
-            If dvx.Count = 0 Then
+            If dvChildren.Count = 0 Then
               Dim newDpsGuidChild As String = Guid.NewGuid.ToString
               Dim drNewParentChildChild = dtParentChild.NewRow
               drNewParentChildChild(col.Guid) = taskId
@@ -257,7 +257,7 @@ Public Class ErpPreprocessor
               drNewParentChildChild(col.DpsGuidChild) = newDpsGuidChild
               drNewParentChildChild(col.Dateiname) = rowView.Item(col.Dateiname)
               drNewParentChildChild(col.Konfiguration) = rowView.Item(col.Konfiguration)
-              drNewParentChildChild(col.PosNrTmp) = CStr(rowView.Item(col.PosNrTmp).ToString & ".1")
+              drNewParentChildChild(col.PosNrTmp) = rowView.Item(col.PosNrTmp).ToString & ".1"
               drNewParentChildChild.Item(col.MengeTmp) = "1"
               drNewParentChildChild.Item(col.BMengeTmp) = "1"
               dtParentChild.Rows.Add(drNewParentChildChild)
@@ -283,7 +283,7 @@ Public Class ErpPreprocessor
             If dateiname.Equals(drChild.Item(col.Dateiname).ToString, StringComparison.OrdinalIgnoreCase) Then
               drChild.Item(col.PosNrAusgabeTmp) = positionDat
             Else
-              drChild.Item(col.PosNrAusgabeTmp) = CStr(positionDat & "." & drChild.Item(col.PosNrTmp).ToString)
+              drChild.Item(col.PosNrAusgabeTmp) = positionDat & "." & drChild.Item(col.PosNrTmp).ToString
             End If
           Next
         End If
@@ -332,7 +332,7 @@ Public Class ErpPreprocessor
                   drNewParentChildChild.Item(col.DpsGuidChild) = newDpsGuidChild
                   drNewParentChildChild.Item(col.Dateiname) = fileKey.dateiname
                   drNewParentChildChild.Item(col.Konfiguration) = fileKey.konfiguration
-                  drNewParentChildChild.Item(col.PosNrTmp) = CStr(fileKey.position & ".1")
+                  drNewParentChildChild.Item(col.PosNrTmp) = fileKey.position & ".1"
                   drNewParentChildChild.Item(col.MengeTmp) = "1"
                   drNewParentChildChild.Item(col.BMengeTmp) = "1"
                   drNewParentChildChild.Item(col.Zeilentyp) = erp.Teiledaten.TypeName
@@ -394,7 +394,7 @@ Public Class ErpPreprocessor
               If dateiname.Equals(drChild.Item(col.Dateiname).ToString, StringComparison.OrdinalIgnoreCase) Then
                 drChild.Item(col.PosNrAusgabeTmp) = positionDat
               Else
-                drChild.Item(col.PosNrAusgabeTmp) = CStr(positionDat & "." & drChild.Item(col.PosNrTmp).ToString)
+                drChild.Item(col.PosNrAusgabeTmp) = positionDat & "." & drChild.Item(col.PosNrTmp).ToString
               End If
             Next
         End Select
@@ -666,7 +666,7 @@ Public Class ErpPreprocessor
     Dim child = pc
     Do
       rows.Add(child)
-      Dim n As DataRow = DirectCast(dtParentChild.Rows.Cast(Of DataRow).Where(Function(r) r.Item(col.DpsGuidChild).ToString.Equals(child.Item(col.DpsGuidParent).ToString, StringComparison.OrdinalIgnoreCase)).FirstOrDefault, DataRow)
+      Dim n As DataRow = dtParentChild.Rows.Cast(Of DataRow).Where(Function(r) r.Item(col.DpsGuidChild).ToString.Equals(child.Item(col.DpsGuidParent).ToString, StringComparison.OrdinalIgnoreCase)).FirstOrDefault
       If n Is Nothing Then
         Exit Do
       Else

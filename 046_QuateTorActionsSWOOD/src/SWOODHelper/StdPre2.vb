@@ -295,14 +295,14 @@ Namespace SWOODHelper
 			' joins RowProjekt and is included. List types default to Komponente here, while the
 			' main document defaults to Projekt.
 			For Each mdpc As StdXml2.MetaDataParentChild2 In rowsList
-				mdpc.pc(paramCol.Menge) = CStr(mdpc.pc(xmlConfig.Documents.Menge.Field).ToString())
-				mdpc.pc(paramCol.PosNr) = CStr(mdpc.pc(xmlConfig.Documents.Position.Field).ToString())
+				mdpc.pc(paramCol.Menge) = mdpc.pc(xmlConfig.Documents.Menge.Field).ToString()
+				mdpc.pc(paramCol.PosNr) = mdpc.pc(xmlConfig.Documents.Position.Field).ToString()
 				mdpc.pc(paramCol.Stuecklistentyp) = StuecklistentypEnum.NotSet
 				mdpc.pc(paramCol.Stuecklistentyp) = GetStucklistenTyp(mdpc.md(xmlConfig.Documents.Stuecklistentyp.Field).ToString, StuecklistentypEnum.Komponente)
 				If IsNumeric(mdpc.md(xmlConfig.Documents.BMenge.Field).ToString()) Then
-					mdpc.pc(paramCol.BMenge) = CStr(mdpc.md(xmlConfig.Documents.BMenge.Field).ToString())
+					mdpc.pc(paramCol.BMenge) = mdpc.md(xmlConfig.Documents.BMenge.Field).ToString()
 				Else
-					mdpc.pc(paramCol.BMenge) = CStr("1")
+					mdpc.pc(paramCol.BMenge) = "1"
 				End If
 			Next
 
@@ -607,37 +607,37 @@ Namespace SWOODHelper
 				row(paramCol.Menge3teEbene) = DBNull.Value
 				If Not IsDBNull(row(paramCol.MengeSwxEbene)) OrElse Not IsDBNull(row(paramCol.GesamtMengeEbene)) _
 					OrElse Not IsDBNull(row(paramCol.Menge2teEbeneEbene)) OrElse Not IsDBNull(row(paramCol.Menge3teEbeneEbene)) Then
-					Dim xxx As Long = 1
-					' xxx is the batch multiplier. With the Projekt flag it starts at the main
+					Dim batchMultiplier As Long = 1
+					' This is the batch multiplier. With the Projekt flag it starts at the main
 					' document's BMenge. With the Position flag it is further multiplied by the
 					' BMenge of every row on the path to the root, the row itself included.
 					' Example: bmenge 5, flags 3 and path BMenge 2, 1, 1 give 10. CLng rounds
 					' decimals to even, so 2.5 becomes 2.
 					If (bmengevonTmp And BMengeVonEnum.Projekt) > 0 AndAlso IsNumeric(bmenge) Then
-						xxx = CLng(bmenge)
+						batchMultiplier = CLng(bmenge)
 					End If
 					If (bmengevonTmp And BMengeVonEnum.Position) > 0 Then
 						Dim listRows As List(Of DataRow)
 						listRows = GetStructureRows(row, dtParentChild, paramCol)
 						For Each row1 As DataRow In listRows
 							If IsNumeric(row1(paramCol.BMenge).ToString()) Then
-								xxx = xxx * CLng(row1(paramCol.BMenge).ToString())
+								batchMultiplier = batchMultiplier * CLng(row1(paramCol.BMenge).ToString())
 							End If
 						Next
 					End If
 
 					' MengeSwx uses the row's own Menge, not the cumulative product, and the
-					' Projektdaten row gets none. Example: Menge 3, cumulative 6 and xxx 5 give
+					' Projektdaten row gets none. Example: Menge 3, cumulative 6 and batchMultiplier 5 give
 					' MengeSwx 15 and GesamtMenge 30.
 					If Not IsDBNull(row(paramCol.MengeSwxEbene)) AndAlso Not row(xmlConfig.Preprocessor.Zeilentyp.Field).ToString.Equals(xmlConfig.Zeilentyp.Projektdaten) Then
 						If Not IsNumeric(row(paramCol.Menge).ToString()) Then
 							row(paramCol.Menge) = "1"
 						End If
-						row(paramCol.MengeSwx) = (row(paramCol.Menge) * xxx).ToString()
+						row(paramCol.MengeSwx) = (row(paramCol.Menge) * batchMultiplier).ToString()
 					End If
 
 					If Not IsDBNull(row(paramCol.GesamtMengeEbene)) AndAlso Not row(xmlConfig.Preprocessor.Zeilentyp.Field).ToString.Equals(xmlConfig.Zeilentyp.Projektdaten) Then
-						row(paramCol.GesamtMenge) = (row(paramCol.GesamtMengeEbene) * xxx).ToString()
+						row(paramCol.GesamtMenge) = (row(paramCol.GesamtMengeEbene) * batchMultiplier).ToString()
 					End If
 
 					If Not IsDBNull(row(paramCol.Menge2teEbeneEbene)) Then
@@ -646,12 +646,12 @@ Namespace SWOODHelper
 								If Not IsNumeric(row(paramCol.Menge).ToString()) Then
 									row(paramCol.Menge) = "1"
 								End If
-								row(paramCol.Menge2teEbene) = (row(paramCol.Menge) * xxx).ToString()
+								row(paramCol.Menge2teEbene) = (row(paramCol.Menge) * batchMultiplier).ToString()
 							Case xmlConfig.Zeilentyp.Teiledaten
 								' Teiledaten rows with more than two number segments, such as
-								' 12.2.1, take the cumulative product without xxx. Shallower ones,
-								' such as 12.2, take their own Menge, also without xxx.
-								' Positionsdaten rows take Menge times xxx.
+								' 12.2.1, take the cumulative product without batchMultiplier. Shallower ones,
+								' such as 12.2, take their own Menge, also without batchMultiplier.
+								' Positionsdaten rows take Menge times batchMultiplier.
 								If row(paramCol.PosNrAusgabe).ToString.Split("."c).Count > 2 Then
 									row(paramCol.Menge2teEbene) = row(paramCol.Menge2teEbeneEbene).ToString()
 								Else
@@ -669,7 +669,7 @@ Namespace SWOODHelper
 								If Not IsNumeric(row(paramCol.Menge).ToString()) Then
 									row(paramCol.Menge) = "1"
 								End If
-								row(paramCol.Menge3teEbene) = (row(paramCol.Menge) * xxx).ToString()
+								row(paramCol.Menge3teEbene) = (row(paramCol.Menge) * batchMultiplier).ToString()
 							Case xmlConfig.Zeilentyp.Teiledaten
 								' Same rule as the second level, with the threshold at more than
 								' three segments.
@@ -1004,21 +1004,21 @@ Namespace SWOODHelper
 				Dim r = (From r1 As Object In dtParentChild.Rows.Cast(Of Object) Where r1(col.DpsGuidChild).ToString.Equals(row(col.DpsGuidParent).ToString, StringComparison.OrdinalIgnoreCase) AndAlso Not r1("Attribute01").ToString.Equals("<SWOOD-XML>")).FirstOrDefault
 
 				If r IsNot Nothing Then
-					Dim ssx As String = String.Empty
+					Dim quantityColumn As String = String.Empty
 					Select Case qt
 						Case QuantityTypeEnum.SwxQuantity
-							ssx = col.MengeSwx
+							quantityColumn = col.MengeSwx
 						Case QuantityTypeEnum.TotalQuantity
-							ssx = col.GesamtMengeEbene
+							quantityColumn = col.GesamtMengeEbene
 						Case QuantityTypeEnum.StructuralQuantitySecondLevel
-							ssx = col.Menge2teEbene
+							quantityColumn = col.Menge2teEbene
 						Case QuantityTypeEnum.StructuralQuantityThirdLevel
-							ssx = col.Menge3teEbene
+							quantityColumn = col.Menge3teEbene
 					End Select
-					If Not String.IsNullOrEmpty(ssx) Then
-						r(ssx) = QuantityCount(dtParentChild, r, qt, projectDpsGuid, col, level + 1)
+					If Not String.IsNullOrEmpty(quantityColumn) Then
+						r(quantityColumn) = QuantityCount(dtParentChild, r, qt, projectDpsGuid, col, level + 1)
 					End If
-					result = result * r(ssx)
+					result = result * r(quantityColumn)
 				End If
 			End If
 
@@ -1057,11 +1057,11 @@ Namespace SWOODHelper
 			actChild = pc
 			While True
 				result.Add(actChild)
-				Dim test = dtParentChild.Rows.Cast(Of Object).Where(Function(r) r(col.DpsGuidChild).ToString.Equals(actChild(col.DpsGuidParent).ToString, StringComparison.OrdinalIgnoreCase) AndAlso Not r("Attribute01").ToString.Equals("<SWOOD-XML>")).FirstOrDefault
-				If test Is Nothing Then
+				Dim parentRow = dtParentChild.Rows.Cast(Of Object).Where(Function(r) r(col.DpsGuidChild).ToString.Equals(actChild(col.DpsGuidParent).ToString, StringComparison.OrdinalIgnoreCase) AndAlso Not r("Attribute01").ToString.Equals("<SWOOD-XML>")).FirstOrDefault
+				If parentRow Is Nothing Then
 					Exit While
 				Else
-					actChild = test
+					actChild = parentRow
 				End If
 			End While
 			Return result

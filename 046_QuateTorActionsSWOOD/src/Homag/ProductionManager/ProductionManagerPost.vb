@@ -388,26 +388,26 @@ Namespace Homag.ProductionManager
             Dim fSchnitt As String = String.Empty
             Dim fBestueckung As String = String.Empty
             If front IsNot Nothing Then
-                fSchnitt = CStr(front(erp.MetaData.KantenbearbeitungAnfang, ""))
-                fBestueckung = CStr(front(erp.MetaData.KantenbearbeitungEnde, ""))
+                fSchnitt = front(erp.MetaData.KantenbearbeitungAnfang, "")
+                fBestueckung = front(erp.MetaData.KantenbearbeitungEnde, "")
             End If
             Dim rSchnitt As String = String.Empty
             Dim rBestueckung As String = String.Empty
             If right IsNot Nothing Then
-                rSchnitt = CStr(right(erp.MetaData.KantenbearbeitungAnfang, ""))
-                rBestueckung = CStr(right(erp.MetaData.KantenbearbeitungEnde, ""))
+                rSchnitt = right(erp.MetaData.KantenbearbeitungAnfang, "")
+                rBestueckung = right(erp.MetaData.KantenbearbeitungEnde, "")
             End If
             Dim bSchnitt As String = String.Empty
             Dim bBestueckung As String = String.Empty
             If back IsNot Nothing Then
-                bSchnitt = CStr(back(erp.MetaData.KantenbearbeitungAnfang, ""))
-                bBestueckung = CStr(back(erp.MetaData.KantenbearbeitungEnde, ""))
+                bSchnitt = back(erp.MetaData.KantenbearbeitungAnfang, "")
+                bBestueckung = back(erp.MetaData.KantenbearbeitungEnde, "")
             End If
             Dim lSchnitt As String = String.Empty
             Dim lBestueckung As String = String.Empty
             If left IsNot Nothing Then
-                lSchnitt = CStr(left(erp.MetaData.KantenbearbeitungAnfang, ""))
-                lBestueckung = CStr(left(erp.MetaData.KantenbearbeitungEnde, ""))
+                lSchnitt = left(erp.MetaData.KantenbearbeitungAnfang, "")
+                lBestueckung = left(erp.MetaData.KantenbearbeitungEnde, "")
             End If
 
             Dim sTmp As String = String.Empty
