@@ -75,15 +75,15 @@ Public Sub Run(context As IRunContext, options As IRunOptions) Implements IActio
         If parentChilddt.Rows.Count > 0 Then Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
 
 
-        Dim da = SpreadsheetGear.Factory.GetWorkbook(fileName)
+        Dim workbook = SpreadsheetGear.Factory.GetWorkbook(fileName)
 
             'Reading the entire workbook;step by step.
         context.Variable.Set(Guid, uniquebatchImportGuid)
         ' The batch id is published before the first sheet is read. The variable therefore holds
         ' it even when a later sheet fails after earlier sheets were inserted.
-        For i = 0 To da.Worksheets.Count - 1
+        For i = 0 To workbook.Worksheets.Count - 1
 
-            Dim ws As IWorksheet = da.Worksheets(i)
+            Dim ws As IWorksheet = workbook.Worksheets(i)
             If (ws Is Nothing) Then Throw New ApplicationException("ExcelFileReader_Sheetname_NotExistingError")
             Dim _startRowIndex As Integer = 0
             Dim _startColIndex As Integer = 0
@@ -116,7 +116,7 @@ Public Sub Run(context As IRunContext, options As IRunOptions) Implements IActio
             cn.Insert(_targetParentChild)
 
         Next
-        da.Close()
+        workbook.Close()
     Catch ex As Exception
         ' The caller receives only the message text, wrapped in a new ApplicationException.
         Throw New ApplicationException(ex.Message)
@@ -145,9 +145,9 @@ End Sub
             ' Copying runs after the fixed fields are set, so a sheet column named GUID, DPSGUID,
             ' SOLROTIARow, DPSGUIDParent or DPSGUIDChild overwrites them. DataColumnCollection
             ' lookups ignore case when no exact match exists.
-            For Each _coulmn As DataColumn In excelValuesDataTable.Columns
-                If targetMetaDataTable.Columns.Contains(_coulmn.ColumnName) Then newMetaData(_coulmn.ColumnName) = srcrow(_coulmn.ColumnName)
-                If targetParentChildTable.Columns.Contains(_coulmn.ColumnName) Then newParentChildData(_coulmn.ColumnName) = srcrow(_coulmn.ColumnName)
+            For Each column As DataColumn In excelValuesDataTable.Columns
+                If targetMetaDataTable.Columns.Contains(column.ColumnName) Then newMetaData(column.ColumnName) = srcrow(column.ColumnName)
+                If targetParentChildTable.Columns.Contains(column.ColumnName) Then newParentChildData(column.ColumnName) = srcrow(column.ColumnName)
             Next
             targetMetaDataTable.Rows.Add(newMetaData)
             targetParentChildTable.Rows.Add(newParentChildData)

@@ -102,7 +102,7 @@ Public Class InforBomExport
 			Throw New ApplicationException(My.Resources.Language.Global_Msg_XmlFileIsEmpty)
 
 		Try
-			Dim sua As New SqlUtil(datasourceValue)
+			Dim sqlHelper As New SqlUtil(datasourceValue)
 
 			Dim tableMetaDataAlias As AliasSetsUtil.AliasSet = Nothing
 			Select Case AliasSetsUtil.GetAliasSet(context, UseAliasSets, MetaDataAlias, tableMetaDataAlias)
@@ -144,10 +144,10 @@ Public Class InforBomExport
 			' Single quotes are doubled so the task id stays one SQL string literal. For
 			' example, a'b becomes 'a''b'.
 			Dim sqlDpsTaskId As String = sDpsTaskId.Replace("'", "''")
-			Dim tableMetaData As DataTable = sua.Read(String.Format("SELECT * FROM MetaData WHERE {0}='{1}'", "GUID", sqlDpsTaskId), False)
+			Dim tableMetaData As DataTable = sqlHelper.Read(String.Format("SELECT * FROM MetaData WHERE {0}='{1}'", "GUID", sqlDpsTaskId), False)
 			' The view is reused for every child, and its RowFilter is replaced on each pass.
 			Dim viewMetaData As New DataView(tableMetaData)
-			Dim tableParentChild As DataTable = sua.Read(String.Format("SELECT * FROM ParentChild WHERE {0}='{1}'", "GUID", sqlDpsTaskId), False)
+			Dim tableParentChild As DataTable = sqlHelper.Read(String.Format("SELECT * FROM ParentChild WHERE {0}='{1}'", "GUID", sqlDpsTaskId), False)
 
 			' When the task has no metadata, only an info line is logged and no file is
 			' written.

@@ -23,7 +23,7 @@ Public Class OptionsForm
 
 #Region "JobTimer"
     Private _myjobTimer As QuateTorTimer
-    Private _testtimerlist As TimerList
+    Private _timerList As TimerList
     Private _listofJobTimerFromDB As List(Of QuateTorTimer)
     Private _mycontrol As Object
     Private _cmNew As ContextMenu
@@ -106,7 +106,7 @@ Public Class OptionsForm
         ' This saves the schedule open in the editor before switching pages.
         If _myjobTimer IsNot Nothing AndAlso _mycontrol IsNot Nothing Then
             _myjobTimer = _mycontrol.QuateTorTimerSave(_myjobTimer)
-            _testtimerlist.WriteNewTimer(_myjobTimer)
+            _timerList.WriteNewTimer(_myjobTimer)
         End If
 
         ListBox1.Items.Clear()
@@ -122,18 +122,17 @@ Public Class OptionsForm
                 sFile = sFile.Replace(".dpsjob", "")
 
                 Dim existflag As Boolean = False
-                Dim tn3 As TreeNode = Nothing
+                Dim jobTimerNode As TreeNode = Nothing
                 ' Jobs that already have a node under JobTimer are left out of the list.
-                For Each tn3 In tvOptions.Nodes
-                    If tn3.Name = "nodeJobTimer" Then
+                For Each jobTimerNode In tvOptions.Nodes
+                    If jobTimerNode.Name = "nodeJobTimer" Then
                         Exit For
                     End If
                 Next
 
-                Dim myjo = tn3?.Nodes
-                For Each mytn As TreeNode In myjo
-                    Dim myjob = mytn
-                    If myjob.Name = "SubnodeJob_" & sFile Then existflag = True
+                Dim jobNodes = jobTimerNode?.Nodes
+                For Each jobNode As TreeNode In jobNodes
+                    If jobNode.Name = "SubnodeJob_" & sFile Then existflag = True
                 Next
                 If existflag = False Then ListBox1.Items.Add(sFile)
             Next
@@ -144,7 +143,7 @@ Public Class OptionsForm
 
         If _myjobTimer IsNot Nothing AndAlso _mycontrol IsNot Nothing Then
             _myjobTimer = _mycontrol.QuateTorTimerSave(_myjobTimer)
-            _testtimerlist.WriteNewTimer(_myjobTimer)
+            _timerList.WriteNewTimer(_myjobTimer)
         End If
 
         Dim msg = System.Windows.Forms.MessageBox.Show(My.Resources.Language.JobTimer_Löschen,
@@ -152,7 +151,7 @@ Public Class OptionsForm
         If msg = DialogResult.Yes Then
             ' The first 11 characters of the node name are the "SubnodeJob_" prefix, so
             ' "SubnodeJob_Backup" yields the job name "Backup".
-            _testtimerlist.DeleteTimer(_myclickedNodes.Name.ToString.Substring(11))
+            _timerList.DeleteTimer(_myclickedNodes.Name.ToString.Substring(11))
             ' index counts from 1 and stops on the match, so index - 1 is the match's position.
             ' This relies on a timer with that name being in the list; on an empty list
             ' RemoveAt(-1) throws.
@@ -274,25 +273,25 @@ Public Class OptionsForm
         _myjobTimer = Nothing
         ' Both calls connect with the values currently in the login fields, not the saved
         ' settings.
-        _testtimerlist = New TimerList(Me.GetNewDb(), _machine)
-        _listofJobTimerFromDB = _testtimerlist.GetTimerList(False, Me.GetNewDb())
+        _timerList = New TimerList(Me.GetNewDb(), _machine)
+        _listofJobTimerFromDB = _timerList.GetTimerList(False, Me.GetNewDb())
 
-        Dim nodes2 = tvOptions.Nodes.Find("nodeJobTimer", True)
+        Dim foundNodes = tvOptions.Nodes.Find("nodeJobTimer", True)
         ' First() throws if the tree lacks the JobTimer node. The designer always adds it.
-        Dim nodfind = nodes2.First()
-        nodfind.Nodes.Clear()
+        Dim jobTimerNode = foundNodes.First()
+        jobTimerNode.Nodes.Clear()
         Dim jobpath = GetJobPath()
         For Each timer In _listofJobTimerFromDB
-            Dim t1 As New TreeNode
-            t1.Text = timer.JobName
-            t1.Name = "SubnodeJob_" & timer.JobName
-            t1.ToolTipText = My.Resources.Language.JobTimer_Rechtsklick
-            t1.ContextMenu = _cmDelete
+            Dim timerNode As New TreeNode
+            timerNode.Text = timer.JobName
+            timerNode.Name = "SubnodeJob_" & timer.JobName
+            timerNode.ToolTipText = My.Resources.Language.JobTimer_Rechtsklick
+            timerNode.ContextMenu = _cmDelete
             If Not timer.JobExists Then
-                t1.ForeColor = Color.Red
-                t1.ToolTipText += String.Format("{0}Der Job '{1}' existiert nicht.", vbCrLf, IO.Path.Combine(jobpath, timer.JobName & ".dpsjob"))
+                timerNode.ForeColor = Color.Red
+                timerNode.ToolTipText += String.Format("{0}Der Job '{1}' existiert nicht.", vbCrLf, IO.Path.Combine(jobpath, timer.JobName & ".dpsjob"))
             End If
-            nodes2(0).Nodes.Add(t1)
+            foundNodes(0).Nodes.Add(timerNode)
         Next
     End Sub
     ''' <summary>
@@ -330,7 +329,7 @@ Public Class OptionsForm
         ' This saves the schedule still open in the editor before the dialog closes.
         If _myjobTimer IsNot Nothing AndAlso _mycontrol IsNot Nothing Then
             _myjobTimer = _mycontrol.QuateTorTimerSave(_myjobTimer)
-            _testtimerlist.WriteNewTimer(_myjobTimer)
+            _timerList.WriteNewTimer(_myjobTimer)
         End If
 
         ' This is computed before the next line overwrites the current language.
@@ -483,19 +482,16 @@ Public Class OptionsForm
 
                         Dim existflag As Boolean = False
 
-                        Dim ganznode = tvOptions.GetNodeCount(True)
-
-                        Dim tn3 As TreeNode = Nothing
-                        For Each tn3 In tvOptions.Nodes
-                            If tn3.Name = "nodeJobTimer" Then
+                        Dim jobTimerNode As TreeNode = Nothing
+                        For Each jobTimerNode In tvOptions.Nodes
+                            If jobTimerNode.Name = "nodeJobTimer" Then
                                 Exit For
                             End If
                         Next
 
-                        Dim myjo = tn3?.Nodes
-                        For Each mytn As TreeNode In myjo
-                            Dim myjob = mytn
-                            If myjob.Name = "SubnodeJob_" & sFile Then existflag = True
+                        Dim jobNodes = jobTimerNode?.Nodes
+                        For Each jobNode As TreeNode In jobNodes
+                            If jobNode.Name = "SubnodeJob_" & sFile Then existflag = True
                         Next
                         If existflag = False Then ListBox1.Items.Add(sFile)
                     Next
@@ -780,7 +776,7 @@ Public Class OptionsForm
                 If _mycontrol IsNot Nothing AndAlso _myjobTimer IsNot Nothing Then
 
                     _myjobTimer = _mycontrol.QuateTorTimerSave(_myjobTimer)
-                    _testtimerlist.WriteNewTimer(_myjobTimer)
+                    _timerList.WriteNewTimer(_myjobTimer)
                 End If
 
         End Select
@@ -801,18 +797,18 @@ Public Class OptionsForm
 
         If index = -1 Then Exit Sub
 
-        Dim t1 As New TreeNode
-        t1.Text = ListBox1.Items(index).ToString
-        t1.Name = "SubnodeJob_" & ListBox1.Items(index).ToString
-        t1.ToolTipText = My.Resources.Language.JobTimer_Rechtsklick
-        t1.ContextMenu = _cmDelete
+        Dim timerNode As New TreeNode
+        timerNode.Text = ListBox1.Items(index).ToString
+        timerNode.Name = "SubnodeJob_" & ListBox1.Items(index).ToString
+        timerNode.ToolTipText = My.Resources.Language.JobTimer_Rechtsklick
+        timerNode.ContextMenu = _cmDelete
 
-        Dim nodes2 = tvOptions.Nodes.Find("nodeJobTimer", True)
+        Dim foundNodes = tvOptions.Nodes.Find("nodeJobTimer", True)
 
-        nodes2(0).Nodes.Add(t1)
+        foundNodes(0).Nodes.Add(timerNode)
         ' Selecting the node raises AfterSelect before newTimer is added to the list below, so
         ' that handler finds no match. The editor is created here instead.
-        tvOptions.SelectedNode = t1
+        tvOptions.SelectedNode = timerNode
         Dim newTimer As New QuateTorTimer(ListBox1.Items(index).ToString, Nothing, True)
 
         _myjobTimer = newTimer

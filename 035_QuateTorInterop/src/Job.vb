@@ -248,10 +248,10 @@ Public Class Job
             ' A new delegate with the same target and method compares equal to the one added, so
             ' removal detaches the earlier handler.
             Dim handlerDelegate As [Delegate] = [Delegate].CreateDelegate(eventHandlerType, Me, handlerMethodInfo)
-            Dim [addHandler] As MethodInfo = eventInfo.GetRemoveMethod()
-            Dim addHandlerArgs As Object() = {handlerDelegate}
+            Dim [removeHandler] As MethodInfo = eventInfo.GetRemoveMethod()
+            Dim removeHandlerArgs As Object() = {handlerDelegate}
 
-            [addHandler].Invoke(_job, addHandlerArgs)
+            [removeHandler].Invoke(_job, removeHandlerArgs)
         End If
 
         If _job IsNot Nothing Then
@@ -259,10 +259,10 @@ Public Class Job
             Dim eventHandlerType As Type = eventInfo.EventHandlerType
             Dim handlerMethodInfo As MethodInfo = GetType(Job).GetMethod("Job_ProgressChanged", BindingFlags.Instance Or BindingFlags.NonPublic)
             Dim handlerDelegate As [Delegate] = [Delegate].CreateDelegate(eventHandlerType, Me, handlerMethodInfo)
-            Dim [addHandler] As MethodInfo = eventInfo.GetRemoveMethod()
-            Dim addHandlerArgs As Object() = {handlerDelegate}
+            Dim [removeHandler] As MethodInfo = eventInfo.GetRemoveMethod()
+            Dim removeHandlerArgs As Object() = {handlerDelegate}
 
-            [addHandler].Invoke(_job, addHandlerArgs)
+            [removeHandler].Invoke(_job, removeHandlerArgs)
         End If
 
         If _job IsNot Nothing Then
@@ -270,10 +270,10 @@ Public Class Job
             Dim eventHandlerType As Type = eventInfo.EventHandlerType
             Dim handlerMethodInfo As MethodInfo = GetType(Job).GetMethod("Job_JobList", BindingFlags.Instance Or BindingFlags.NonPublic)
             Dim handlerDelegate As [Delegate] = [Delegate].CreateDelegate(eventHandlerType, Me, handlerMethodInfo)
-            Dim [addHandler] As MethodInfo = eventInfo.GetRemoveMethod()
-            Dim addHandlerArgs As Object() = {handlerDelegate}
+            Dim [removeHandler] As MethodInfo = eventInfo.GetRemoveMethod()
+            Dim removeHandlerArgs As Object() = {handlerDelegate}
 
-            [addHandler].Invoke(_job, addHandlerArgs)
+            [removeHandler].Invoke(_job, removeHandlerArgs)
         End If
     End Sub
 

@@ -43,12 +43,12 @@ Public Class QuateTorLib
                 Initialize(quiet, pathToQuateTorLib)
             End If
 
-            Dim var = Ass.CreateInstance("QuateTor.QuateTorConfiguration").ActionList.Actions
+            Dim actions = Ass.CreateInstance("QuateTor.QuateTorConfiguration").ActionList.Actions
 
             Dim c As New List(Of Object)
             ' Callers get a new List(Of Object) instead of the engine's collection type, or
             ' Nothing on any failure.
-            c.AddRange(var)
+            c.AddRange(actions)
 
             GetActions = c
         Catch ex As Exception
@@ -87,14 +87,14 @@ Public Class QuateTorLib
                 config.Save()
 
                 Dim accessControl As FileSecurity
-                Dim previousRuleAllowed As FileSystemAccessRule
+                Dim readRule As FileSystemAccessRule
                 Dim fileInfo As FileInfo
                 Dim securityIdentifier As SecurityIdentifier
                 fileInfo = New FileInfo(_configPath)
                 accessControl = fileInfo.GetAccessControl()
                 securityIdentifier = New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
-                previousRuleAllowed = New FileSystemAccessRule(securityIdentifier, FileSystemRights.Read, AccessControlType.Allow)
-                Call accessControl.AddAccessRule(previousRuleAllowed)
+                readRule = New FileSystemAccessRule(securityIdentifier, FileSystemRights.Read, AccessControlType.Allow)
+                Call accessControl.AddAccessRule(readRule)
                 fileInfo.SetAccessControl(accessControl)
 
             ElseIf _appSettings("Path") Is Nothing OrElse Not pathToProgramm.Equals(_appSettings("Path").Value, StringComparison.OrdinalIgnoreCase) Then
