@@ -38,10 +38,10 @@ Public Class ExitStatement
                 ' Leaving a loop is stored as the GUIDs of both ForLoop and ForEachList, so either
                 ' kind of loop is addressed; First() throws if either class lacks its
                 ' ActionAttribute.
-                Dim ForLoopGuid As ActionAttribute = TryCast(GetType(ForLoop).GetCustomAttributes(GetType(ActionAttribute), True).First(), ActionAttribute)
-                Dim ForEachListGuid As ActionAttribute = TryCast(GetType(ForEachList).GetCustomAttributes(GetType(ActionAttribute), True).First(), ActionAttribute)
+                Dim forLoopAttribute As ActionAttribute = TryCast(GetType(ForLoop).GetCustomAttributes(GetType(ActionAttribute), True).First(), ActionAttribute)
+                Dim forEachListAttribute As ActionAttribute = TryCast(GetType(ForEachList).GetCustomAttributes(GetType(ActionAttribute), True).First(), ActionAttribute)
 
-                context.RunInfo("ExitStatement") = New List(Of String) From {ForLoopGuid.Guid, ForEachListGuid.Guid}
+                context.RunInfo("ExitStatement") = New List(Of String) From {forLoopAttribute.Guid, forEachListAttribute.Guid}
 
         End Select
 

@@ -36,7 +36,7 @@ Public Class Formula
         Try
             Dim workbook As SpreadsheetGear.IWorkbook
             Dim worksheet As SpreadsheetGear.IWorksheet
-            Dim formula_Renamed As String
+            Dim formulaText As String
             Dim cell As SpreadsheetGear.IRange
 
             ' The culture is fixed to de-DE rather than taken from the machine, so the formula
@@ -47,18 +47,18 @@ Public Class Formula
 
             ' Variables are resolved before parsing, so their values become part of the
             ' formula text.
-            formula_Renamed = context.Variable.Resolve(Formula)
+            formulaText = context.Variable.Resolve(Formula)
 
             'formel muss mit = beginnen
-            If Not formula_Renamed.StartsWith("=") Then
+            If Not formulaText.StartsWith("=") Then
                 ' Without a leading "=", the cell would take the text as a constant instead of
                 ' evaluating it. For example, "1+2" becomes "=1+2".
-                formula_Renamed = "=" & formula_Renamed
+                formulaText = "=" & formulaText
             End If
 
             'Formel einsetzen
             Try
-                cell.Formula = formula_Renamed
+                cell.Formula = formulaText
             Catch ex As Exception
                 Throw New System.ApplicationException("Fehler in der Formel", ex)
             End Try

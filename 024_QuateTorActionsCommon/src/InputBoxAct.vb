@@ -74,7 +74,7 @@ Public Class InputBoxAct
     Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
         ' Title, Text and Preset go through variable resolution before display. Multiline and
         ' Password are passed through as they are.
-        Dim CustomMessageBoxData As New CustomInputBox With {
+        Dim inputBoxData As New CustomInputBox With {
             .Title = context.Variable.Resolve(Me.Title),
             .Message = context.Variable.Resolve(Me.Text),
             .Multiline = Me.Multiline,
@@ -84,15 +84,15 @@ Public Class InputBoxAct
         Dim thread As New System.Threading.Thread(AddressOf OpenWin)
         ' WPF windows need an STA thread, and the apartment state can only be set before Start.
         thread.SetApartmentState(System.Threading.ApartmentState.STA)
-        thread.Start(CustomMessageBoxData)
+        thread.Start(inputBoxData)
         ' Join blocks the workflow until the window closes, so ButtonResult and InputText are read
         ' only after the dialog has finished.
         thread.Join()
 
         ' For any result other than Ok, the Input variable is left unchanged.
-        If CustomMessageBoxData.ButtonResult = MsgBoxAct.ResultEnum.Ok Then
+        If inputBoxData.ButtonResult = MsgBoxAct.ResultEnum.Ok Then
             ' If no Input variable name is set, nothing is stored, even on Ok.
-            If Not String.IsNullOrEmpty(Me.Input) Then context.Variable.Set(Me.Input, CustomMessageBoxData.InputText)
+            If Not String.IsNullOrEmpty(Me.Input) Then context.Variable.Set(Me.Input, inputBoxData.InputText)
         End If
     End Sub
     ''' <summary>

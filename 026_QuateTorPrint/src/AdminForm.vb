@@ -906,7 +906,7 @@ Public Class AdminForm
       End If
     End If
   End Sub
-  Private Sub OUserConfiguration1_Changed(s As Object, e As EventArgs) Handles UserConfiguration1.Changed
+  Private Sub UserConfiguration1_Changed(s As Object, e As EventArgs) Handles UserConfiguration1.Changed
     SaveEnabled = True
   End Sub
 
@@ -947,7 +947,7 @@ Public Class AdminForm
       End If
     End If
   End Sub
-  Private Sub OGroupConfiguration1_Changed(s As Object, e As EventArgs) Handles GroupConfiguration1.Changed
+  Private Sub GroupConfiguration1_Changed(s As Object, e As EventArgs) Handles GroupConfiguration1.Changed
     SaveEnabled = True
   End Sub
 

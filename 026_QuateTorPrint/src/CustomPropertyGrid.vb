@@ -326,7 +326,7 @@ Class CustomPropertyGrid
 
             ' The getter runs once here. For a generic list property the list must be non-null,
             ' because the For Each below iterates it.
-            Dim p1value = _pi.GetValue(_cls)
+            Dim propertyValue = _pi.GetValue(_cls)
             If GetType(IList).IsAssignableFrom(_pi.PropertyType) AndAlso _pi.PropertyType.IsGenericType Then
                 Dim itemType As Type = _pi.PropertyType.GetGenericArguments(0)
                 If Not itemType.IsSealed And Not itemType.IsAbstract Then
@@ -334,7 +334,7 @@ Class CustomPropertyGrid
                     ' Fill on each list item resets the shared resource manager to that item's
                     ' "<namespace>.Language" resources. Because the fallback is Nothing, it can
                     ' also clear it, which then leaves every grid showing untranslated keys.
-                    For Each valueItem In p1value
+                    For Each valueItem In propertyValue
                         Dim myCC As New CustomClass
                         myCC.Fill(valueItem, Nothing)
                         myColl.Add(myCC)
@@ -620,8 +620,7 @@ Class CustomPropertyGrid
 
         Public Overloads ReadOnly Property GetProperty As CustomProperty
         Get
-            Dim resProperty = _property
-            Return resProperty
+            Return _property
         End Get
 
         End Property
@@ -873,7 +872,7 @@ Class CustomPropertyGrid
             For Each val As String In Cls(Cls.IndexOf(context.PropertyDescriptor.Name)).List
                 l.Add(GetString(val))
             Next
-            Return New StandardValuesCollection(DirectCast(l, System.Collections.ICollection))
+            Return New StandardValuesCollection(l)
         End Function
 
         Public Overrides Function GetStandardValuesSupported(context As ITypeDescriptorContext) As Boolean
@@ -995,7 +994,7 @@ Class CustomPropertyGrid
             If context.Instance IsNot Nothing Then
                 Dim items = TryCast(context.Instance, CustomClass)
                 If items IsNot Nothing Then
-                    Dim customProperty = items(CType(items, CustomClass).IndexOf(context.PropertyDescriptor.Name))
+                    Dim customProperty = items(items.IndexOf(context.PropertyDescriptor.Name))
 
                     If customProperty.Required Then
                         addValue = customProperty.RequiredValue
@@ -1005,23 +1004,23 @@ Class CustomPropertyGrid
                 End If
             End If
             If addValueField Then
-                Dim myBool As Boolean = True
+                Dim valueFilled As Boolean = True
                 ' A required value counts as missing when it is Nothing, empty text, or equal to
                 ' the declared RequiredValue. For example, Required with value 0 flags an integer
                 ' property holding 0. A comparison that throws is swallowed, and the value then
                 ' counts as filled.
                 If CObj(context).Value Is Nothing OrElse CObj(context).Value.ToString.Length = 0 Then
-                    myBool = False
+                    valueFilled = False
                 ElseIf addValue IsNot Nothing Then
                     Try
                         If CObj(context).Value = addValue Then
-                            myBool = False
+                            valueFilled = False
                         End If
                     Catch
                     End Try
                 End If
 
-                If myBool = False Then
+                If valueFilled = False Then
                     ' The icon carries the translated "must not be empty" tooltip; clicking it
                     ' does nothing.
                     Dim items = New List(Of PropertyValueUIItem) From {

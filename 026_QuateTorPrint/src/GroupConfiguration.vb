@@ -46,8 +46,7 @@ Public Class GroupConfiguration
                     Dim colList As New List(Of InputFormat)
                     ' A placeholder InputFormat heads the list ahead of all of the group's
                     ' formats.
-                    Dim temp = New InputFormat With {.Guid = ""}
-                    colList.Add(temp)
+                    colList.Add(New InputFormat With {.Guid = ""})
                     colList.AddRange(value.AllInputFormats)
 
                     .DataSource = colList

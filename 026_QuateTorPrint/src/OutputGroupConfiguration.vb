@@ -45,12 +45,11 @@ Partial Public Class OutputGroupConfiguration
 
             ' An extra entry goes ahead of the group's formats, so the drop-down always offers one
             ' more choice than the group has formats.
-            Dim fake As System.Collections.Generic.List(Of OutputFormat) = New List(Of OutputFormat)
-            Dim undef As OutputFormat = New OutputFormat With {.Guid = ""}
-            fake.Add(undef)
-            fake.AddRange(value.AllOutputFormats)
+            Dim formatList As System.Collections.Generic.List(Of OutputFormat) = New List(Of OutputFormat)
+            formatList.Add(New OutputFormat With {.Guid = ""})
+            formatList.AddRange(value.AllOutputFormats)
 
-            outputFormatColumn.DataSource = fake
+            outputFormatColumn.DataSource = formatList
             outputFormatColumn.DisplayMember = "Name"
             outputFormatColumn.ValueMember = "Instance"
             ' This matches the type of the bound OutputFormat property, so cell values and list

@@ -66,11 +66,11 @@ Public Class SolrotiaPropertyGrid : Inherits PropertyGrid
                 Site = cc.GetSite()
 
                 MyBase.SelectedObject = cc
-                Dim cc2 As System.ComponentModel.INotifyPropertyChanged
-                cc2 = TryCast(value, INotifyPropertyChanged)
+                Dim notifyingValue As System.ComponentModel.INotifyPropertyChanged
+                notifyingValue = TryCast(value, INotifyPropertyChanged)
                 ' Source objects that report their own changes make the grid refresh, so edits
                 ' made outside the grid are shown.
-                If cc2 IsNot Nothing Then AddHandler cc2.PropertyChanged, AddressOf OnNotifyPropertyChanged
+                If notifyingValue IsNot Nothing Then AddHandler notifyingValue.PropertyChanged, AddressOf OnNotifyPropertyChanged
 
             End If
         End Set

@@ -285,9 +285,9 @@ Public Class LANDETRA_BOM_XML_Export
 
                         'Befülle Part erstes child (ExternalMainName => ExternalGroupName => Part)
 
-                        Dim PartRow = New BomExternalMainNameExternalGroupNamePart
-                        _listOfProperyNames.AddRange(FillElementFromDatarow(PartRow, parentRow, _lstParentChildAlias))
-                        _listOfProperyNames.AddRange(FillElementFromDatarow(PartRow, childRow, _lstMetaDataAlias))
+                        Dim newPart = New BomExternalMainNameExternalGroupNamePart
+                        _listOfProperyNames.AddRange(FillElementFromDatarow(newPart, parentRow, _lstParentChildAlias))
+                        _listOfProperyNames.AddRange(FillElementFromDatarow(newPart, childRow, _lstMetaDataAlias))
 
                         For Each col As DataColumn In _metadata.Columns
                             If col.Caption = String.Empty Then Continue For
@@ -301,21 +301,21 @@ Public Class LANDETRA_BOM_XML_Export
 
                                 _listOfProperyNames = _listOfProperyNames.Distinct.ToList
 
-                                Dim OtherProperties = New BomExternalMainNameExternalGroupNamePartProperty
+                                Dim otherProperty = New BomExternalMainNameExternalGroupNamePartProperty
                                 ' This element's own property names are recorded before the
                                 ' check, so captions equal to them are never written as extra
                                 ' properties.
-                                _listOfProperyNames.AddRange(FillElementFromDatarow(OtherProperties, childRow, _lstMetaDataAlias))
+                                _listOfProperyNames.AddRange(FillElementFromDatarow(otherProperty, childRow, _lstMetaDataAlias))
 
 
                                 If Not _listOfProperyNames.Contains(col.Caption, StringComparer.OrdinalIgnoreCase) Then
-                                    _listOfProperyNames.AddRange(FillElementFromDatarow(OtherProperties, childRow, _lstMetaDataAlias))
+                                    _listOfProperyNames.AddRange(FillElementFromDatarow(otherProperty, childRow, _lstMetaDataAlias))
 
                                     ' These are set after the fill so the column caption and
                                     ' cell value replace anything the fill wrote.
-                                    OtherProperties.UserPropertyName = col.Caption
-                                    OtherProperties.EplanPropertyValue = childRow(col).ToString
-                                    PartRow.OtherProperties.Add(OtherProperties)
+                                    otherProperty.UserPropertyName = col.Caption
+                                    otherProperty.EplanPropertyValue = childRow(col).ToString
+                                    newPart.OtherProperties.Add(otherProperty)
                                 End If
 
 
@@ -324,7 +324,7 @@ Public Class LANDETRA_BOM_XML_Export
                         ' The newest group is the one created for this branch, because the
                         ' whole subtree is walked before the next level 0 link adds another
                         ' group.
-                        bom.ExternalMainName.ExternalGroupName(bom.ExternalMainName.ExternalGroupName.Count - 1).Part.Add(PartRow)
+                        bom.ExternalMainName.ExternalGroupName(bom.ExternalMainName.ExternalGroupName.Count - 1).Part.Add(newPart)
 
 
                         Exit Select
@@ -394,17 +394,17 @@ Public Class LANDETRA_BOM_XML_Export
         Dim allProps = element.GetType().GetProperties()
 
         For Each prop In allProps
-            Dim ct = prop.Name
+            Dim propName = prop.Name
 
             'Wenn die Eigenschaft "Value" heißt, wird sie statt Value in der Funktion im übergebenen Parameter replaceNameForValue sein, dies wird benötigt, um geschachtelte Werte zu füllen
-            If String.Compare(ct, "value", True) = 0 Then ct = replaceNameForValue
+            If String.Compare(propName, "value", True) = 0 Then propName = replaceNameForValue
 
             'Welche Eigenschaften des Elements sind vorhanden, werden in eine Liste an die aufrufende Funktion retour gegeben. In der Aufrufenden Funktion kann dann geprüft werden, ob ein Feld original unverarbeitet bleibt.
-            PropertyNames.Add(ct)
+            PropertyNames.Add(propName)
 
-            If prop.CanWrite AndAlso lstAlias.Contains(ct, StringComparer.OrdinalIgnoreCase) Then
+            If prop.CanWrite AndAlso lstAlias.Contains(propName, StringComparer.OrdinalIgnoreCase) Then
 
-                Dim index = lstAlias.FindIndex(Function(x) x.Equals(ct, StringComparison.OrdinalIgnoreCase))
+                Dim index = lstAlias.FindIndex(Function(x) x.Equals(propName, StringComparison.OrdinalIgnoreCase))
                 ' The alias position selects the column: entry i reads "Attribute" plus i+1 in
                 ' two digits, so the third alias reads Attribute03 and the twelfth reads
                 ' Attribute12.
@@ -467,9 +467,7 @@ Public Class LANDETRA_BOM_XML_Export
                 ' Convert.ChangeType cannot target a Nullable type, hence the underlying type.
                 ' Invariant culture makes "1.5" parse the same on every machine. Text that
                 ' does not convert throws.
-                Dim safeValue As Object = If(value Is Nothing OrElse Convert.IsDBNull(value), Nothing, Convert.ChangeType(value, underlyingType, System.Globalization.CultureInfo.InvariantCulture))
-
-                returnValue = safeValue
+                returnValue = If(value Is Nothing OrElse Convert.IsDBNull(value), Nothing, Convert.ChangeType(value, underlyingType, System.Globalization.CultureInfo.InvariantCulture))
             End If
         End If
         Return returnValue

@@ -1,4 +1,4 @@
-''' <summary>00005745: Logik - Änderung der Informationsbereitstellung bei Variantenartikel über MDS</summary>
+''' <summary>Logik - Änderung der Informationsbereitstellung bei Variantenartikel über MDS</summary>
 Friend Enum SCArticleParameterType_e
     ''' <summary>
     ''' Implicit values 0 to 6 follow declaration order, so reordering changes them.

@@ -385,14 +385,14 @@ Public Class SqlUtil
     ''' gives False. Other exceptions propagate.
     ''' </summary>
     Public Function CheckDatabaseExists() As Boolean
-        Dim sqlCreateDBQuery As String
+        Dim sqlCheckDBQuery As String
         Dim res = False
-        sqlCreateDBQuery = "select * from master.dbo.sysdatabases where name=@name"
+        sqlCheckDBQuery = "select * from master.dbo.sysdatabases where name=@name"
 
         Try
             Using tmpConn = New SqlConnection(ConnectionString)
                 tmpConn.Open()
-                Using cmd As SqlCommand = New SqlCommand(sqlCreateDBQuery, tmpConn)
+                Using cmd As SqlCommand = New SqlCommand(sqlCheckDBQuery, tmpConn)
                     cmd.Parameters.AddWithValue("@name", If(SqlDatabase, String.Empty))
                     Using rdr As SqlDataReader = cmd.ExecuteReader()
                         res = rdr.HasRows

@@ -165,7 +165,7 @@ Public Class StampPDF
   ''' Writes one page file with the mask laid over or under it. It returns False instead of
   ''' throwing, and Run turns False into an exception.
   ''' </summary>
-  Function StampPDF(OriginalPDFFile As String, StampPDFFile As String, OutputPDFFile As String, psoition As StampPosition) As Boolean
+  Function StampPDF(OriginalPDFFile As String, StampPDFFile As String, OutputPDFFile As String, position As StampPosition) As Boolean
     _context.Log(IRunContext.LogLevel.Minor, System.Reflection.MethodBase.GetCurrentMethod.Name & " - " & "Start")
     Dim strArgumentos As String = String.Empty
     Try
@@ -173,9 +173,9 @@ Public Class StampPDF
 
       'pdftk <input PDF file> stamp <stamp PDF file> output <ouput PDF file>    using a “watermark" PDF file:
       'pdftk input.pdf stamp stamp.pdf output output.pdf
-      If psoition = StampPosition.Overlayed Then
+      If position = StampPosition.Overlayed Then
         strArgumentos = """" & OriginalPDFFile & """ stamp """ & StampPDFFile & """ output """ & OutputPDFFile & """"
-      ElseIf psoition = StampPosition.Underlayed Then
+      ElseIf position = StampPosition.Underlayed Then
         strArgumentos = """" & StampPDFFile & """ stamp """ & OriginalPDFFile & """ output """ & OutputPDFFile & """"
       End If
       If Not StartPdftk(strArgumentos) Then
@@ -328,10 +328,10 @@ Public Class StampPDF
       ' page rotated by 90 counts as 842 × 595, which gives "A4 quer".
       Select Case document.Pages(0).Rotation
         Case 90, 270
-          Dim hweche As Double
-          hweche = pageheight
+          Dim swapValue As Double
+          swapValue = pageheight
           pageheight = pagewidth
-          pagewidth = hweche
+          pagewidth = swapValue
       End Select
 
       If Not GetDinFormatfromPixelPageSize(pagewidth, pageheight, strFormat) Then

@@ -364,8 +364,7 @@ Public Class cls3DxWebApp
             Dim dt As DataTable = oJSON.GetValue("member", "")
             If Not dt Is Nothing Then
                 For Each row As DataRow In dt.Rows()
-                    Dim transfer As New clsCADDocument(row)
-                    lstFiles.Add(transfer)
+                    lstFiles.Add(New clsCADDocument(row))
                 Next
             End If
         Catch ex As Exception
@@ -523,24 +522,24 @@ Public Class cls3DxWebApp
                     ' The ticket URL, parameter name and ticket come from the dataelements of the
                     ' first data row.
                     oJSON = New clsJSON(dt.Rows(0)("dataelements"))
-                    Dim oSkateJSON As New clsJSON("")
-                    oSkateJSON.AddAttribute("id", "000000800000000C0000000000000000", "")
-                    oSkateJSON.AddAttribute("type", "string", "")
-                    oSkateJSON.AddAttribute("updateAction", "CONNECT", "")
-                    Dim sDataKey As String = oSkateJSON.AddObject("dataelemets", "", Nothing)
-                    oSkateJSON.AddAttribute("title", System.IO.Path.GetFileName(sFilePath), sDataKey)
-                    oSkateJSON.AddAttribute("name", "string", sDataKey)
-                    oSkateJSON.AddAttribute("comments", "", sDataKey)
-                    oSkateJSON.AddAttribute("filetyppe", " ", sDataKey)
-                    oSkateJSON.AddAttribute("dimension", "", sDataKey)
-                    oSkateJSON.AddAttribute("revision", "string", sDataKey)
-                    oSkateJSON.AddAttribute("receipt", "string", sDataKey)
-                    oSkateJSON.AddAttribute("keepLocked", "string", sDataKey)
-                    oSkateJSON.AddAttribute("format", "generic", sDataKey)
-                    oSkateJSON.AddAttribute("store", "string", sDataKey)
-                    oSkateJSON.AddObject("relateddata", "", Nothing)
+                    Dim oPayloadJSON As New clsJSON("")
+                    oPayloadJSON.AddAttribute("id", "000000800000000C0000000000000000", "")
+                    oPayloadJSON.AddAttribute("type", "string", "")
+                    oPayloadJSON.AddAttribute("updateAction", "CONNECT", "")
+                    Dim sDataKey As String = oPayloadJSON.AddObject("dataelemets", "", Nothing)
+                    oPayloadJSON.AddAttribute("title", System.IO.Path.GetFileName(sFilePath), sDataKey)
+                    oPayloadJSON.AddAttribute("name", "string", sDataKey)
+                    oPayloadJSON.AddAttribute("comments", "", sDataKey)
+                    oPayloadJSON.AddAttribute("filetyppe", " ", sDataKey)
+                    oPayloadJSON.AddAttribute("dimension", "", sDataKey)
+                    oPayloadJSON.AddAttribute("revision", "string", sDataKey)
+                    oPayloadJSON.AddAttribute("receipt", "string", sDataKey)
+                    oPayloadJSON.AddAttribute("keepLocked", "string", sDataKey)
+                    oPayloadJSON.AddAttribute("format", "generic", sDataKey)
+                    oPayloadJSON.AddAttribute("store", "string", sDataKey)
+                    oPayloadJSON.AddObject("relateddata", "", Nothing)
                     ' The built object is wrapped as the single element of a data array.
-                    Dim sData As String = "{""data"": [" + oSkateJSON.GetJSONString("") + "]}"
+                    Dim sData As String = "{""data"": [" + oPayloadJSON.GetJSONString("") + "]}"
 
                     lstHeaders.Add(oHeader)
 

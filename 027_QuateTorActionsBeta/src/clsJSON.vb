@@ -196,7 +196,7 @@ Public Class clsJSON
     Private Function GetListFromJArray(oJArray As JArray) As Generic.List(Of Object)
         Try
             Dim oList As New Generic.List(Of Object)
-            For Each element In CType(oJArray, JArray)
+            For Each element In oJArray
                 Dim oJVal As JValue = CType(element, JValue)
                 oList.Add(oJVal.Value)
             Next

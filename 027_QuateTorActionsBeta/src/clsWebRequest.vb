@@ -67,7 +67,7 @@ Public Class clsWebRequest
 
     End Property
     Public ReadOnly moHttpClient As HttpClient
-    Private moCoolieCollection As New CookieContainer
+    Private moCookieCollection As New CookieContainer
     Private moHeader As List(Of clsHeader)
     Public Sub New(client As HttpClient)
 
@@ -76,21 +76,21 @@ Public Class clsWebRequest
     End Sub
 
     ''' <summary>
-    ''' Ties the handler to moCoolieCollection, so GetCookies returns the cookies the server
+    ''' Ties the handler to moCookieCollection, so GetCookies returns the cookies the server
     ''' set. With New(client), that container stays empty and is separate from the client.
     ''' </summary>
     Public Sub New()
 
-        Dim client = New HttpClientHandler()
+        Dim handler = New HttpClientHandler()
 
-        client.UseCookies = True
-        client.CookieContainer = moCoolieCollection
+        handler.UseCookies = True
+        handler.CookieContainer = moCookieCollection
 
-        moHttpClient = New HttpClient(client)
+        moHttpClient = New HttpClient(handler)
 
     End Sub
     Public Function GetCookies() As CookieContainer
-        Return moCoolieCollection
+        Return moCookieCollection
     End Function
     Public Function Request(oRequestOptions As stRequestOptions, ByRef oResponse As Object, Optional lstHeader As List(Of clsHeader) = Nothing) As Boolean
 
