@@ -1,7 +1,6 @@
 // Types of the CalroRix type library that the generated sources use but do not hold: the coclass
 // interfaces (default interface + events, created through their class), the event interfaces that
 // the coclasses and event providers implement, and the other halves of those partial classes.
-#pragma warning disable 0465
 namespace CalroRix
 {
     using System.Runtime.CompilerServices;
@@ -96,8 +95,8 @@ namespace CalroRix
         event _IEFIVue2DEvents_MouseOn2EventHandler _IEFIVue2DEvents_Event.MouseOn2 { add { add_MouseOn2(value); } remove { remove_MouseOn2(value); } }
 
         // The other half of Dispose: unadvises every sink still connected and releases the
-        // connection point. A method, not a destructor: Dispose calls it by name.
-        private void Finalize()
+        // connection point.
+        private void Cleanup()
         {
             lock (this)
             {
@@ -120,8 +119,8 @@ namespace CalroRix
         event _IEFIVue3DEvents_WindowSelectionEventHandler _IEFIVue3DEvents_Event.WindowSelection { add { add_WindowSelection(value); } remove { remove_WindowSelection(value); } }
 
         // The other half of Dispose: unadvises every sink still connected and releases the
-        // connection point. A method, not a destructor: Dispose calls it by name.
-        private void Finalize()
+        // connection point.
+        private void Cleanup()
         {
             lock (this)
             {

@@ -185,7 +185,7 @@ namespace CalroRix
 
         public void Dispose()
         {
-            this.Finalize();
+            this.Cleanup();
             GC.SuppressFinalize(this);
         }
 
@@ -205,7 +205,7 @@ namespace CalroRix
             ((IConnectionPointContainer)(this.m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref g1, out pCP);
             // If FindConnectionPoint fails, it throws before either field is set, so the next add_
             // call tries Init again.
-            this.m_ConnectionPoint = (IConnectionPoint) pCP;
+            this.m_ConnectionPoint = pCP;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 

@@ -22,7 +22,7 @@ Public Class clsLOGOCAD_SaveFile
             Dim strFilePath As String
             ' The path may hold variable references. The resolved text is what gets checked
             ' and passed on.
-            strFilePath = CStr(context.Variable.Resolve(Me.FilePath))
+            strFilePath = context.Variable.Resolve(Me.FilePath)
 
             ' A path not on disk, including an empty one, stops here, so SaveDoc never
             ' receives it.

@@ -17,7 +17,7 @@ Public Class clsLOGOCAD_SaveFileAs
             If oLogoCAD Is Nothing Then Throw New ApplicationException(My.Resources.Language.GLOBAL_LOGOCAD_OBJECT_ERROR)
 
             Dim strTargetPath As String
-            strTargetPath = CStr(context.Variable.Resolve(Me.TargetPath))
+            strTargetPath = context.Variable.Resolve(Me.TargetPath)
 
             Dim eFormat As GaldaBex.clsLogoCAD.eOutPutFormat
             ' CStr on an enum yields its number, so the format travels as text, is resolved,

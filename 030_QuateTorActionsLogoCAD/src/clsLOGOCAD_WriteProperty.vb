@@ -23,16 +23,16 @@ Public Class clsLOGOCAD_WriteProperty
             Dim strFilePath As String
             ' Every input is resolved before the file check, so a failed resolution or
             ' conversion is reported ahead of a missing file.
-            strFilePath = CStr(context.Variable.Resolve(Me.FilePath))
+            strFilePath = context.Variable.Resolve(Me.FilePath)
 
             Dim strBlockName As String
-            strBlockName = CStr(context.Variable.Resolve(Me.BlockName))
+            strBlockName = context.Variable.Resolve(Me.BlockName)
 
             Dim strEigenschaft As String
-            strEigenschaft = CStr(context.Variable.Resolve(Me.Eigenschaft))
+            strEigenschaft = context.Variable.Resolve(Me.Eigenschaft)
 
             Dim strValue As String
-            strValue = CStr(context.Variable.Resolve(Me.Value))
+            strValue = context.Variable.Resolve(Me.Value)
 
             Dim bRebuild As Boolean
             ' Rebuild travels as the text of the Boolean and is read back with CBool, which

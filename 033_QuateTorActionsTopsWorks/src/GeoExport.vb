@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 Imports QuateTor.Actions.TopsWorks.My.Resources
-Imports csharp = SolidWorks.Interop.sldworks
+Imports SW = SolidWorks.Interop.sldworks
 
 ' Da noch nicht ganz klar war wie zukünftig die Projekte verwaltet werden sollen habe ich mal alle Actions in ein Projekt gepackt
 <Action(
@@ -70,11 +70,11 @@ Public Class GeoExport
 			Throw New ApplicationException(String.Format(Language.Global_Msg_NoRunningSolidWorksInVariable, Me.SolidWorks))
 		End If
 
-		Dim swApp As csharp.SldWorks
+		Dim swApp As SW.SldWorks
 		Try
 			' A value that is not an SldWorks object makes DirectCast throw; it is reported by
 			' variable name, and the cast exception is not kept.
-			swApp = DirectCast(context.Variable.[Get](Me.SolidWorks), csharp.SldWorks)
+			swApp = DirectCast(context.Variable.[Get](Me.SolidWorks), SW.SldWorks)
 		Catch ex As Exception
 			Throw New ApplicationException(String.Format(Language.Global_Msg_NoSolidWorksInVariable, Me.SolidWorks))
 		End Try
@@ -82,13 +82,13 @@ Public Class GeoExport
 		Dim absoluteFilePath As String = context.Variable.Resolve(FilePath)
 
 		'Aufruf der GeoExport Funktion
-		Dim toPs = toTopsWorks.GetTopsWorks(swApp, Version)
+		Dim twObj = toTopsWorks.GetTopsWorks(swApp, Version)
 
 		Dim Warnings As Long
 		Dim GeoExportOutputPath As String = String.Empty
 		' GeoExportOutputPath and Warnings start as empty and zero; whatever they hold after
 		' this call feeds the warning log and OutputPath.
-		Dim errResult As TopsWorksErrors = toPs.ExportToGeo4(GeoExportOutputPath, Warnings, absoluteFilePath)
+		Dim errResult As TopsWorksErrors = twObj.ExportToGeo4(GeoExportOutputPath, Warnings, absoluteFilePath)
 
 		'' Ausgabe der Warnings dem Benutzer
 		If (Warnings <> 0) Then

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 Imports QuateTor.Actions.TopsWorks.My.Resources
-Imports csharp = SolidWorks.Interop.sldworks
+Imports SW = SolidWorks.Interop.sldworks
 
 ' Da noch nicht ganz klar war wie zukünftig die Projekte verwaltet werden sollen habe ich mal alle Actions in ein Projekt gepackt
 <Action(
@@ -42,22 +42,22 @@ Public Class InsertBendParameter
 			Throw New ApplicationException(String.Format(Language.Global_Msg_NoRunningSolidWorksInVariable, Me.SolidWorks))
 		End If
 
-		Dim swApp As csharp.SldWorks
+		Dim swApp As SW.SldWorks
 		Try
-			swApp = DirectCast(context.Variable.[Get](Me.SolidWorks), csharp.SldWorks)
+			swApp = DirectCast(context.Variable.[Get](Me.SolidWorks), SW.SldWorks)
 		Catch ex As Exception
 			Throw New ApplicationException(String.Format(Language.Global_Msg_NoSolidWorksInVariable, Me.SolidWorks))
 		End Try
 
 		'Aufruf der InsertBendParameter Funktion
-		Dim toPs = toTopsWorks.GetTopsWorks(swApp, CType(Version, TopsWorks.Version))
+		Dim twObj = toTopsWorks.GetTopsWorks(swApp, CType(Version, TopsWorks.Version))
 		' Versions ordered below TopsWorks2016 are rejected here, before InsertBendParameter
 		' is called on the add-in.
 		If toTopsWorks.GetVersion() < TopsWorks.Version.TopsWorks2016 Then
 			Throw New ApplicationException(String.Format(Language.Global_Msg_NotInThisVersion, Language.InsertBendParameter_Title))
 		End If
 		' This call reports only an error code; there are no warning flags to log.
-		Dim errResult As TopsWorksErrors = toPs.InsertBendParameter()
+		Dim errResult As TopsWorksErrors = twObj.InsertBendParameter()
 
 		'' Handle Errors
 		Dim errarray As TopsWorksErrors() = DirectCast([Enum].GetValues(GetType(TopsWorksErrors)), TopsWorksErrors())

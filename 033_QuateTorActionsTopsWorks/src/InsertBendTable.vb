@@ -250,7 +250,7 @@ Public Class TopsWorks
 			addinLoaded = swApp.LoadAddIn(AddinFile)	'LoadAddIn tries to load the specified Addin if it is not loaded
 			' Only LoadAddIn results 0 and 2 lead to GetAddInObject, and every other result
 			' returns Nothing.
-			If addinLoaded = 2 Or addinLoaded = 0 Then
+			If addinLoaded = swconst.swLoadAddinError_e.swAddinAlreadyLoaded Or addinLoaded = swconst.swLoadAddinError_e.swSuccess Then
 				ReturnObject = swApp.GetAddInObject(addinGuid)	'Returns the Com Object from the loaded Addin
 			End If
 		End If

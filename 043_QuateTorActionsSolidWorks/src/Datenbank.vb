@@ -92,7 +92,7 @@ Friend Class Datenbank
         Dim WERTE As String
         Dim iPos1 As Integer
         Dim iPos2 As Integer
-        Dim iDummy1 As Integer
+        Dim iPosInsert As Integer
         Dim Wert As String
         Dim Feld As String
 
@@ -105,12 +105,12 @@ Friend Class Datenbank
         'Es ist nicht möglich, mittels der Framework-Routinen UPDATE- und DELETE-Command zu erzeugen
         Wert = da.InsertCommand.CommandText
 
-        iDummy1 = 1
-        TBNAME = DatenSchreiben_DA_GetNextKlammerwert(Wert, iDummy1)
+        iPosInsert = 1
+        TBNAME = DatenSchreiben_DA_GetNextKlammerwert(Wert, iPosInsert)
         If TBNAME = "" Then Exit Sub
-        FELDER = DatenSchreiben_DA_GetNextListe(Wert, iDummy1)
+        FELDER = DatenSchreiben_DA_GetNextListe(Wert, iPosInsert)
         If FELDER = "" Then Exit Sub
-        WERTE = DatenSchreiben_DA_GetNextListe(Wert, iDummy1)
+        WERTE = DatenSchreiben_DA_GetNextListe(Wert, iPosInsert)
         If WERTE = "" Then Exit Sub
 
         da.DeleteCommand = New SqlClient.SqlCommand

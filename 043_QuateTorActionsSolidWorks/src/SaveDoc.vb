@@ -55,7 +55,7 @@ Public Class SaveDoc
             Else
                 ' And Not clears just this bit and leaves the other options as they are; the
                 ' setters below follow the same rule.
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_Silent, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_Silent
             End If
         End Set
     End Property
@@ -72,7 +72,7 @@ Public Class SaveDoc
             If value Then
                 _SaveOptions = _SaveOptions Or swSaveAsOptions_e.swSaveAsOptions_Copy
             Else
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_Copy, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_Copy
             End If
         End Set
     End Property
@@ -89,7 +89,7 @@ Public Class SaveDoc
             If value Then
                 _SaveOptions = _SaveOptions Or swSaveAsOptions_e.swSaveAsOptions_SaveReferenced
             Else
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_SaveReferenced, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_SaveReferenced
             End If
         End Set
     End Property
@@ -106,7 +106,7 @@ Public Class SaveDoc
             If value Then
                 _SaveOptions = _SaveOptions Or swSaveAsOptions_e.swSaveAsOptions_AvoidRebuildOnSave
             Else
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_AvoidRebuildOnSave, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_AvoidRebuildOnSave
             End If
         End Set
     End Property
@@ -123,7 +123,7 @@ Public Class SaveDoc
             If value Then
                 _SaveOptions = _SaveOptions Or swSaveAsOptions_e.swSaveAsOptions_UpdateInactiveViews
             Else
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_UpdateInactiveViews, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_UpdateInactiveViews
             End If
         End Set
     End Property
@@ -140,7 +140,7 @@ Public Class SaveDoc
             If value Then
                 _SaveOptions = _SaveOptions Or swSaveAsOptions_e.swSaveAsOptions_DetachedDrawing
             Else
-                _SaveOptions = _SaveOptions And Not CType(swSaveAsOptions_e.swSaveAsOptions_DetachedDrawing, swSaveAsOptions_e)
+                _SaveOptions = _SaveOptions And Not swSaveAsOptions_e.swSaveAsOptions_DetachedDrawing
             End If
         End Set
     End Property

@@ -100,11 +100,11 @@ Public Class EditorWindow
         syntaxEditor.Document = New TextDocument("Test")
 
         'VCompleter
-        Dim v2 As List(Of String) = variables.ToList()
+        Dim sortedVariables As List(Of String) = variables.ToList()
         ' ToList copies the caller's list, so sorting leaves it unchanged. A Nothing list throws
         ' here.
-        v2.Sort()
-        syntaxEditor.TaggersRegistry.RegisterTagger(Of ClassificationTag)(New VariablesTagger(syntaxEditor.SyntaxEditorElement, v2))
+        sortedVariables.Sort()
+        syntaxEditor.TaggersRegistry.RegisterTagger(Of ClassificationTag)(New VariablesTagger(syntaxEditor.SyntaxEditorElement, sortedVariables))
 
         ' Registered under the same ClassificationType that VariablesTagger assigns, so matched
         ' variables are drawn coral on light gray with a green underline.
@@ -113,7 +113,7 @@ Public Class EditorWindow
                                                        New UnderlineInfo(New SolidBrush(Color.Green), Layers.Underline.UnderlineDecorations.Line), New Pen(New SolidBrush(Color.Green), 2)))
 
         ' Completion entries come from the same sorted list the tagger highlights.
-        For Each v As String In v2
+        For Each v As String In sortedVariables
             _completionListItems.Add(New CompletionInfo(v.Replace("%", ""), "", v, Nothing))
         Next
 

@@ -122,7 +122,7 @@ Class YesNoTypeConverter
         temp(0) = True
         temp(1) = False
         ' True comes first, so the dropdown lists yes before no.
-        Return CType(New StandardValuesCollection(temp), StandardValuesCollection)
+        Return New StandardValuesCollection(temp)
     End Function
 End Class
 

@@ -337,7 +337,7 @@ namespace CalroRix
 
             ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)m_wkConnectionPointContainer.Target).FindConnectionPoint(ref guid, out tmp);
 
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) tmp;
+            m_ConnectionPoint = tmp;
 
             // This starts a new list on each Init. Any earlier list was already set to null when
             // its last helper was removed.
@@ -779,17 +779,17 @@ namespace CalroRix
         /// <summary>
         /// The connection point is not looked up here. That waits for the first subscription.
         /// </summary>
-        public _IEFIVue3DEvents_EventProvider(object AbstractShape)
+        public _IEFIVue3DEvents_EventProvider(object ConnectionPointContainer)
         {
             // The cast runs immediately, so an object without IConnectionPointContainer fails here
             // with InvalidCastException rather than at the first add. The false flag means the
             // weak reference does not track the object after finalisation.
-            m_wkConnectionPointContainer = new System.WeakReference((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)AbstractShape, false);
+            m_wkConnectionPointContainer = new System.WeakReference((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)ConnectionPointContainer, false);
         }
 
         public void Dispose()
         {
-            this.Finalize();
+            this.Cleanup();
             System.GC.SuppressFinalize(this);
         }
     }
