@@ -28,7 +28,7 @@ Module basFunction
 
                 objRef = oParentRef.GetNextChild(posBugWorkaround)
 
-                If CType(objRef.File, IEdmFile8).FileType = CType(1, EdmFileType) Then
+                If CType(objRef.File, IEdmFile8).FileType = EdmFileType.EdmFileType_Document Then
                     File.Copy(objRef.FoundPath, sTargetFolder & objRef.File.Name, fOverwriteFiles)
 
                     If fRemoveWriteProtection = True Then

@@ -43,8 +43,8 @@ Public Class clsEPDM_BULK_Variable_Write
 
             '' user code
             Dim lFileID As Long
-            Dim X_Batch As IEdmBatchUpdate2 = X_vault.CreateUtility(CType(2, EdmUtility))
-            Dim X_VarMgr As IEdmVariableMgr5 = X_vault.CreateUtility(CType(9, EdmUtility))
+            Dim X_Batch As IEdmBatchUpdate2 = X_vault.CreateUtility(EdmUtility.EdmUtil_BatchUpdate)
+            Dim X_VarMgr As IEdmVariableMgr5 = X_vault.CreateUtility(EdmUtility.EdmUtil_VariableMgr)
             ' The path is the value of the run variable named by FilePath. The property does
             ' not hold the path text itself.
             Dim sFilePath_resolved As String = context.Variable.Get(Me.FilePath)

@@ -68,7 +68,7 @@ Public Class clsEPDM_LoginList
             vault = context.Variable.Get(EPDM)
             If vault Is Nothing Then Throw New ApplicationException(My.Resources.Language.Global_Msg_EPDMObjectError)
 
-            userMgr = vault.CreateUtility(CType(3, EdmUtility))
+            userMgr = vault.CreateUtility(EdmUtility.EdmUtil_UserMgr)
 
             If OnlyLoggedIN Then
                 Dim userPosEnum = userMgr.GetFirstLoggedInUserPosition(vault.Name)

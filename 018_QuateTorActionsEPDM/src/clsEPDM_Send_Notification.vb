@@ -74,7 +74,7 @@ Public Class clsEPDM_Send_Notification
             Dim bodyText As String = context.Variable.Resolve(Body)
             Dim titleText As String = context.Variable.Resolve(Title)
 
-            Dim userManager As IEdmUserMgr5 = vault.CreateUtility(CType(3, EdmUtility))
+            Dim userManager As IEdmUserMgr5 = vault.CreateUtility(EdmUtility.EdmUtil_UserMgr)
 
             ' The name is tried as both a user and a group. If both exist, each gets the
             ' message. If neither lookup returns an object, nothing is sent and no error is

@@ -450,7 +450,7 @@ Friend Class ViewBoxEditorForm
                             ' separators. "300" fails here, and the message names 0 and 255.
                             If Not (IsNumeric(newValue) AndAlso Byte.TryParse(newValue, NumberStyles.Integer, Thread.CurrentThread.CurrentCulture, v)) Then
                                 e.Cancel = True
-                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, CType(0, Byte).ToString("N0", Thread.CurrentThread.CurrentCulture), CType(255, Byte).ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
+                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, Byte.MinValue.ToString("N0", Thread.CurrentThread.CurrentCulture), Byte.MaxValue.ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
                             Else
                                 dataGridViewRow("Value") = v
                             End If
@@ -458,7 +458,7 @@ Friend Class ViewBoxEditorForm
                             Dim v As Short
                             If Not (IsNumeric(newValue) AndAlso Short.TryParse(newValue, NumberStyles.Integer, Thread.CurrentThread.CurrentCulture, v)) Then
                                 e.Cancel = True
-                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, CType(Short.MinValue, Short).ToString("N0", Thread.CurrentThread.CurrentCulture), CType(Short.MaxValue, Short).ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
+                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, Short.MinValue.ToString("N0", Thread.CurrentThread.CurrentCulture), Short.MaxValue.ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
                             Else
                                 dataGridViewRow("Value") = v
                             End If
@@ -466,7 +466,7 @@ Friend Class ViewBoxEditorForm
                             Dim v As UShort
                             If Not (IsNumeric(newValue) AndAlso UShort.TryParse(newValue, NumberStyles.Integer, Thread.CurrentThread.CurrentCulture, v)) Then
                                 e.Cancel = True
-                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, CType(0, UShort).ToString("N0", Thread.CurrentThread.CurrentCulture), CType(UShort.MaxValue, UShort).ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
+                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, UShort.MinValue.ToString("N0", Thread.CurrentThread.CurrentCulture), UShort.MaxValue.ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
                             Else
                                 dataGridViewRow("Value") = v
                             End If
@@ -482,7 +482,7 @@ Friend Class ViewBoxEditorForm
                             Dim v As UInteger
                             If Not (IsNumeric(newValue) AndAlso UInteger.TryParse(newValue, NumberStyles.Integer, Thread.CurrentThread.CurrentCulture, v)) Then
                                 e.Cancel = True
-                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, CType(0, UInteger).ToString("N0", Thread.CurrentThread.CurrentCulture), CType(UInteger.MaxValue, UInteger).ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
+                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, UInteger.MinValue.ToString("N0", Thread.CurrentThread.CurrentCulture), UInteger.MaxValue.ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
                             Else
                                 dataGridViewRow("Value") = v
                             End If
@@ -498,7 +498,7 @@ Friend Class ViewBoxEditorForm
                             Dim v As ULong
                             If Not (IsNumeric(newValue) AndAlso ULong.TryParse(newValue, NumberStyles.Integer, Thread.CurrentThread.CurrentCulture, v)) Then
                                 e.Cancel = True
-                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, CType(0, ULong).ToString("N0", Thread.CurrentThread.CurrentCulture), CType(ULong.MaxValue, ULong).ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
+                                MsgBox(String.Format(Language.Msg_ViewBoxEditor_ErrorNumber, ULong.MinValue.ToString("N0", Thread.CurrentThread.CurrentCulture), ULong.MaxValue.ToString("N0", Thread.CurrentThread.CurrentCulture)), MsgBoxStyle.OkOnly, Language.Global_Title)
                             Else
                                 dataGridViewRow("Value") = v
                             End If

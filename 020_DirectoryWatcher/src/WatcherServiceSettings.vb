@@ -44,11 +44,10 @@ Public Class WatcherServiceSettings
             ' No file ACLs here (Mono): the file keeps the rights it was created with.
             Return
         End Try
-        ' Despite the variable name, the SID is Authenticated Users, not Everyone.
-        Dim everyone = New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing)
+        Dim authenticatedUsers = New SecurityIdentifier(WellKnownSidType.AuthenticatedUserSid, Nothing)
         ' Grants Read to all authenticated users, so processes under other accounts can read the
         ' licence file.
-        fs.AddAccessRule(New FileSystemAccessRule(everyone, FileSystemRights.Read, AccessControlType.Allow))
+        fs.AddAccessRule(New FileSystemAccessRule(authenticatedUsers, FileSystemRights.Read, AccessControlType.Allow))
         fi.SetAccessControl(fs)
     End Sub
 

@@ -269,7 +269,7 @@ namespace DirectoryWatcher {
                 fileSystemWatcher.EnableRaisingEvents = true;
             }
             catch (ArgumentException ex) {
-                ProjectData.SetProjectError((Exception)ex);
+                ProjectData.SetProjectError(ex);
                 ArgumentException argumentException = ex;
                 DirectoryWatcher.Logger.Error<ArgumentException>(argumentException.ToString(), argumentException);
                 this.ReanimateFileSystemWatcher();
@@ -371,7 +371,7 @@ namespace DirectoryWatcher {
 
         private void ProcessDirectory(string dirPath, DirectoryWatcherTypes type) {
             if (!System.IO.Directory.Exists(dirPath))
-                throw new DirectoryNotFoundException(String.Format("Directory {0} does not exist.", (object)dirPath));
+                throw new DirectoryNotFoundException(String.Format("Directory {0} does not exist.", dirPath));
             SearchOption searchOption;
             if (this._config.Recursive)
                 searchOption = SearchOption.AllDirectories;
@@ -387,15 +387,15 @@ namespace DirectoryWatcher {
                 int iterationCount = 0;
                 while (true) {
                     if (!File.Exists(filePath)) {
-                        DirectoryWatcher.Logger.Info(String.Format("File {0} does not exist.", (object)filePath));
+                        DirectoryWatcher.Logger.Info(String.Format("File {0} does not exist.", filePath));
                         break;
                     }
                     if (FileAccessable(filePath)) {
-                        DirectoryWatcher.Logger.Info(String.Format("File {0}/{1}: {2}", (object)index, (object)count, (object)filePath));
+                        DirectoryWatcher.Logger.Info(String.Format("File {0}/{1}: {2}", index, count, filePath));
                         this.ExecuteEvent(filePath, type, this.CreateJobParameter(filePath));
                         break;
                     }
-                    DirectoryWatcher.Logger.Warn(String.Format("File {0} is not accessable. Retry after {1} milliseconds. Iterationcount: {2}", (object)filePath, (object)InaccessableBreak, (object)iterationCount));
+                    DirectoryWatcher.Logger.Warn(String.Format("File {0} is not accessable. Retry after {1} milliseconds. Iterationcount: {2}", filePath, InaccessableBreak, iterationCount));
                     iterationCount = checked(iterationCount + 1);
                     System.Threading.Thread.Sleep(InaccessableBreak);
                 }
@@ -413,30 +413,26 @@ namespace DirectoryWatcher {
                 return true;
             }
             catch (FieldAccessException ex) {
-                ProjectData.SetProjectError((Exception)ex);
-                FieldAccessException fieldAccessException = ex;
-                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, fieldAccessException.Message);
+                ProjectData.SetProjectError(ex);
+                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, ex.Message);
                 ProjectData.ClearProjectError();
                 return false;
             }
             catch (FileLoadException ex) {
-                ProjectData.SetProjectError((Exception)ex);
-                FileLoadException fileLoadException = ex;
-                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, fileLoadException.Message);
+                ProjectData.SetProjectError(ex);
+                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, ex.Message);
                 ProjectData.ClearProjectError();
                 return false;
             }
             catch (FileNotFoundException ex) {
-                ProjectData.SetProjectError((Exception)ex);
-                FileNotFoundException fileNotFoundException = ex;
-                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, fileNotFoundException.ToString());
+                ProjectData.SetProjectError(ex);
+                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, ex.ToString());
                 ProjectData.ClearProjectError();
                 return false;
             }
             catch (IOException ex) {
-                ProjectData.SetProjectError((Exception)ex);
-                IOException ioException = ex;
-                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, ioException.Message);
+                ProjectData.SetProjectError(ex);
+                DirectoryWatcher.Logger.Log(NLog.LogLevel.Info, ex.Message);
                 ProjectData.ClearProjectError();
                 return false;
             }
@@ -498,14 +494,14 @@ namespace DirectoryWatcher {
                         break;
                     }
                     if (!File.Exists(filePath)) {
-                        DirectoryWatcher.Logger.Info(String.Format("File {0} does not exist.", (object)filePath));
+                        DirectoryWatcher.Logger.Info(String.Format("File {0} does not exist.", filePath));
                         break;
                     }
                     if (FileAccessable(filePath)) {
                         this.ExecuteJob(job, type.ToString(), parameter);
                         break;
                     }
-                    DirectoryWatcher.Logger.Warn(String.Format("File {0} is not accessable. Retry after {1} milliseconds. Iterationcount: {2}", (object)filePath, (object)InaccessableBreak, (object)iterationCount));
+                    DirectoryWatcher.Logger.Warn(String.Format("File {0} is not accessable. Retry after {1} milliseconds. Iterationcount: {2}", filePath, InaccessableBreak, iterationCount));
                     iterationCount = checked(iterationCount + 1);
                     System.Threading.Thread.Sleep(InaccessableBreak);
                 }
@@ -519,7 +515,7 @@ namespace DirectoryWatcher {
         }
 
         private List<object> CreateJobParameter(string filePath) {
-            return this.CreateJobParameter(filePath, (List<object>)null);
+            return this.CreateJobParameter(filePath, null);
         }
         /// <summary>
         /// Parameters are, in order: full path, directory with trailing backslash, name without
@@ -528,10 +524,10 @@ namespace DirectoryWatcher {
         /// </summary>
         private List<object> CreateJobParameter(string filePath, List<object> additionalparameter) {
             List<object> jobParameter = new List<object>() {
-                (object) filePath,
-                (object) (Path.GetDirectoryName(filePath) + "\\"),
-                (object) Path.GetFileNameWithoutExtension(filePath),
-                (object) Path.GetExtension(filePath)
+                filePath,
+                Path.GetDirectoryName(filePath) + "\\",
+                Path.GetFileNameWithoutExtension(filePath),
+                Path.GetExtension(filePath)
             };
             if (additionalparameter != null)
                 jobParameter.AddRange(additionalparameter);
@@ -539,28 +535,28 @@ namespace DirectoryWatcher {
         }
 
         private string GetJob(DirectoryWatcherTypes type) {
-            string empty = String.Empty;
+            string job = String.Empty;
             switch (type) {
                 case DirectoryWatcherTypes.Created:
-                    empty = this._config.JobOnCreated;
+                    job = this._config.JobOnCreated;
                     break;
                 case DirectoryWatcherTypes.Deleted:
-                    empty = this._config.JobOnDeleted;
+                    job = this._config.JobOnDeleted;
                     break;
                 case DirectoryWatcherTypes.Renamed:
-                    empty = this._config.JobOnRename;
+                    job = this._config.JobOnRename;
                     break;
                 case DirectoryWatcherTypes.Changed:
-                    empty = this._config.JobOnChanged;
+                    job = this._config.JobOnChanged;
                     break;
                 case DirectoryWatcherTypes.Initial:
-                    empty = this._config.JobInitial;
+                    job = this._config.JobInitial;
                     break;
                 case DirectoryWatcherTypes.TimerElapsed:
-                    empty = this._config.JobOnTimer;
+                    job = this._config.JobOnTimer;
                     break;
             }
-            return empty;
+            return job;
         }
 
         /// <summary>
@@ -570,12 +566,12 @@ namespace DirectoryWatcher {
         /// </summary>
         private bool IsIncluded(string filePath) {
             FileInfo fileInfo = new System.IO.FileInfo(filePath);
-            if (fileInfo.Attributes.HasFlag((Enum)System.IO.FileAttributes.Directory) & fileInfo.Exists) {
+            if (fileInfo.Attributes.HasFlag(System.IO.FileAttributes.Directory) & fileInfo.Exists) {
                 return false;
             }
 
-            if (fileInfo.Attributes.HasFlag((Enum)System.IO.FileAttributes.Hidden) & fileInfo.Exists) {
-                DirectoryWatcher.Logger.Debug(string.Format("File {0} ignored, it is hidden.", (object)filePath));
+            if (fileInfo.Attributes.HasFlag(System.IO.FileAttributes.Hidden) & fileInfo.Exists) {
+                DirectoryWatcher.Logger.Debug(string.Format("File {0} ignored, it is hidden.", filePath));
                 return false;
             }
 
@@ -591,7 +587,7 @@ namespace DirectoryWatcher {
                 isIncluded |= Filter.FileNameMatchesFilter(fileName, pattern);
             }
             if (!isIncluded) {
-                DirectoryWatcher.Logger.Info(string.Format("File {0} ignored, in cause of filter.", (object)filePath));
+                DirectoryWatcher.Logger.Info(string.Format("File {0} ignored, in cause of filter.", filePath));
             }
             return isIncluded;
         }
@@ -654,7 +650,6 @@ namespace DirectoryWatcher {
             }
             catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
                 ProjectData.ClearProjectError();
             }
             DirectoryWatcher.Logger.Warn("Try to reanimate FileSystemWatcher");
@@ -678,7 +673,6 @@ namespace DirectoryWatcher {
             }
             catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
                 ProjectData.ClearProjectError();
             }
             DirectoryWatcher.Logger.Warn("Try to reanimate Timer");

@@ -1,5 +1,5 @@
 ' Stand-in for the enumerations of the PDM vault client's automation library (EPDM.Interop.epdm):
-' the members its callers name, and the numbers they cast (EdmUtility 2, 3 and 9, EdmFileType 1).
+' the members its callers name, and the number they cast (EdmSearchToken 3).
 Namespace EPDM.Interop.epdm
 
     Public Enum EdmObjectType

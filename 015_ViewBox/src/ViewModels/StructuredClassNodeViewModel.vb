@@ -226,13 +226,13 @@ Namespace ViewModels
 
     Public Overrides Function GetDynamicMemberNames() As IEnumerable(Of String)
       ' The fixed names come first, then one entry per column of the current row.
-      Dim redac As New List(Of String)(New String() {"Connected", "IsEmpty", "IsExpanded", "Columns", "ClassName", "ClassGuid"})
+      Dim memberNames As New List(Of String)(New String() {"Connected", "IsEmpty", "IsExpanded", "Columns", "ClassName", "ClassGuid"})
 
       For Each c As DataColumn In Columns
-        redac.Add(c.ColumnName)
+        memberNames.Add(c.ColumnName)
       Next
 
-      Return redac
+      Return memberNames
     End Function
 
     Public Overrides Function TryGetMember(ByVal binder As GetMemberBinder, ByRef result As Object) As Boolean
