@@ -219,9 +219,9 @@ Public Class JobList
             Return False
         End If
 
-        Dim ptcs_read As New TrulyObservableCollection(Of PropertyToColumn)
+        Dim storedPropertiesToColumns As New TrulyObservableCollection(Of PropertyToColumn)
         If rs.Rows.Count > 0 Then
-            XmlUtils.XmlToPropertiesToColumns(CStr(rs.Rows(0)("Data")), ptcs_read)
+            XmlUtils.XmlToPropertiesToColumns(CStr(rs.Rows(0)("Data")), storedPropertiesToColumns)
         End If
 
         rs = JobListSettings.Datasource.Read("SELECT * FROM [" & JobList.CJobListFilesTable & "] WHERE 1=0", True)
@@ -229,7 +229,7 @@ Public Class JobList
             Return False
         End If
 
-        Dim lp As List(Of PropertyToColumn) = ptcs_read.ToList
+        Dim lp As List(Of PropertyToColumn) = storedPropertiesToColumns.ToList
 
         _propertiesToColumns = New TrulyObservableCollection(Of PropertyToColumn)
         For Each col As DataColumn In rs.Columns

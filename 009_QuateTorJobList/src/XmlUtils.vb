@@ -343,8 +343,8 @@ Friend Class XmlUtils
                                     itemToAdd = Convert.ChangeType(value, itemType, CultureInfo.InvariantCulture)
 
                                 Case PropertyInfoEnum.Bitmap
-                                    Dim bimLoad() As Byte = Convert.FromBase64String(value)
-                                    itemToAdd = New Bitmap(New MemoryStream(bimLoad))
+                                    Dim bitmapBytes() As Byte = Convert.FromBase64String(value)
+                                    itemToAdd = New Bitmap(New MemoryStream(bitmapBytes))
 
                                 Case PropertyInfoEnum.Ignore
 
@@ -398,8 +398,8 @@ Friend Class XmlUtils
                                     pi.SetValue(itemInstace, Convert.ChangeType(value, pi.PropertyType, CultureInfo.InvariantCulture), Nothing)
 
                                 Case PropertyInfoEnum.Bitmap
-                                    Dim bimLoad() As Byte = Convert.FromBase64String(value)
-                                    Dim bit As New Bitmap(New MemoryStream(bimLoad))
+                                    Dim bitmapBytes() As Byte = Convert.FromBase64String(value)
+                                    Dim bit As New Bitmap(New MemoryStream(bitmapBytes))
 
                                     pi.SetValue(itemInstace, bit, Nothing)
 

@@ -380,8 +380,8 @@ Public Class ParameterGrid
         End If
         Dim listParameters As List(Of ControlGrid) = (From para As Parameter In currentJob.Parameters _
              Where Not String.IsNullOrEmpty(para.Cell) Select New ControlGrid(para)).ToList
-        Dim lastRow As Integer = listParameters.Count
-        If lastRow = 0 Then
+        Dim parameterCount As Integer = listParameters.Count
+        If parameterCount = 0 Then
             ' Zero-length arrays leave _ctrlGrid non-Nothing, so the loops in Paint and
             ' ControlGridResize run zero times.
             _ctrlGrid = New ControlGrid(-1, -1) {}
@@ -393,8 +393,8 @@ Public Class ParameterGrid
         ' The array is indexed (column, row), zero-based, so cell "C4" lands at (2, 3). Two
         ' parameters on one cell leave only the later one in the array.
         Dim lastCol As Integer = listParameters.Max(Function(c) c.Col) - 1
-        Dim lastCol1 As Integer = listParameters.Max(Function(c) c.Row) - 1
-        _ctrlGrid = New ControlGrid(lastCol, lastCol1) {}
+        Dim lastRow As Integer = listParameters.Max(Function(c) c.Row) - 1
+        _ctrlGrid = New ControlGrid(lastCol, lastRow) {}
         For Each para As ControlGrid In listParameters
             _ctrlGrid(para.Col - 1, para.Row - 1) = para
         Next

@@ -121,11 +121,11 @@ Public Class WriteExcelCell : Implements IAction
                 Dim wcSpreadsheetGear As SpreadsheetGear.IRange
 
                 Try
-                    Dim old As Integer
+                    Dim sheetIndex As Integer
                     ' A numeric sheet input is a 1-based position, but SpreadsheetGear counts
                     ' sheets from zero, so "1" opens Worksheets(0). A sheet whose name is all
                     ' digits is reached by position, never by name.
-                    If Integer.TryParse(sheetName, old) Then wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(old - 1) Else wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetName)
+                    If Integer.TryParse(sheetName, sheetIndex) Then wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetIndex - 1) Else wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetName)
                 Catch ex As Exception
                     Throw New ApplicationException(String.Format(My.Resources.Language.WriteExcelCell_Msg_OpenWorksheetError, sheetName), ex)
                 End Try
@@ -158,10 +158,10 @@ Public Class WriteExcelCell : Implements IAction
                 Dim wcExcel As Excel.Range
 
                 Try
-                    Dim old As Integer
+                    Dim sheetIndex As Integer
                     ' Excel interop counts sheets from 1, so the parsed position is used as it
                     ' stands. In both branches "1" opens the first sheet.
-                    If Integer.TryParse(sheetName, old) Then wsExcel = CType(wbExcel.Worksheets(old), Excel.Worksheet) Else wsExcel = CType(wbExcel.Worksheets(sheetName), Excel.Worksheet)
+                    If Integer.TryParse(sheetName, sheetIndex) Then wsExcel = CType(wbExcel.Worksheets(sheetIndex), Excel.Worksheet) Else wsExcel = CType(wbExcel.Worksheets(sheetName), Excel.Worksheet)
                 Catch ex As Exception
                     Throw New ApplicationException(String.Format(My.Resources.Language.WriteExcelCell_Msg_OpenWorksheetError, sheetName), ex)
                 End Try
@@ -343,8 +343,8 @@ Public Class ReadExcelCell : Implements IAction
                 Dim wcSpreadsheetGear As SpreadsheetGear.IRange
 
                 Try
-                    Dim old As Integer
-                    If Integer.TryParse(sheetName, old) Then wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(old - 1) Else wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetName)
+                    Dim sheetIndex As Integer
+                    If Integer.TryParse(sheetName, sheetIndex) Then wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetIndex - 1) Else wsSpreadsheetGear = wbSpreadsheetGear.Worksheets(sheetName)
                 Catch ex As Exception
                     Throw New ApplicationException(String.Format(My.Resources.Language.WriteExcelCell_Msg_OpenWorksheetError, sheetName), ex)
                 End Try
@@ -373,8 +373,8 @@ Public Class ReadExcelCell : Implements IAction
                 Dim wcExcel As Excel.Range
 
                 Try
-                    Dim old As Integer
-                    If Integer.TryParse(sheetName, old) Then wsExcel = CType(wbExcel.Worksheets(old), Excel.Worksheet) Else wsExcel = CType(wbExcel.Worksheets(sheetName), Excel.Worksheet)
+                    Dim sheetIndex As Integer
+                    If Integer.TryParse(sheetName, sheetIndex) Then wsExcel = CType(wbExcel.Worksheets(sheetIndex), Excel.Worksheet) Else wsExcel = CType(wbExcel.Worksheets(sheetName), Excel.Worksheet)
                 Catch ex As Exception
                     Throw New ApplicationException(String.Format(My.Resources.Language.WriteExcelCell_Msg_OpenWorksheetError, sheetName), ex)
                 End Try

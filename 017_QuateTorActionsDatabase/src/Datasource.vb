@@ -113,8 +113,7 @@ Public Class Datasource
         ' convert it back to plain text before building a connection.
         Dim secPWD As New System.Security.SecureString
 
-        Dim tmp As String = context.Variable.Resolve(Me.Password)
-        For Each c In tmp
+        For Each c In context.Variable.Resolve(Me.Password)
             secPWD.AppendChar(c)
         Next
 

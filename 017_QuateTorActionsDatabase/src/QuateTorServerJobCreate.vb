@@ -151,7 +151,7 @@ Public Class QuateTorServerJobCreate
         Dim server As Object = datasourceValues("Server")
         Dim database As Object = datasourceValues("Database")
         Dim integratedSecurity As Object = datasourceValues("IntegratedSecurity")
-        Dim user1 As Object = datasourceValues("User")
+        Dim dbUser As Object = datasourceValues("User")
         Dim password As System.Security.SecureString = datasourceValues("Password")
         ' The password is unwrapped from the SecureString because BuildConnection takes plain
         ' text.
@@ -161,7 +161,7 @@ Public Class QuateTorServerJobCreate
         Dim db As IDatabase = New DatabaseMsSql
         Dim cn As System.Data.IDbConnection
         Try
-            cn = db.BuildConnection(provider, server, database, user1, pwd, integratedSecurity)
+            cn = db.BuildConnection(provider, server, database, dbUser, pwd, integratedSecurity)
         Catch ex As Exception
             Throw New ApplicationException(My.Resources.Language.SqlCommand_Run_ConnectionError, ex)
         End Try

@@ -165,20 +165,20 @@ Public Class EventSubscriber
     ''' </summary>
     Private Sub AddNewEventHandler(ByVal model As SolidWorks.Interop.sldworks.IModelDoc2, ByVal docType As SolidWorks.Interop.swconst.swDocumentTypes_e)
         If model IsNot Nothing Then
-            Dim objecctEvent As IEventHandler = Nothing
+            Dim handler As IEventHandler = Nothing
             Select Case docType
                 Case SolidWorks.Interop.swconst.swDocumentTypes_e.swDocASSEMBLY
-                    objecctEvent = New AssemblyEventHandler(model)
+                    handler = New AssemblyEventHandler(model)
                 Case SolidWorks.Interop.swconst.swDocumentTypes_e.swDocDRAWING
-                    objecctEvent = New DrawingEventHandler(model)
+                    handler = New DrawingEventHandler(model)
                 Case SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART
-                    objecctEvent = New PartEventHandler(model)
+                    handler = New PartEventHandler(model)
             End Select
 
             ' For a type outside assembly, drawing and part, nothing is created and nothing is
             ' added.
-            If objecctEvent IsNot Nothing _
-            Then SwAddin.ActiveEventHandler.Add(objecctEvent)
+            If handler IsNot Nothing _
+            Then SwAddin.ActiveEventHandler.Add(handler)
         End If
     End Sub
 

@@ -477,7 +477,7 @@ Namespace ViewModel
 
 			' The cancel flag is read only after the wait, so a Yes on the prompt cancels at this
 			' same callback.
-			If CancelToken Then CType(e, ResultEventArgs).Result = Result.Cancel
+			If CancelToken Then e.Result = Result.Cancel
 
 			If Not String.IsNullOrEmpty(e.PackageId) Then
 				ExecutingPackageName = Model.GetAllBundlePackages(Packages).Where(Function(x) x.Id = e.PackageId).First().DisplayName
