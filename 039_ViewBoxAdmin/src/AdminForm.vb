@@ -177,7 +177,7 @@ Public Class AdminForm
 
         ' Save changes
         If SaveChangesQuery(True) = MsgBoxResult.Cancel Then
-            ' no Exit #33302
+            ' no Exit
             e.Cancel = True
             Exit Sub
         End If
@@ -1779,8 +1779,8 @@ Public Class AdminForm
                 ' change the name and Picture:
                 If TypeOf item Is Action Then
                     ' search treenodes with action as Tag
-                    Dim node1 = TryCast(subnode.Tag, Action)
-                    If node1 IsNot Nothing AndAlso node1 Is item Then
+                    Dim nodeAction = TryCast(subnode.Tag, Action)
+                    If nodeAction IsNot Nothing AndAlso nodeAction Is item Then
                         If changeName Then
                             subnode.Text = item.Name
                         End If

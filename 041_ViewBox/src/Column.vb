@@ -128,19 +128,19 @@ Public Class Columns
         If withAttributes Then
             ' Drops field columns whose name no longer matches a field, ignoring case, and
             ' attribute columns above slot 10.
-            List.RemoveAll(Function(col) (col.Attribute = 0 AndAlso Not fields.Exists(Function(ff) col.Name.ToLower = ff.Name.ToLower)) Or col.Attribute > 10)
+            List.RemoveAll(Function(col) (col.Attribute = 0 AndAlso Not fields.Exists(Function(ff) col.Name.ToLower = ff.Name.ToLower)) Or col.Attribute > ConnectedClass.AttributeCount)
         Else
             ' Without attributes every attribute column is dropped.
             List.RemoveAll(Function(col) (col.Attribute = 0 AndAlso Not fields.Exists(Function(ff) col.Name.ToLower = ff.Name.ToLower)) Or col.Attribute > 0)
         End If
 
-        Dim _templist As New List(Of Column)
+        Dim attributeColumns As New List(Of Column)
         Dim _neuecolumns As New List(Of Column)
 
         If withAttributes Then
             ' Attribute columns are set aside by Order so the field columns are renumbered alone;
             ' they are reinserted at their old positions later.
-            _templist.AddRange(List.Where(Function(c) c.Attribute > 0).OrderBy(Function(c) c.Order).ToList)
+            attributeColumns.AddRange(List.Where(Function(c) c.Attribute > 0).OrderBy(Function(c) c.Order).ToList)
 
             List.RemoveAll(Function(col) col.Attribute > 0)
         End If
@@ -194,12 +194,12 @@ Public Class Columns
         Next
 
 
-        Dim _templist1 As List(Of Column)
-        _templist1 = List.OrderBy(Function(c) c.Order).ToList
+        Dim sortedColumns As List(Of Column)
+        sortedColumns = List.OrderBy(Function(c) c.Order).ToList
 
-        For Each col In _templist1
+        For Each col In sortedColumns
             ' Closes gaps so positions run 0, 1, 2. OrderBy is stable, so ties keep list order.
-            col.Order = _templist1.IndexOf(col)
+            col.Order = sortedColumns.IndexOf(col)
         Next
 
 
@@ -207,7 +207,7 @@ Public Class Columns
         List = List.OrderBy(Function(c) c.Order).ToList
 
         If withAttributes Then
-            For Each col In _templist
+            For Each col In attributeColumns
                 If String.IsNullOrEmpty(col.Attributetype) Then col.Visible = False
                 Dim _order As Integer = col.Order
                 ' Inserting in ascending Order puts each column at its saved index; an index past
@@ -218,7 +218,7 @@ Public Class Columns
 
             ' Ensures exactly one column per attribute slot 1 to 10, creating hidden ones for
             ' missing slots and dropping extras.
-            For _index As Integer = 1 To 10
+            For _index As Integer = 1 To ConnectedClass.AttributeCount
                 If List.Find(Function(col) col.Attribute = _index) Is Nothing Then
                     Dim col As New Column
                     col.Name = My.Resources.Language.Attribute & " " & _index.ToString
@@ -241,12 +241,12 @@ Public Class Columns
             Next
         End If
 
-        Dim _templist2 As List(Of Column)
+        Dim placedColumns As List(Of Column)
         ' Renumbers by final list position, now including the attribute columns.
-        _templist2 = List.Where(Function(c) c.Order >= 0).ToList
+        placedColumns = List.Where(Function(c) c.Order >= 0).ToList
 
-        For Each col In _templist2
-            col.Order = _templist2.IndexOf(col)
+        For Each col In placedColumns
+            col.Order = placedColumns.IndexOf(col)
         Next
 
         ' Hidden columns go last and keep Order minus one.

@@ -204,13 +204,13 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
             sqlFrom &= " " & where
         End If
 
-        Dim overkill As System.Int32 = 0
+        Dim absoluteCount As System.Int32 = 0
 
         If maxRows > 0 Then
             Dim sqlOver As String = "SELECT COUNT(*) "
             Using dt = Read(sqlOver & sqlFrom, True)
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                    overkill = dt.Rows(0)(0)
+                    absoluteCount = dt.Rows(0)(0)
                 End If
             End Using
         End If
@@ -230,9 +230,9 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
         If dt1 IsNot Nothing Then dt1.ExtendedProperties.Add("TABLE", view)
 
         If maxRows = 0 AndAlso dt1 IsNot Nothing Then
-            overkill = dt1.Rows.Count
+            absoluteCount = dt1.Rows.Count
         End If
-        If dt1 IsNot Nothing Then dt1.ExtendedProperties.Add("ABSOLUTECOUNT", overkill)
+        If dt1 IsNot Nothing Then dt1.ExtendedProperties.Add("ABSOLUTECOUNT", absoluteCount)
         Return dt1
 
     End Function

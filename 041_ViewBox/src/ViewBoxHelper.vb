@@ -57,9 +57,9 @@ Public Class ViewBoxList
 
         Dim di As New System.IO.DirectoryInfo(AssembliesDirectory)
         If di.Exists Then
-            Dim diar1 As System.IO.FileInfo() = di.GetFiles("*.dll")
+            Dim dllFiles As System.IO.FileInfo() = di.GetFiles("*.dll")
 
-            For Each fi In diar1
+            For Each fi In dllFiles
                 ' look for types in all found dll files
                 AddItemFromAssemblyPath(fi.FullName)
             Next fi

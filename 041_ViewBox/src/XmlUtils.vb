@@ -289,16 +289,16 @@ Friend Class XmlUtils
             Dim xmlConnectColumns As Xml.XmlElement = XmlDoc.CreateElement("Columns")
             PropertiesFromItemInstaceToXml(cc.Columns, XmlDoc, xmlConnectColumns)
             If cc.Columns.Standard Then
-                For Each xmlColumn As Column In cc.Columns.List.Where(Function(c) c.Attribute > 0)
-                    Dim xmlColumn1 As Xml.XmlElement = XmlDoc.CreateElement("Column")
-                    PropertiesFromItemInstaceToXml(xmlColumn, XmlDoc, xmlColumn1)
-                    xmlConnectColumns.AppendChild(xmlColumn1)
+                For Each col As Column In cc.Columns.List.Where(Function(c) c.Attribute > 0)
+                    Dim xmlColumn As Xml.XmlElement = XmlDoc.CreateElement("Column")
+                    PropertiesFromItemInstaceToXml(col, XmlDoc, xmlColumn)
+                    xmlConnectColumns.AppendChild(xmlColumn)
                 Next
             Else
-                For Each xmlColumn As Column In cc.Columns.List
-                    Dim xmlColumn1 As Xml.XmlElement = XmlDoc.CreateElement("Column")
-                    PropertiesFromItemInstaceToXml(xmlColumn, XmlDoc, xmlColumn1)
-                    xmlConnectColumns.AppendChild(xmlColumn1)
+                For Each col As Column In cc.Columns.List
+                    Dim xmlColumn As Xml.XmlElement = XmlDoc.CreateElement("Column")
+                    PropertiesFromItemInstaceToXml(col, XmlDoc, xmlColumn)
+                    xmlConnectColumns.AppendChild(xmlColumn)
                 Next
             End If
             xmlConnectClass.AppendChild(xmlConnectColumns)

@@ -45,9 +45,9 @@ namespace UiManager
 
             var userDef = false;
 
-            // info holds the item IDs stored by the host the last time this group was created; b1
+            // info holds the item IDs stored by the host the last time this group was created; hasStoredIds
             // is false when nothing is stored yet.
-            var b1 = _commandManager.GetGroupDataFromRegistry(Id, out var info);
+            var hasStoredIds = _commandManager.GetGroupDataFromRegistry(Id, out var info);
 
             var addinIDs = new List<int>();
             foreach (CmdItem item in Items)
@@ -58,7 +58,7 @@ namespace UiManager
             // Compares the stored IDs against the current item IDs regardless of order. A mismatch
             // means the command set changed, so the group is recreated as user-defined and its
             // stale tabs are rebuilt below.
-            if (b1 && !UiManagerBase.CompareIDs((int[])info, addinIDs.ToArray()))
+            if (hasStoredIds && !UiManagerBase.CompareIDs((int[])info, addinIDs.ToArray()))
             {
                 userDef = true;
             }
@@ -121,7 +121,7 @@ namespace UiManager
             {
                 var commandTab = _commandManager.GetCommandTab((int)doctype, Title);
                 // If IDs don't match, reset the tab. 
-                if (commandTab != null & !b1 | userDef)
+                if (commandTab != null & !hasStoredIds | userDef)
                 {
                     _commandManager.RemoveCommandTab(commandTab);
                     commandTab = null;
