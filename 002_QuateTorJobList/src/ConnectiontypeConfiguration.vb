@@ -302,7 +302,7 @@ Public Class ConnectiontypeConfiguration
     End Sub
 
     <System.Diagnostics.DebuggerStepThrough()> _
-    Private Sub dgvParameters_DragOver(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles dgvConnectiontypes.DragOver
+    Private Sub dgvConnectiontypes_DragOver(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles dgvConnectiontypes.DragOver
         e.Effect = DragDropEffects.Move
 
         Dim clientPoint As Point = dgvConnectiontypes.PointToClient(New Point(e.X, e.Y))
@@ -316,11 +316,11 @@ Public Class ConnectiontypeConfiguration
 
         ' The add-row is never a drop target.
         If RowIndexUnderMouseToDrop <> -1 AndAlso Not dgvConnectiontypes.Rows(RowIndexUnderMouseToDrop).IsNewRow Then
-            Dim RowHeight As Integer = dgvConnectiontypes.GetRowDisplayRectangle(RowIndexUnderMouseToDrop, False).Top
-            Dim MouseY As Integer = dgvConnectiontypes.GetRowDisplayRectangle(RowIndexUnderMouseToDrop, False).Bottom
+            Dim topOfRow As Integer = dgvConnectiontypes.GetRowDisplayRectangle(RowIndexUnderMouseToDrop, False).Top
+            Dim bottomOfRow As Integer = dgvConnectiontypes.GetRowDisplayRectangle(RowIndexUnderMouseToDrop, False).Bottom
 
             ' Example: a row shown from 40 to 62 has its middle at 51.
-            Dim MiddleOfRow As Integer = (RowHeight + MouseY) / 2
+            Dim MiddleOfRow As Integer = (topOfRow + bottomOfRow) / 2
 
             ' Upper half: insert before this row, and scroll up if the row above is hidden.
             If clientPoint.Y < MiddleOfRow Then

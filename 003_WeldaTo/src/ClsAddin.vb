@@ -42,7 +42,7 @@ Public Class ClsAddin
 
             ' Command 888 opens the settings dialog and is checked in OnCmd. Menu entries are
             ' numbered upward from 800, so 88 or more visible menu settings would reach 888.
-            poCmdMgr.AddCmd(888, "Settings", 512, "", "", -1, 0)
+            poCmdMgr.AddCmd(lSETTINGS_MENU, "Settings", 512, "", "", -1, 0)
 
             Dim oSettingsMaster As clsSettingsMaster
             Dim oUserMgr As EPDM.Interop.epdm.IEdmUserMgr5
@@ -236,7 +236,7 @@ Public Class ClsAddin
                         Next
                     Next
                 Case EdmCmdType.EdmCmd_Menu
-                    If poCmd.mlCmdID = 888 Then
+                    If poCmd.mlCmdID = lSETTINGS_MENU Then
                         oSettingsMaster = New clsSettingsMaster(poCmd.mpoVault)
                         Dim SettingsForm As New frmSettings(oSettingsMaster)
                         Dim res As DialogResult = SettingsForm.ShowDialog()

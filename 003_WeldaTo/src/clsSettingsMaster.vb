@@ -188,11 +188,10 @@ Public Class clsSettingsMaster
                                              ByVal sFileExtension As String) As List(Of clsSetting)
         Try
             ' FileExtensions is a ";"-separated list compared case-insensitively against whole
-            ' entries. For example, "sldprt;PDF" matches "pdf" but not ".pdf". The literal 20 is
-            ' eTrigger.Post_Transition.
+            ' entries. For example, "sldprt;PDF" matches "pdf" but not ".pdf".
             GetSettingsForTransition = (From oSetting As clsSetting In mlstSettings _
                 Where (oSetting.FileExtensions.ToUpper.Split(";"c).Contains(sFileExtension.ToUpper) And
-                      oSetting.TriggerType = 20) _
+                      oSetting.TriggerType = eTrigger.Post_Transition) _
                 Select oSetting).ToList.
                 Where(Function(oSetting) (From oTrans As clsTransition In oSetting.Transitions _
                                           Where (oTrans.SourceStateID = lSourceStateID And lTargetStateID = oTrans.TargetStateID)).
@@ -209,10 +208,6 @@ Public Class clsSettingsMaster
 
 
 #Region "Enum"
-    ''' <summary>
-    ''' GetSettingsForTransition compares TriggerType with the literal 20, so Post_Transition must
-    ''' keep that value.
-    ''' </summary>
     Enum eTrigger
         Inactive = 0
         Post_Add = 10

@@ -337,7 +337,7 @@ Public Class frmTriggerSetting
     Private Sub cmdSelectFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSelectFolder.Click
         Try
             Dim oFolder As EPDM.Interop.epdm.IEdmFolder5
-            Dim oFallbackFolder As EPDM.Interop.epdm.IEdmFolder5
+            Dim oSelectedFolder As EPDM.Interop.epdm.IEdmFolder5
 
             Try
                 oFolder = moVault.GetObject(EPDM.Interop.epdm.EdmObjectType.EdmObject_Folder, CInt(moSetting.RootFolder))
@@ -349,10 +349,10 @@ Public Class frmTriggerSetting
 
             ' BrowseForFolder2 returns Nothing when the user cancels. The previous folder and text
             ' then stay unchanged.
-            oFallbackFolder = moVault.BrowseForFolder2(CInt(Me.Handle), moLanguageResource.GetString(basLanguage.sLANGUAGE_TRIGGERSETTINGS_SELECTFOLDER, moCulture), oFolder, 0)
-            If oFallbackFolder IsNot Nothing Then
-                txtFolder.Text = oFallbackFolder.LocalPath
-                mlFolderID = oFallbackFolder.ID
+            oSelectedFolder = moVault.BrowseForFolder2(CInt(Me.Handle), moLanguageResource.GetString(basLanguage.sLANGUAGE_TRIGGERSETTINGS_SELECTFOLDER, moCulture), oFolder, 0)
+            If oSelectedFolder IsNot Nothing Then
+                txtFolder.Text = oSelectedFolder.LocalPath
+                mlFolderID = oSelectedFolder.ID
             End If
         Catch ex As Exception
             MsgBox(ex.Message)

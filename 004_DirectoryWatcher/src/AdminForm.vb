@@ -569,8 +569,6 @@ Public Class AdminForm
     ''' the value -1, which matches no member, so callers should only test for Cancel.
     ''' </summary>
     Private Function SaveWatcherServiceConfiguration(Optional withSaveQuery As Boolean = False) As Save
-        Dim ret As Save
-
         ' Without unsaved changes nothing is written and no prompt is shown.
         If Not SaveEnabled Then
 
@@ -597,13 +595,13 @@ Public Class AdminForm
                 Try
                     ' Running services with changed properties are listed for the user, because a
                     ' running service only picks up the new settings when it restarts.
-                    Dim tmp As List(Of String) = _watcherServiceConfiguration.Services.Where(Function(service) service.IsStarted = True And service.PropertiesChanged = True).Select(Function(service) service.Name).ToList()
+                    Dim changedRunningServices As List(Of String) = _watcherServiceConfiguration.Services.Where(Function(service) service.IsStarted = True And service.PropertiesChanged = True).Select(Function(service) service.Name).ToList()
 
 
                     _watcherServiceConfiguration.Save(_file)
 
                     Dim str As String = String.Empty
-                    str = tmp.Aggregate(str, Function(current, entry) current + (entry & vbCrLf))
+                    str = changedRunningServices.Aggregate(str, Function(current, entry) current + (entry & vbCrLf))
                     If str.Length > 0 Then
                         MsgBox("Folgende Dienstkonfigurationen wurden gespeichert während die jeweiligen Dienste laufen:" & vbCrLf &
                                str & vbCrLf &
@@ -619,10 +617,7 @@ Public Class AdminForm
         End If
 
 
-        ret = CType(-1, Save)
-
-
-        Return ret
+        Return CType(-1, Save)
 
     End Function
 

@@ -101,8 +101,8 @@ Public Class Addin
                         ' Blocks until the admin tool exits, so the reload below sees the
                         ' configuration it wrote. If there is still no config, the command
                         ' stops.
-                        Dim testProcess = Process.Start(exeAdminPath, arguments)
-                        testProcess.WaitForExit()
+                        Dim adminProcess = Process.Start(exeAdminPath, arguments)
+                        adminProcess.WaitForExit()
                         JobListSettings.ReloadConfig()
 
                         If Not JobListSettings.GlobalConfigExists(Nothing) Then
@@ -186,8 +186,8 @@ Public Class Addin
 
                             ' Only the column layout of JobList_Files is needed. The rows are
                             ' filled from the references.
-                            Dim inm = GetEmptyFileTable(datasource, "JobList_Files")
-                            _epdmLib = New EpdmLib(vault, options, inm, datasource)
+                            Dim emptyFileTable = GetEmptyFileTable(datasource, "JobList_Files")
+                            _epdmLib = New EpdmLib(vault, options, emptyFileTable, datasource)
                             Dim refs As New References(_epdmLib)
 
                             ' Each file is handled on its own. An error shows a message and
@@ -247,18 +247,18 @@ Public Class Addin
     ''' dialog is cancelled.
     ''' </summary>
     Private Function SelectFileFolder(title As String, filter As String, initialDirectory As String) As String
-        Dim testDlg As New Microsoft.Win32.OpenFileDialog()
-        testDlg.Title = title
-        testDlg.Filter = filter
-        testDlg.ShowReadOnly = False
-        testDlg.ValidateNames = True
-        testDlg.CheckFileExists = True
+        Dim fileDialog As New Microsoft.Win32.OpenFileDialog()
+        fileDialog.Title = title
+        fileDialog.Filter = filter
+        fileDialog.ShowReadOnly = False
+        fileDialog.ValidateNames = True
+        fileDialog.CheckFileExists = True
         If Not String.IsNullOrEmpty(initialDirectory) Then
-            testDlg.InitialDirectory = initialDirectory
+            fileDialog.InitialDirectory = initialDirectory
         End If
 
-        If testDlg.ShowDialog().GetValueOrDefault() Then
-            Return IO.Path.GetDirectoryName(testDlg.FileName)
+        If fileDialog.ShowDialog().GetValueOrDefault() Then
+            Return IO.Path.GetDirectoryName(fileDialog.FileName)
         End If
         Return ""
     End Function

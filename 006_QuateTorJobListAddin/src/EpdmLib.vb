@@ -47,7 +47,7 @@ Public Class EpdmLib
   End Sub
 
   Public Function AddDocumentToSelection(filename As String) As List(Of Document)
-    Dim __VersionNo As Long
+    Dim versionNo As Long
     Dim currentFolder As EPDM.Interop.epdm.IEdmFolder5 = Nothing
     Dim edmFile As EPDM.Interop.epdm.IEdmFile5
     Dim folderID As Long
@@ -72,37 +72,37 @@ Public Class EpdmLib
 
     If _recursive = EPDMstructure.UsedIn Then
       If _recursive = EPDMstructure.UsedIn Then
-        __VersionNo = edmFile.CurrentVersion
+        versionNo = edmFile.CurrentVersion
       End If
 
       ' The root row is built with RefCount 1, no parent guid and no main document row.
-      Dim dataRowMainDoc As DataRow = GetVariableValues(edmFile, __VersionNo, currentFolder, 1, Nothing, "", selectionList)
+      Dim dataRowMainDoc As DataRow = GetVariableValues(edmFile, versionNo, currentFolder, 1, Nothing, "", selectionList)
 
-      identifyParentDoc = New Document(edmFile, currentFolder, __VersionNo, filename, dataRowMainDoc, folderID, "", 1)
+      identifyParentDoc = New Document(edmFile, currentFolder, versionNo, filename, dataRowMainDoc, folderID, "", 1)
 
       selectionList.Add(identifyParentDoc)
 
-      Dim fileRefTree As EPDM.Interop.epdm.IEdmReference5 = edmFile.GetReferenceTree(folderID, __VersionNo)
+      Dim fileRefTree As EPDM.Interop.epdm.IEdmReference5 = edmFile.GetReferenceTree(folderID, versionNo)
 
       FindParents(fileRefTree, dataRowMainDoc, identifyParentDoc.Guid, selectionList)
     Else
       If _lastVersion = EPDMVersion.LastVersion Then
-        __VersionNo = edmFile.CurrentVersion
+        versionNo = edmFile.CurrentVersion
       Else
         ' A negative local version means there is no local copy, so the current version is used
         ' instead.
-        __VersionNo = edmFile.GetLocalVersionNo(folderID)
+        versionNo = edmFile.GetLocalVersionNo(folderID)
 
-        If __VersionNo < 0 Then __VersionNo = edmFile.CurrentVersion
+        If versionNo < 0 Then versionNo = edmFile.CurrentVersion
       End If
 
-      Dim dataRowMainDoc As DataRow = GetVariableValues(edmFile, __VersionNo, currentFolder, 1, Nothing, "", selectionList)
+      Dim dataRowMainDoc As DataRow = GetVariableValues(edmFile, versionNo, currentFolder, 1, Nothing, "", selectionList)
 
-      identifyParentDoc = New Document(edmFile, currentFolder, __VersionNo, filename, dataRowMainDoc, folderID, "", 1)
+      identifyParentDoc = New Document(edmFile, currentFolder, versionNo, filename, dataRowMainDoc, folderID, "", 1)
 
       selectionList.Add(identifyParentDoc)
 
-      Dim fileRefTree As EPDM.Interop.epdm.IEdmReference5 = edmFile.GetReferenceTree(folderID, __VersionNo)
+      Dim fileRefTree As EPDM.Interop.epdm.IEdmReference5 = edmFile.GetReferenceTree(folderID, versionNo)
 
       AddReferences(fileRefTree, _lastVersion, 0, dataRowMainDoc, identifyParentDoc.Guid, selectionList)
     End If
@@ -133,7 +133,7 @@ Public Class EpdmLib
         pos = fileRef.GetFirstChildPosition3(fileRef.Folder.Name, True, True, 1, "@", fileRef.File.CurrentVersion)
     End Select
 
-    Dim docIsAlreadyStored As Boolean
+    Dim storeDoc As Boolean
 
     While Not pos.IsNull
       Dim childFileRef = DirectCast(fileRef.GetNextChild(pos), EPDM.Interop.epdm.IEdmReference7)
@@ -143,15 +143,15 @@ Public Class EpdmLib
         Continue While
       End If
 
-      docIsAlreadyStored = True
+      storeDoc = True
 
       ' A part referenced by another part is not listed and not descended into.
       If System.IO.Path.GetExtension(fileRef.Name).Equals(".sldprt", StringComparison.OrdinalIgnoreCase) AndAlso
          System.IO.Path.GetExtension(childFileRef.Name).Equals(".sldprt", StringComparison.OrdinalIgnoreCase) Then
-        docIsAlreadyStored = False
+        storeDoc = False
       End If
 
-      If docIsAlreadyStored Then
+      If storeDoc Then
         Dim identifyParentDoc As Document = Nothing
 
         Select Case version
@@ -509,9 +509,7 @@ Public Class EpdmLib
   Private Function GetSelectedDocList(docList As List(Of Document)) As List(Of Document)
     ' Filtering by extension happens only after the whole tree is built, so files of unselected
     ' types still act as parents for quantities and inherited properties.
-    Dim listResult = (From doc As Document In docList
-                      Where IsSelectedExt(doc.FilePath)).ToList()
-
-    Return listResult
+    Return (From doc As Document In docList
+            Where IsSelectedExt(doc.FilePath)).ToList()
   End Function
 End Class

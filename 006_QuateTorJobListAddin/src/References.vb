@@ -33,7 +33,7 @@ Public Class References
 
                     For Each property2Column As PropertyToColumn In JobList.PropertiesToColumns
                         Dim columnName = property2Column.ColumnName
-                        Dim property1 = property2Column.Property
+                        Dim propertyName = property2Column.Property
                         ' Calculated columns are cleared on the document itself, so rows added
                         ' after this get no value there.
                         If property2Column.Origin = PropertyToColumn.OriginEnum.Calculated Then
@@ -45,7 +45,7 @@ Public Class References
                                     ' Adds the stored and the new quantity, and treats
                                     ' non-numeric values as 0. For example, 2 and 3 give 5. A
                                     ' total of 0 leaves the cell empty.
-                                    If property1.Equals("<QuantityReferences>", System.StringComparison.OrdinalIgnoreCase) Then 'Besonderheit
+                                    If propertyName.Equals("<QuantityReferences>", System.StringComparison.OrdinalIgnoreCase) Then 'Besonderheit
 
                                         Dim iSummand As Integer = 0
 

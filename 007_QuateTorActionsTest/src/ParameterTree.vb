@@ -393,7 +393,7 @@ Public Class ParameterTree
     End Sub
 
     Private Sub tsmNewList_Click(sender As Object, e As EventArgs) Handles tsmNewList.Click
-        Dim n As Node = Me.atParameter.SelectedNode, parentList As Object = CType(n.Tag, Object), o As New List(Of Object)
+        Dim n As Node = Me.atParameter.SelectedNode, parentList As Object = n.Tag, o As New List(Of Object)
 
         parentList.add(o)
 
@@ -417,7 +417,7 @@ Public Class ParameterTree
         ' Node text is the 1-based position in the parent list, so "3" maps to index 2. After
         ' RemoveAt, the remaining siblings are renumbered so that each text again equals its list
         ' index plus one; AfterCellEdit and later deletes rely on that.
-        Dim n As Node = Me.atParameter.SelectedNode, parentNode As Node = n.Parent, parentList = CType(n.Parent.Tag, Object), i As Double = Val(n.Text) - 1
+        Dim n As Node = Me.atParameter.SelectedNode, parentNode As Node = n.Parent, parentList = n.Parent.Tag, i As Double = Val(n.Text) - 1
 
         parentList.RemoveAt(i)
         n.Remove()

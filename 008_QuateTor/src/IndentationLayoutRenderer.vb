@@ -33,8 +33,8 @@ Public NotInheritable Class IndentationLayoutRenderer
     Protected Overrides Sub Append(ByVal builder As StringBuilder, ByVal ev As LogEventInfo)
         Dim levels As Integer = 0
 
-        If ev.Parameters IsNot Nothing AndAlso CType(ev.Parameters, Object()).Count > 0 AndAlso IsNumeric(CType(ev.Parameters, Object())(0)) Then
-            levels = CInt(Val(CType(ev.Parameters, Object())(0)))
+        If ev.Parameters IsNot Nothing AndAlso ev.Parameters.Count > 0 AndAlso IsNumeric(ev.Parameters(0)) Then
+            levels = CInt(Val(ev.Parameters(0)))
         End If
 
         For i As Integer = 0 To levels

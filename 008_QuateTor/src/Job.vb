@@ -142,8 +142,7 @@ Namespace QuateTor
                                 Dim objAtt() = p.GetCustomAttributes(False)
                                 If objAtt.Length > 0 Then
                                     For i As Integer = 0 To objAtt.Length - 1
-                                        Dim exet = True
-                                        Select Case exet
+                                        Select Case True
                                             Case TypeOf objAtt(i) Is VariableAttribute
                                                 'Variable oder Text mit Variable in Action
                                                 Dim va = DirectCast(objAtt(i), VariableAttribute)
@@ -604,7 +603,7 @@ Namespace QuateTor
                     Runner.ReportProgress(-1, "Job läuft weiter")
                 End If
 
-                Dim settings As Job = Nothing
+                Dim subJob As Job = Nothing
                 Dim succeed As Boolean
                 Dim errText As String
                 Try
@@ -613,19 +612,19 @@ Namespace QuateTor
                         ' and ActionItems. Its events are forwarded so subscribers of the root see
                         ' nested actions, and the handlers are removed again after the item has
                         ' run.
-                        settings = New Job(Me, item.ID) With {.GlobalTimeout = GlobalTimeout} 'setzt alle Variablen zurück
-                        AddHandler settings.BeforeActionStart, AddressOf CallBeforeActionStart
-                        AddHandler settings.AfterActionDone, AddressOf CallAfterActionDone
-                        AddHandler settings.Completed, AddressOf CallCompleted
-                        AddHandler settings.ProgressChanged, AddressOf CallProgressChanged
-                        AddHandler settings.JobPaused, AddressOf CallJobPaused
-                        AddHandler settings.JobResumed, AddressOf CallJobResumed
-                        settings.StepStart = StepStart + (current * StepPercent)
-                        settings.StepPercent = StepPercent
+                        subJob = New Job(Me, item.ID) With {.GlobalTimeout = GlobalTimeout} 'setzt alle Variablen zurück
+                        AddHandler subJob.BeforeActionStart, AddressOf CallBeforeActionStart
+                        AddHandler subJob.AfterActionDone, AddressOf CallAfterActionDone
+                        AddHandler subJob.Completed, AddressOf CallCompleted
+                        AddHandler subJob.ProgressChanged, AddressOf CallProgressChanged
+                        AddHandler subJob.JobPaused, AddressOf CallJobPaused
+                        AddHandler subJob.JobResumed, AddressOf CallJobResumed
+                        subJob.StepStart = StepStart + (current * StepPercent)
+                        subJob.StepPercent = StepPercent
 
                     End If
 
-                    Dim ro As New RunOptions(settings, item.ID, item.Parent, StepStart + (current * StepPercent), StepPercent)
+                    Dim ro As New RunOptions(subJob, item.ID, item.Parent, StepStart + (current * StepPercent), StepPercent)
 
                     Dim run As New TaskRun
                     RunContext.LogHelper.Indent = _indent
@@ -654,15 +653,15 @@ Namespace QuateTor
                     Runner.LastException = ex
                 End Try
 
-                If settings IsNot Nothing Then
-                    RemoveHandler settings.BeforeActionStart, AddressOf CallBeforeActionStart
-                    RemoveHandler settings.AfterActionDone, AddressOf CallAfterActionDone
-                    RemoveHandler settings.Completed, AddressOf CallCompleted
-                    RemoveHandler settings.ProgressChanged, AddressOf CallProgressChanged
-                    RemoveHandler settings.JobPaused, AddressOf CallJobPaused
-                    RemoveHandler settings.JobResumed, AddressOf CallJobResumed
+                If subJob IsNot Nothing Then
+                    RemoveHandler subJob.BeforeActionStart, AddressOf CallBeforeActionStart
+                    RemoveHandler subJob.AfterActionDone, AddressOf CallAfterActionDone
+                    RemoveHandler subJob.Completed, AddressOf CallCompleted
+                    RemoveHandler subJob.ProgressChanged, AddressOf CallProgressChanged
+                    RemoveHandler subJob.JobPaused, AddressOf CallJobPaused
+                    RemoveHandler subJob.JobResumed, AddressOf CallJobResumed
 
-                    settings = Nothing
+                    subJob = Nothing
                 End If
 
                 item.Succeed = succeed
@@ -810,9 +809,9 @@ Namespace QuateTor
             Try
                 ' Whatever object is stored under CustomMessageBox is closed late-bound. Any error
                 ' is ignored.
-                Dim script As Object = RunContext.RunInfo("CustomMessageBox")
-                If script IsNot Nothing Then
-                    script.Close()
+                Dim customMessageBox As Object = RunContext.RunInfo("CustomMessageBox")
+                If customMessageBox IsNot Nothing Then
+                    customMessageBox.Close()
                 End If
             Catch
                 'nothing

@@ -55,8 +55,8 @@ Public Class JobFile
 
         Dim items As New List(Of ActionItem)
         OrderedActionItemsFromJob("", items, currentJob)
-        For Each kvp As ActionItem In items
-            AddActionitemInXml(kvp, xmlDoc)
+        For Each ai As ActionItem In items
+            AddActionitemInXml(ai, xmlDoc)
         Next
 
         AddJobSaveOptionsXml(currentJob.SaveOptions, xmlDoc)
@@ -290,8 +290,7 @@ Public Class JobFile
         Try
             Dim xmlDoc As New XmlDocument
             xmlDoc.Load(jobFile)
-            Dim w As Job = XmlToJob(xmlDoc, withMessage, withLanguageMessage, jobFile)
-            Return w
+            Return XmlToJob(xmlDoc, withMessage, withLanguageMessage, jobFile)
         Catch ex As Exception
             If withMessage Then
                 MsgBox(String.Format(My.Resources.Language.JobFile_LoadXml_InvalidFormat, ex.Message), MsgBoxStyle.Exclamation, My.Resources.Language.Global_Title)
@@ -321,8 +320,7 @@ Public Class JobFile
         Try
             Dim xmlDoc As New XmlDocument
             xmlDoc.LoadXml(xml)
-            Dim w As Job = XmlToJob(xmlDoc, withMessage, withLanguageMessage)
-            Return w
+            Return XmlToJob(xmlDoc, withMessage, withLanguageMessage)
         Catch ex As Exception
             If withMessage Then
                 MsgBox(String.Format(My.Resources.Language.JobFile_LoadXml_InvalidFormat, ex.Message), MsgBoxStyle.Exclamation, My.Resources.Language.Global_Title)
@@ -935,8 +933,8 @@ Public Class JobFile
         xmlDoc.AppendChild(xRoot)
         xRoot.SetAttribute("Culture", Thread.CurrentThread.CurrentUICulture.Name)
 
-        For Each kvp As ActionItem In list
-            AddActionitemInXml(kvp, xmlDoc)
+        For Each ai As ActionItem In list
+            AddActionitemInXml(ai, xmlDoc)
         Next
 
         Return xmlDoc.InnerXml()

@@ -32,8 +32,8 @@ Public Class JobParameter
                 Try
                     formatter.Serialize(ms, Me)
                     Dim bytes() As Byte = ms.ToArray()
-                    Dim hex As String = Convert.ToBase64String(bytes)
-                    Return "<JobParameter>" & hex & "</JobParameter>"
+                    Dim encoded As String = Convert.ToBase64String(bytes)
+                    Return "<JobParameter>" & encoded & "</JobParameter>"
                 Catch ex As Exception
                     Return ""
                 End Try

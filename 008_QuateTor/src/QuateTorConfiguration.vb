@@ -135,13 +135,13 @@ Public Class QuateTorConfiguration
         End If
 
         Try
-            Dim LD = ConfigurationManager.OpenMappedExeConfiguration(
+            Dim interopConfig = ConfigurationManager.OpenMappedExeConfiguration(
                   New ExeConfigurationFileMap() With {.ExeConfigFilename = configFile},
                   ConfigurationUserLevel.None)
-            Dim Setting As KeyValueConfigurationCollection = LD.AppSettings.Settings
+            Dim Setting As KeyValueConfigurationCollection = interopConfig.AppSettings.Settings
             If Setting.Count = 0 Then
                 Setting.Add("InteropPath", pathQuateTorLib)
-                LD.Save()
+                interopConfig.Save()
                 SetFileAccess(configFile)
             Else
                 If Not pathQuateTorLib.Equals(Setting("InteropPath").Value, StringComparison.OrdinalIgnoreCase) Then
@@ -151,7 +151,7 @@ Public Class QuateTorConfiguration
                         Setting.Add("InteropPath", pathQuateTorLib)
                     End If
 
-                    LD.Save()
+                    interopConfig.Save()
                 End If
             End If
 
@@ -164,9 +164,9 @@ Public Class QuateTorConfiguration
     Private Shared Sub SetFileAccess(ByVal [file] As String)
         Dim s = New IO.FileInfo([file])
         Dim rules = s.GetAccessControl()
-        Dim everyone = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
+        Dim authenticatedUsers = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
 
-        rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(everyone, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
+        rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(authenticatedUsers, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
         s.SetAccessControl(rules)
     End Sub
 End Class

@@ -251,9 +251,9 @@ Public Class QuateTorSettings
     Private Shared Sub SetFileAccess(ByVal [file] As String)
         Dim s = New IO.FileInfo([file])
         Dim rules = s.GetAccessControl()
-        Dim everyone = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
+        Dim authenticatedUsers = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
 
-        rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(everyone, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
+        rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(authenticatedUsers, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
         s.SetAccessControl(rules)
     End Sub
 

@@ -125,9 +125,9 @@ Public Class RunContext
                 ' not File or Directory -> Check just the file in the basic directory
                 If IO.File.Exists(path) = False AndAlso IO.Directory.Exists(path) = False Then
                     ' Only the file name in the basic path
-                    Dim temp As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(startPath), IO.Path.GetFileName(path)))
+                    Dim pathInConfigFolder As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(startPath), IO.Path.GetFileName(path)))
                     ' Replace the path if the file exists there
-                    If IO.File.Exists(temp) Then result = temp
+                    If IO.File.Exists(pathInConfigFolder) Then result = pathInConfigFolder
                 End If
             End If
         End If
