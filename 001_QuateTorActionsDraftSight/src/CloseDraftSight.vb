@@ -28,7 +28,9 @@ Implements IAction
 
         ' On this path the job variable is neither read nor cleared.
         If CloseAllDraftSightApps Then
-            StopProcess(CProcessName, WaitForKill, True)
+            If Not StopProcess(CProcessName, WaitForKill, True) Then
+                Throw New ApplicationException(My.Resources.Language.DraftSight_OpenDS_Msg_CouldntStopDraftSight)
+            End If
             Exit Sub
         End If
 
@@ -64,10 +66,13 @@ Implements IAction
                 Dim subProcesses As New List(Of UInteger)
                 If withSubprocesses Then
                     ' This is IMPORTANT, otherwise when kill process, sub processes may be still working
-                    Dim searcher As New ManagementObjectSearcher(New SelectQuery("Win32_Process", "ParentProcessId=" & proc.Id.ToString))
-                    For Each mo As ManagementBaseObject In searcher.Get()
-                        subProcesses.Add(mo("ProcessId"))
-                    Next
+                    Using searcher As New ManagementObjectSearcher(New SelectQuery("Win32_Process", "ParentProcessId=" & proc.Id.ToString))
+                        Using results As ManagementObjectCollection = searcher.Get()
+                            For Each mo As ManagementBaseObject In results
+                                subProcesses.Add(mo("ProcessId"))
+                            Next
+                        End Using
+                    End Using
                 End If
                 proc.CloseMainWindow()
                 ' The wait is polled once per second. With 30, a process gets about 30 seconds to
@@ -151,7 +156,9 @@ Implements IAction
                 Dim oDocument As Document= dsApp.GetActiveDocument()
                 ' A clean document is always closed. A dirty one is closed only when
                 ' IncludeUnsaved is set.
-                If oDocument.IsDirty() And IncludeUnsaved Then
+                If oDocument Is Nothing Then
+                    ' No document is active, so there is nothing to close.
+                ElseIf oDocument.IsDirty() And IncludeUnsaved Then
                     dsApp.CloseDocument(oDocument.GetPathName, False)
                 ElseIf Not oDocument.IsDirty() Then
                     dsApp.CloseDocument(oDocument.GetPathName, False)
@@ -166,7 +173,14 @@ Implements IAction
                     If oDocument.IsDirty() And IncludeUnsaved Or Not oDocument.IsDirty() Then dsApp.CloseDocument(oDocument.GetPathName, False)
                 Next
             Case Else
-                dsApp.CloseDocument(oFileName, False)
+                Dim oDocuments As Object = dsApp.GetDocuments()
+                Dim skipClose As Boolean = False
+                For i As Integer = 0 To UBound(oDocuments)
+                    Dim oDocument As Document = oDocuments(i)
+                    Dim oPath As String = oDocument.GetPathName
+                    If (String.Equals(oPath, oFileName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(IO.Path.GetFileName(oPath), oFileName, StringComparison.OrdinalIgnoreCase)) AndAlso oDocument.IsDirty() AndAlso Not IncludeUnsaved Then skipClose = True
+                Next
+                If Not skipClose Then dsApp.CloseDocument(oFileName, False)
         End Select
 
     End Sub
