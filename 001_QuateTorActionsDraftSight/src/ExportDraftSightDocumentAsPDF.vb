@@ -101,6 +101,7 @@ Public Class ExportDraftSightDocumentAsPDF
         ' The drawing exported is whatever document is active, for example the one
         ' OpenDraftSightDocument activated, not a file named by this step.
         Dim aktuellesDokument As Global.DraftSight.Interop.dsAutomation.Document = drafsightapp.GetActiveDocument()
+        If aktuellesDokument Is Nothing Then Throw New System.ApplicationException(My.Resources.Language.DraftSight_OpenDSDoc_Msg_DocumentCouldNotBeFound)
         aktuellesDokument.ScaleUnit = Global.DraftSight.Interop.dsAutomation.dsScaleUnit_e.dsScaleUnitNoScale
         aktuellesDokument.GetBlockDefinitions()
         '1. aktives Dokument wählen.
@@ -151,6 +152,7 @@ Public Class ExportDraftSightDocumentAsPDF
         'PrintStyle
         Dim PrintStyle As String = context.Variable.Resolve(Me.PlotStyle)
         Dim successexporterFirst As Boolean
+        Try
         Select Case 3
             Case 1
                 Dim active_Height As Double
@@ -265,6 +267,16 @@ Public Class ExportDraftSightDocumentAsPDF
                     End If
                 End With
         End Select
+        Catch
+            ' An exception while exporting puts the earlier PDF back under its original name.
+            If (pdfExists) Then
+                If (IO.File.Exists(pdfPath)) Then
+                    IO.File.Delete(pdfPath)
+                End If
+                IO.File.Move(backuPath, pdfPath)
+            End If
+            Throw
+        End Try
         If (pdfExists) Then
             ' On failure the backup is moved back before throwing, so the previous PDF
             ' survives. On success the backup is deleted.
