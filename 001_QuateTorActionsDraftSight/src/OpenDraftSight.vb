@@ -42,6 +42,7 @@ Public Class OpenDraftSight
     If ApplicationPath IsNot Nothing Then
       ' Start the DraftSight program.
       Dim ParsedPath = ApplicationPath.Split(""""c)
+      If ParsedPath.Length < 2 Then Return Nothing
       process = Diagnostics.Process.Start(ParsedPath(1))
       process.PriorityBoostEnabled = True
     End If
@@ -175,26 +176,47 @@ Public Class OpenDraftSight
       Dim enummoniker As IEnumMoniker = Nothing
       Dim monikers As IMoniker() = New IMoniker(1) {}
       Dim context As IBindCtx = Nothing
-      CreateBindCtx(0, context)
-      context.GetRunningObjectTable(rot)
-      rot.EnumRunning(enummoniker)
-      enummoniker.Reset()
+      Try
+        CreateBindCtx(0, context)
+        context.GetRunningObjectTable(rot)
+        rot.EnumRunning(enummoniker)
+        enummoniker.Reset()
 
-      ' Next returns 0 only while it fetched a moniker, and only element 0 is used.
-      While enummoniker.Next(1, monikers, ptr) = 0
-        Dim str As String = ""
-        monikers(0).GetDisplayName(context, Nothing, str)
+        ' Next returns 0 only while it fetched a moniker, and only element 0 is used.
+        While enummoniker.Next(1, monikers, ptr) = 0
+          Try
+            Dim str As String = ""
+            monikers(0).GetDisplayName(context, Nothing, str)
 
-        ' An empty filter keeps every entry. Otherwise the match is a case-insensitive substring
-        ' of the moniker display name.
-        If String.IsNullOrEmpty(filter) OrElse str.IndexOf(filter, StringComparison.InvariantCultureIgnoreCase) <> -1 Then
-          Dim objval As Object = Nothing
-          rot.GetObject(monikers(0), objval)
-          ' Indexer assignment instead of Add means a repeated display name keeps the last object
-          ' rather than throwing.
-          objList(str) = objval
+            ' An empty filter keeps every entry. Otherwise the match is a case-insensitive substring
+            ' of the moniker display name.
+            If String.IsNullOrEmpty(filter) OrElse str.IndexOf(filter, StringComparison.InvariantCultureIgnoreCase) <> -1 Then
+              Dim objval As Object = Nothing
+              rot.GetObject(monikers(0), objval)
+              ' Indexer assignment instead of Add means a repeated display name keeps the last object
+              ' rather than throwing.
+              objList(str) = objval
+            End If
+          Finally
+            If monikers(0) IsNot Nothing Then
+              Marshal.ReleaseComObject(monikers(0))
+              monikers(0) = Nothing
+            End If
+          End Try
+        End While
+      Finally
+        If rot IsNot Nothing Then
+          Marshal.ReleaseComObject(rot)
         End If
-      End While
+
+        If enummoniker IsNot Nothing Then
+          Marshal.ReleaseComObject(enummoniker)
+        End If
+
+        If context IsNot Nothing Then
+          Marshal.ReleaseComObject(context)
+        End If
+      End Try
 
       Return objList
     End Function
