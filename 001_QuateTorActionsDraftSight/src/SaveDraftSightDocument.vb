@@ -28,6 +28,7 @@ Public Class SaveDraftSightDocument
 
     Dim FilePath = context.Variable.Resolve(DocumentPath)
     Dim dsDoc = dsApp.GetActiveDocument()
+    If dsDoc Is Nothing Then Throw New ApplicationException(My.Resources.Language.DraftSight_OpenDSDoc_Msg_DocumentCouldNotBeFound)
     Dim saveError As dsDocumentSaveError_e
     ' An empty or whitespace-only resolved path saves the document in place and ignores
     ' SaveAsOption. Any other path saves under that path in the chosen format.
