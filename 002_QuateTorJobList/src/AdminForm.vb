@@ -336,6 +336,7 @@ Public Class AdminForm
                 ' The new job is added to JobList.Jobs at once. Its node is selected, which opens
                 ' it in the job editor.
                 JobList.Jobs.Add(item)
+                AddList(item, AddListEnum.Change)
                 Dim newNode = New DevComponents.AdvTree.Node(item.Name)
                 newNode.Tag = item
                 newNode.Image = My.Resources.Job_16x
@@ -368,6 +369,7 @@ Public Class AdminForm
         If job IsNot Nothing Then
             Dim item = job.CopyJob(GetNewJobName(job.Name))
             JobList.Jobs.Add(item)
+            AddList(item, AddListEnum.Change)
             Dim newNode = New DevComponents.AdvTree.Node(item.Name)
             newNode.Tag = item
             newNode.Image = My.Resources.Job_16x
@@ -706,16 +708,16 @@ Public Class AdminForm
             ' Open editors must accept pending edits, and all required values must be present.
             ' Otherwise the method returns before any database write.
             If JobConfiguration1.Visible AndAlso (JobConfiguration1.EndEdit(True) = False) Then
-                Return Save.Ok
+                Return Save.Cancel
             End If
             If ColumnConfiguration1.Visible AndAlso (ColumnConfiguration1.EndEdit = False) Then
-                Return Save.Ok
+                Return Save.Cancel
             End If
             If ConnectiontypeConfiguration1.Visible AndAlso (ConnectiontypeConfiguration1.EndEdit = False) Then
-                Return Save.Ok
+                Return Save.Cancel
             End If
             If Not CheckItemsToSave() Then
-                Return Save.Ok
+                Return Save.Cancel
             End If
             ' Changed jobs are written first, then deletions. The lists are cleared only after
             ' every write, so if a write throws they and the Save state stay as they were.
