@@ -226,11 +226,12 @@ Public Class ConnectiontypeConfiguration
             ' The edited value: Mono raises CellValidated before it writes it to the cell.
             Dim isChecked As Boolean = dgvConnectiontypes.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue
             Dim rowObject As Connectiontype = TryCast(dgvConnectiontypes.Rows(e.RowIndex).DataBoundItem, Connectiontype)
+            If rowObject Is Nothing Then Return
             Dim columnObject As String = dgvConnectiontypes.Columns(e.ColumnIndex).Tag
 
             If rowObject.JobGuids.Contains(columnObject, StringComparer.OrdinalIgnoreCase) Then
                 If Not isChecked Then
-                    rowObject.JobGuids.Remove(columnObject)
+                    rowObject.JobGuids.Remove(rowObject.JobGuids.First(Function(g) String.Equals(g, columnObject, StringComparison.OrdinalIgnoreCase)))
                     If _changeAktive Then RaiseEvent Changed(Me, New EventArgs)
                 End If
             Else
@@ -294,7 +295,7 @@ Public Class ConnectiontypeConfiguration
         If dgvConnectiontypes.HitTest(e.X, e.Y).Type = DataGridViewHitTestType.RowHeader Or
             dgvConnectiontypes.HitTest(e.X, e.Y).ColumnIndex = dgvConnectiontypes.Columns("colName").Index Then
             _rowIndexFromMouseDown = dgvConnectiontypes.HitTest(e.X, e.Y).RowIndex
-            If _rowIndexFromMouseDown <> -1 Then
+            If _rowIndexFromMouseDown <> -1 AndAlso Not dgvConnectiontypes.Rows(_rowIndexFromMouseDown).IsNewRow Then
                 Dim dragSize As Size = SystemInformation.DragSize
                 _mouseDownRectangle = New Rectangle(New Point(e.X - (dragSize.Width \ 2), e.Y - (dragSize.Height \ 2)), dragSize)
             End If
