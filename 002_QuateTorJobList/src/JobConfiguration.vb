@@ -420,7 +420,8 @@ Public Class JobConfiguration
                     Case 1
                     ' A gap: the next higher order is pulled down into it, so 1, 3 becomes 1, 2.
                     Case 0
-                        Dim newNumber = From p In Me._job.Parameters Where p.ExportOrder > number Order By p.ExportOrder
+                        Dim locked = lockedCols
+                        Dim newNumber = (From p In Me._job.Parameters Where p.ExportOrder > number Order By locked.Contains(p), p.ExportOrder).ToList()
                         If newNumber.Count > 0 Then
                             newNumber(0).ExportOrder = number
                             lockedCols.Add(newNumber(0))
