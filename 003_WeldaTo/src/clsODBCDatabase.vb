@@ -26,10 +26,12 @@ Public Class clsODBCDatabase
     End Sub
 
     Public Function Execute(ByVal sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
+        Dim oConnection As OdbcConnection = Nothing
+        Dim oCmd As OdbcCommand = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OdbcConnection(msConnectionString)
-            Dim oCmd As New OdbcCommand()
+            oConnection = New OdbcConnection(msConnectionString)
+            oCmd = New OdbcCommand()
 
             ' Verbindung aufbauen
             oConnection.Open()
@@ -54,16 +56,21 @@ Public Class clsODBCDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If oCmd IsNot Nothing Then oCmd.Dispose()
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
 
     End Function
 
     Public Function Execute(ByVal colSQL As Collection(Of String), Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
 
+        Dim oConnection As OdbcConnection = Nothing
+        Dim oCmd As OdbcCommand = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OdbcConnection(msConnectionString)
-            Dim oCmd As New OdbcCommand()
+            oConnection = New OdbcConnection(msConnectionString)
+            oCmd = New OdbcCommand()
             Dim sSQL As String = String.Empty
 
             ' Verbindung aufbauen
@@ -92,16 +99,21 @@ Public Class clsODBCDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If oCmd IsNot Nothing Then oCmd.Dispose()
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
     End Function
 
     Public Function Select_Entitys(sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As DataTable Implements clsIDatabaseInterface.IDatabaseConnection.Select_Entitys
         Dim oDataSet As New DataSet
         Dim oReturnTable As DataTable
+        Dim oConnection As OdbcConnection = Nothing
+        Dim oCmd As OdbcCommand = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OdbcConnection(msConnectionString)
-            Dim oCmd As New OdbcCommand()
+            oConnection = New OdbcConnection(msConnectionString)
+            oCmd = New OdbcCommand()
             Dim oDataAdapter As New OdbcDataAdapter
 
             ' Verbindung aufbauen
@@ -136,6 +148,9 @@ Public Class clsODBCDatabase
                 RaiseEvent ErrorRaised(ex)
                 Select_Entitys = New DataTable
             End If
+        Finally
+            If oCmd IsNot Nothing Then oCmd.Dispose()
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
     End Function
 End Class
