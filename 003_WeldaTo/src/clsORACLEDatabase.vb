@@ -26,9 +26,10 @@ Public Class clsORACLEDatabase
     End Sub
 
     Public Function Execute(ByVal sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
+        Dim oConnection As OracleConnection = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OracleConnection(msConnectionString)
+            oConnection = New OracleConnection(msConnectionString)
             Dim oCmd As New OracleCommand()
 
             ' Verbindung aufbauen
@@ -53,15 +54,18 @@ Public Class clsORACLEDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
 
     End Function
 
     Public Function Execute(ByVal colSQL As Collection(Of String), Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
 
+        Dim oConnection As OracleConnection = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OracleConnection(msConnectionString)
+            oConnection = New OracleConnection(msConnectionString)
             Dim oCmd As New OracleCommand()
             Dim sSQL As String = String.Empty
 
@@ -90,15 +94,18 @@ Public Class clsORACLEDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
     End Function
 
     Public Function Select_Entitys(sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As DataTable Implements clsIDatabaseInterface.IDatabaseConnection.Select_Entitys
         Dim oDataSet As New DataSet
         Dim oReturnTable As DataTable
+        Dim oConnection As OracleConnection = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New OracleConnection(msConnectionString)
+            oConnection = New OracleConnection(msConnectionString)
             Dim oCmd As New OracleCommand()
             Dim oDataAdapter As New OracleDataAdapter
 
@@ -134,6 +141,8 @@ Public Class clsORACLEDatabase
                 RaiseEvent ErrorRaised(ex)
                 Select_Entitys = New DataTable
             End If
+        Finally
+            If oConnection IsNot Nothing Then oConnection.Dispose()
         End Try
     End Function
 End Class
