@@ -52,10 +52,11 @@ Public Class clsObject_Converter
 
         Try
             serializer.Serialize(writer, oObject)
-            writer.Close()
 
         Catch ex As Exception
 
+        Finally
+            writer.Close()
         End Try
     End Sub
 
