@@ -26,9 +26,10 @@ Public Class clsSQLDatabase
     End Sub
 
     Public Function Execute(ByVal sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
+        Dim oConnection As SqlConnection = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New SqlConnection(msConnectionString)
+            oConnection = New SqlConnection(msConnectionString)
             Dim oCmd As New SqlCommand()
 
             ' Verbindung aufbauen
@@ -52,6 +53,10 @@ Public Class clsSQLDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If Not oConnection Is Nothing Then
+                oConnection.Close()
+            End If
         End Try
 
     End Function
@@ -59,10 +64,11 @@ Public Class clsSQLDatabase
     Public Function Execute(ByVal colSQL As Collection(Of String), Optional ByVal fRaiseDirectException As Boolean = False) As Boolean Implements clsIDatabaseInterface.IDatabaseConnection.Execute
         ' Declared outside Try so the Catch can roll back whatever the batch has done so far.
         Dim oTransaction As SqlTransaction = Nothing
+        Dim oConnection As SqlConnection = Nothing
 
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New SqlConnection(msConnectionString)
+            oConnection = New SqlConnection(msConnectionString)
             Dim oCmd As New SqlCommand()
             Dim sSQL As String = String.Empty
 
@@ -101,15 +107,20 @@ Public Class clsSQLDatabase
                 RaiseEvent ErrorRaised(ex)
                 Execute = False
             End If
+        Finally
+            If Not oConnection Is Nothing Then
+                oConnection.Close()
+            End If
         End Try
     End Function
 
     Public Function Select_Entitys(sSQL As String, Optional ByVal fRaiseDirectException As Boolean = False) As DataTable Implements clsIDatabaseInterface.IDatabaseConnection.Select_Entitys
         Dim oDataSet As New DataSet
         Dim oReturnTable As DataTable
+        Dim oConnection As SqlConnection = Nothing
         Try
             ' ConnectionObject erzeugen
-            Dim oConnection As New SqlConnection(msConnectionString)
+            oConnection = New SqlConnection(msConnectionString)
             Dim oCmd As New SqlCommand()
             Dim oDataAdapter As New SqlDataAdapter
 
@@ -144,6 +155,10 @@ Public Class clsSQLDatabase
             Else
                 RaiseEvent ErrorRaised(ex)
                 Select_Entitys = New DataTable
+            End If
+        Finally
+            If Not oConnection Is Nothing Then
+                oConnection.Close()
             End If
         End Try
     End Function
