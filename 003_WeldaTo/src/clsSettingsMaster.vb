@@ -43,9 +43,10 @@ Public Class clsSettingsMaster
                 ' A blank stored value keeps the empty list instead of being deserialized.
                 If sBuffer.Trim <> String.Empty Then
                     Dim oObject_Converter As clsObject_Converter = New clsObject_Converter
-                    ' The converter returns Nothing when the stored XML cannot be read, and that
-                    ' result replaces the list.
-                    mlstSettings = CType(oObject_Converter.Object_From_String(sBuffer, GetType(List(Of clsSetting))), List(Of clsSetting))
+                    ' The converter returns Nothing when the stored XML cannot be read, and the
+                    ' list then stays empty.
+                    Dim lstLoaded As List(Of clsSetting) = CType(oObject_Converter.Object_From_String(sBuffer, GetType(List(Of clsSetting))), List(Of clsSetting))
+                    If lstLoaded IsNot Nothing Then mlstSettings = lstLoaded
                 End If
             End If
 
@@ -53,7 +54,8 @@ Public Class clsSettingsMaster
             If oDic.StringGetAt("WeldaTo_Databases", sBuffer) = True Then
                 If sBuffer.Trim <> String.Empty Then
                     Dim oObject_Converter As clsObject_Converter = New clsObject_Converter
-                    mlstDatabases = CType(oObject_Converter.Object_From_String(sBuffer, GetType(List(Of clsSetting_Database))), List(Of clsSetting_Database))
+                    Dim lstLoadedDatabases As List(Of clsSetting_Database) = CType(oObject_Converter.Object_From_String(sBuffer, GetType(List(Of clsSetting_Database))), List(Of clsSetting_Database))
+                    If lstLoadedDatabases IsNot Nothing Then mlstDatabases = lstLoadedDatabases
                 End If
             End If
 
