@@ -71,7 +71,7 @@ Public Class frmSettings
 
         Try
             Dim oSetting As New clsSetting(moSettingsMaster.Vault)
-            Dim oSettingform As New frmTriggerSetting(oSetting, moSettingsMaster.Vault, moSettingsMaster)
+            Using oSettingform As New frmTriggerSetting(oSetting, moSettingsMaster.Vault, moSettingsMaster)
 
             If oSettingform.ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' The new setting joins the master list only when the dialog returns OK; on Cancel
@@ -80,6 +80,7 @@ Public Class frmSettings
 
                 RefreshNodes()
             End If
+            End Using
         Catch ex As Exception
 
         End Try
@@ -135,11 +136,12 @@ Public Class frmSettings
             ' With no node selected, the click silently does nothing, as the empty Catch swallows
             ' the exception.
             oNode = tvaSettings.SelectedNode.Tag
-            Dim oSettingform As New frmTriggerSetting(oNode.Setting, moSettingsMaster.Vault, moSettingsMaster)
+            Using oSettingform As New frmTriggerSetting(oNode.Setting, moSettingsMaster.Vault, moSettingsMaster)
 
             If oSettingform.ShowDialog = Windows.Forms.DialogResult.OK Then
                 RefreshNodes()
             End If
+            End Using
         Catch ex As Exception
 
         End Try
@@ -149,12 +151,13 @@ Public Class frmSettings
         Dim oSetting As New clsSetting_Database
 
         Try
-            Dim oSettingform As New frmDatabaseSetting(oSetting)
+            Using oSettingform As New frmDatabaseSetting(oSetting)
 
             If oSettingform.ShowDialog = Windows.Forms.DialogResult.OK Then
                 moSettingsMaster.DatabaseAdd(oSetting)
                 RefreshNodes()
             End If
+            End Using
 
         Catch ex As Exception
 
@@ -174,7 +177,7 @@ Public Class frmSettings
             '#### Namensänderung fix
             sOldValue = oNode.Setting.Name
             '#### End
-            Dim oSettingform As New frmDatabaseSetting(oNode.Setting)
+            Using oSettingform As New frmDatabaseSetting(oNode.Setting)
             If oSettingform.ShowDialog = Windows.Forms.DialogResult.OK Then
 
                 ' Triggers refer to a database definition only by its name in SQLSetting, so a
@@ -189,6 +192,7 @@ Public Class frmSettings
                 End If
                 RefreshNodes()
             End If
+            End Using
         Catch ex As Exception
 
         End Try
