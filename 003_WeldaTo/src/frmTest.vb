@@ -13,11 +13,13 @@ Public Class frmTest
             If form.ShowDialog() = DialogResult.OK Then
                 settingsMaster.Save()
             End If
+            form.Dispose()
 
             MsgBox(settingsMaster.GetSettingsForTrigger(clsSettingsMaster.eTrigger.Post_Transition).Count)
 
             Me.Close()
         Catch ex As Exception
+            MsgBox(ex.Message)
 
         End Try
     End Sub
