@@ -31,6 +31,10 @@ Public Class frmTriggerSetting
     ''' while it is set.
     ''' </summary>
     Private mfLoad As Boolean = True
+    ''' <summary>
+    ''' True once FillUser has read all groups and users; only then are the permission lists saved.
+    ''' </summary>
+    Private mfUsersLoaded As Boolean = False
 #End Region
 
 #Region "Construktor"
@@ -170,11 +174,13 @@ Public Class frmTriggerSetting
             Loop
 
             dgvUsers.DataSource = mlstUsers
+            mfUsersLoaded = True
 
             Dim oWorkflowmgr As EPDM.Interop.epdm.IEdmWorkflowMgr6 = moVault.CreateUtility(EPDM.Interop.epdm.EdmUtility.EdmUtil_WorkflowMgr)
             oPos = oWorkflowmgr.GetFirstWorkflowPosition
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 #End Region
@@ -276,8 +282,10 @@ Public Class frmTriggerSetting
             moSetting.SQLSetting = cboSQLServer.Text
             moSetting.MenueText = txtMenuename.Text
             ' Only ticked rows are stored. An empty selection gives an empty list, not Nothing.
-            moSetting.DefinedGroupIDs = (From oDummy In mlstGroups Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
-            moSetting.DefinedUserIDs = (From oDummy In mlstUsers Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
+            If mfUsersLoaded Then
+                moSetting.DefinedGroupIDs = (From oDummy In mlstGroups Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
+                moSetting.DefinedUserIDs = (From oDummy In mlstUsers Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
+            End If
             moSetting.WriteMachineName = chkWriteMachineName.Checked
             moSetting.Priority = Convert.ToInt64(numPriority.Value)
         Catch ex As Exception
@@ -591,9 +599,15 @@ Public Class frmTriggerSetting
             Loop
 
             If oSelectedTargetState IsNot Nothing Then
-                cboDestination.SelectedText = oSelectedTargetState.Name
+                For Each oItem As EPDM.Interop.epdm.IEdmState5 In cboDestination.Items
+                    If oItem.ID = oSelectedTargetState.ID Then
+                        cboDestination.SelectedItem = oItem
+                        cboDestination.Enabled = True
+                        Exit For
+                    End If
+                Next
 
-                If cboDestination.SelectedText = String.Empty Then
+                If cboDestination.SelectedItem Is Nothing Then
                     If cboDestination.Items.Count > 0 Then
                         cboDestination.SelectedItem = cboDestination.Items(0)
                         cboDestination.Enabled = True
