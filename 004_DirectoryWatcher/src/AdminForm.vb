@@ -406,6 +406,7 @@ Public Class AdminForm
 
             If _watcherServiceConfiguration.Services.Contains(atSources.SelectedNode.Tag) Then
                 _watcherServiceConfiguration.Services.Remove(atSources.SelectedNode.Tag)
+                SaveEnabled = True
             End If
             atSources.Nodes.Remove(atSources.SelectedNode)
         End If
@@ -565,7 +566,7 @@ Public Class AdminForm
     End Enum
 
     ''' <summary>
-    ''' Returns Save.Cancel only when the user cancels the prompt. The other paths return Save.Ok or
+    ''' Returns Save.Cancel when the user cancels the prompt or writing the file fails. The other paths return Save.Ok or
     ''' the value -1, which matches no member, so callers should only test for Cancel.
     ''' </summary>
     Private Function SaveWatcherServiceConfiguration(Optional withSaveQuery As Boolean = False) As Save
@@ -611,7 +612,7 @@ Public Class AdminForm
                     SaveEnabled = False
                 Catch ex As Exception
                     MsgBox(String.Format(My.Resources.Language.Msg_ErrorSaveWatcherServiceConfiguration, ex.Message))
-                    Return Save.Ok
+                    Return Save.Cancel
                 End Try
             End If
         End If
