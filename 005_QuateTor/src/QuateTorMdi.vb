@@ -787,7 +787,8 @@ Public Class QuateTorMdi
          ' Passing withClearTimer False keeps the text until it is overwritten; empty text never
          ' starts the timer.
          If value <> String.Empty And withClearTimer Then
-            _timerStatusBar.Enabled = True
+            _timerStatusBar.Stop()
+            _timerStatusBar.Start()
          End If
       End Set
    End Property
