@@ -59,6 +59,7 @@ Public Class AddOptions
         End get
         set(ByVal value As Boolean)
             _openJobList = value
+            PropChanged("OpenJobList")
         End set
     End Property
 
@@ -110,6 +111,6 @@ Public Class AddOptions
         Dim pathGui as String = System.IO.Path.Combine(_pathToJobList, "QuateTor.JobList.Gui.exe")
 
         ' The vault user name is the only command-line argument handed to the job-list program.
-        System.Diagnostics.Process.Start(pathGui, _epdmUser)
+        System.Diagnostics.Process.Start(pathGui, ControlChars.Quote & _epdmUser & ControlChars.Quote)
     End Sub
 End Class

@@ -224,7 +224,7 @@ Public Class Addin
                             End If
                             Dim exeJobListPath As String = IO.Path.Combine(pathFromLoc, "QuateTor.JobList.Gui.exe")
                             Dim loggedInUser = TryCast(vault, IEdmUserMgr5)?.GetLoggedInUser.Name
-                            Process.Start(exeJobListPath, loggedInUser)
+                            Process.Start(exeJobListPath, ControlChars.Quote & loggedInUser & ControlChars.Quote)
                         Case 1150
 
                             Dim pathFromLoc = CheckPathToAdmin(pathToProgram)
