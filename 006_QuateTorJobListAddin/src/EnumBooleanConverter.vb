@@ -32,6 +32,10 @@ Public Class EnumBooleanConverter
             Return DependencyProperty.UnsetValue
         End If
 
+        If Not True.Equals(value) Then
+            Return Binding.DoNothing
+        End If
+
         Return [Enum].Parse(targetType, parameterString)
     End Function
 End Class
