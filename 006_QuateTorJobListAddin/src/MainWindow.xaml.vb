@@ -35,11 +35,11 @@ Public Class MainWindow
             If (c.GetType() = GetType(CheckBox)) Then
                 Dim chk As CheckBox = CType(c, CheckBox)
                 If chk.IsChecked Then
-                    selectedExtensions.Add(CStr(chk.Content))
+                    selectedExtensions.Add(CStr(chk.Content).ToUpper())
                 End If
             End If
         Next
-        ' Replaces the list with the checkbox labels as shown, not upper-cased.
+        ' Replaces the list with the checkbox labels, upper-cased.
         _info.SelectedExtensions = selectedExtensions
 
         DialogResult = True
