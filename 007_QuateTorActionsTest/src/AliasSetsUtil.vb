@@ -140,7 +140,8 @@ Public Class AliasSetsUtil
           Else
             ' Row order sets the numbering, so row n becomes AttributeNN.
             For Each row As Object In tbl.Rows
-              lstAlias.Add(CStr(row(nameAliasSet)))
+              Dim cell As Object = row(nameAliasSet)
+              lstAlias.Add(If(IsDBNull(cell), String.Empty, CStr(cell)))
             Next
           End If
         End If

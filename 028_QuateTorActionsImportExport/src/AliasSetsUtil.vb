@@ -38,7 +38,7 @@ Public Class AliasSetsUtil
 
             ' Row order fixes each alias's slot number.
             For Each item As Object In dtAliasSet.Rows 'Loop and add alias
-                lstAlias.Add(item(SetName))
+                lstAlias.Add(If(IsDBNull(item(SetName)), String.Empty, CStr(item(SetName))))
             Next
 
         Else
