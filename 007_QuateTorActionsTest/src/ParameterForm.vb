@@ -42,7 +42,7 @@ Friend Class ParameterForm
         Me._parameter = Nothing
       Else
         ' If the copy fails, for example because an element cannot be serialized, Parameter
-        ' becomes Nothing.
+        ' holds a shallow copy of the list instead.
         Me._parameter = Me.CloneParameter(value)
       End If
     End Set
@@ -59,7 +59,7 @@ Friend Class ParameterForm
         retval = CType(formatter.Deserialize(stream), List(Of Object))
         stream.Close()
       Catch ex As Exception
-        Return Nothing
+        Return New List(Of Object)(para)
       End Try
     End Using
     Return retval
