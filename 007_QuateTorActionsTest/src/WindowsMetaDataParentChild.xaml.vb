@@ -266,7 +266,7 @@ Partial Public Class WindowsMetaDataParentChild
                             tt = tt.Substring(0, 30)
                         End If
                         Dim invalid = New List(Of String) From {
-                         "\", "/", ":", "*", "?", "<", ">", Chr(34), "|"
+                         "\", "/", ":", "*", "?", "<", ">", Chr(34), "|", "[", "]"
                     }
                         For Each k In invalid
                             tt = Replace(tt, k, " ")
@@ -299,8 +299,13 @@ Partial Public Class WindowsMetaDataParentChild
                         Case Else
                     End Select
 
-                    wb.SaveAs(fn, FF)
-                    wb.Close()
+                    Try
+                        wb.SaveAs(fn, FF)
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, My.Resources.Language.ShowDatatableInGrid_Datatable_Title)
+                    Finally
+                        wb.Close()
+                    End Try
 
                 End If
             End Using
