@@ -301,8 +301,8 @@ Public Class ActionList
 
     ''' <summary>
     ''' An assembly already loaded with the same simple name is returned whatever its version, so it
-    ''' wins over the file chosen in the constructor. A Nothing result makes the caller's
-    ''' assy.GetName throw, and that is logged as "not loaded".
+    ''' wins over the file chosen in the constructor. A load error is passed on to the caller
+    ''' and logged there as "not loaded".
     ''' </summary>
     Private Function LoadAssemblyInAppDomain(assemblyName As AssemblyName) As Assembly
         Try
@@ -313,6 +313,7 @@ Public Class ActionList
             If assy Is Nothing Then assy = Assembly.Load(assemblyName)
             Return assy
         Catch
+            Throw
         End Try
         Return Nothing
     End Function
