@@ -596,6 +596,10 @@ Namespace QuateTor
                     Dim vbRunner = (TryCast(RunContext.Runner, Runner))
                     Dim th = PauseJob()
                     vbRunner.PauseThread = th
+                    If Not vbRunner.Pause Then
+                        ' Resumed before the pause thread was stored, so release it here.
+                        th.Interrupt()
+                    End If
                     CallJobPaused(Me, New ActionEventArgs(item))
                     Runner.ReportProgress(-1, "Job angehalten")
                     th.Join()
@@ -910,6 +914,8 @@ Namespace QuateTor
             MsgBoxStop.ForceClose()
             CallCompleted(Me, New CompletedEventArgs(e.Cancelled, Runner.LastException))
             Runner.LastException = Nothing
+            [Return].Clear()
+            [Return].AddRange(Parameter.ToList)
             Parameter.Clear()
             Trigger = ""
             DirectCast(RunContext.Runner, Runner).BackgroundWorker = Nothing
