@@ -57,13 +57,13 @@ Public Class JobParameter
                             Me.Trigger = jp.Trigger
                             Me.Parameter.AddRange(jp.Parameter)
                         Catch ex As Exception
-
+                            Throw
                         Finally
                             RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf OnAssemblyResolve
                         End Try
                     End Using
                 Catch ex As Exception
-
+                    Throw
                 End Try
             End If
         End Set
