@@ -12,7 +12,7 @@ Namespace QuateTor
         Public Property MaxLines As Long = -1
 
         Protected Overrides Sub Write(ByVal logEvent As AsyncLogEventInfo)
-            logEvent.LogEvent.Properties.Add("maxLines", MaxLines)
+            logEvent.LogEvent.Properties("maxLines") = MaxLines
 
             RaiseEvent LogReceived(logEvent)
         End Sub
