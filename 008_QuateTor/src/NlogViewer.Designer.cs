@@ -24,6 +24,11 @@ namespace QuateTor
                 {
                     components.Dispose();
                 }
+                if (disposing && global::NLog.LogManager.Configuration != null)
+                {
+                    foreach (var t in global::NLog.LogManager.Configuration.AllTargets)
+                        if (t is NlogViewerCtrlTarget v) v.LogReceived -= LogReceived;
+                }
             }
             finally
             {

@@ -62,6 +62,21 @@ Public Class NlogViewerWpf
     End Sub
 
 
+    Private Sub NlogViewerWpf_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' Reattach after an unload; removing first keeps a single handler per target.
+        If _logViewer Then Exit Sub
+        For Each target As NlogViewerCtrlTarget In _targets
+            RemoveHandler target.LogReceived, AddressOf LogReceived
+            AddHandler target.LogReceived, AddressOf LogReceived
+        Next
+    End Sub
+
+    Private Sub NlogViewerWpf_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        For Each target As NlogViewerCtrlTarget In _targets
+            RemoveHandler target.LogReceived, AddressOf LogReceived
+        Next
+    End Sub
+
     Private _isTargetConfigured As Boolean
     Private ReadOnly _targets As New List(Of NlogViewerCtrlTarget)
 
