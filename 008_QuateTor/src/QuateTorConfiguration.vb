@@ -144,7 +144,7 @@ Public Class QuateTorConfiguration
                 interopConfig.Save()
                 SetFileAccess(configFile)
             Else
-                If Not pathQuateTorLib.Equals(Setting("InteropPath").Value, StringComparison.OrdinalIgnoreCase) Then
+                If Setting("InteropPath") Is Nothing OrElse Not pathQuateTorLib.Equals(Setting("InteropPath").Value, StringComparison.OrdinalIgnoreCase) Then
                     If Setting.AllKeys.Contains("InteropPath", StringComparer.InvariantCultureIgnoreCase) Then
                         Setting("InteropPath").Value = pathQuateTorLib
                     Else
