@@ -1084,7 +1084,7 @@ Public Class JobFile
         Public Shared Function Encrypt(ByVal stringToEncrypt As String, ByVal key As String) As String
             AesProvider.Key = MD5Hash(key)
             AesProvider.Mode = CipherMode.ECB
-            Dim buffer As Byte() = ASCII.GetBytes(stringToEncrypt)
+            Dim buffer As Byte() = UTF8.GetBytes(stringToEncrypt)
 
             Return Convert.ToBase64String(AesProvider.CreateEncryptor().TransformFinalBlock(buffer, 0, buffer.Length))
         End Function
@@ -1096,7 +1096,7 @@ Public Class JobFile
                 AesProvider.Mode = CipherMode.ECB
                 Dim buffer As Byte() = Convert.FromBase64String(encryptedString)
 
-                Return ASCII.GetString(AesProvider.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
+                Return UTF8.GetString(AesProvider.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
             Catch ex As Exception
                 Return String.Empty
             End Try

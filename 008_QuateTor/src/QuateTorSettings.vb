@@ -270,7 +270,7 @@ Public Class QuateTorSettings
             Aes.Key = Md5Hash(key)
             Aes.Mode = Security.Cryptography.CipherMode.ECB
             Dim DESEncrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
-            Dim Buffer As Byte() = ASCIIEncoding.ASCII.GetBytes(stringToEncrypt)
+            Dim Buffer As Byte() = Encoding.UTF8.GetBytes(stringToEncrypt)
             Return Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
         End Function
 
@@ -281,7 +281,7 @@ Public Class QuateTorSettings
 
                 Dim DESDecrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
                 Dim Buffer As Byte() = Convert.FromBase64String(encryptedString)
-                Return ASCIIEncoding.ASCII.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+                Return Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Catch
                 Return String.Empty
             End Try
