@@ -16,7 +16,7 @@ Friend Class Crypto
         Aes.Key = Md5Hash(key)
         Aes.Mode = CipherMode.ECB
 
-        Dim buffer As Byte() = Encoding.ASCII.GetBytes(stringToEncrypt)
+        Dim buffer As Byte() = Encoding.UTF8.GetBytes(stringToEncrypt)
         Return Convert.ToBase64String(Aes.CreateEncryptor().TransformFinalBlock(buffer, 0, buffer.Length))
     End Function
 
@@ -26,7 +26,7 @@ Friend Class Crypto
             Aes.Mode = CipherMode.ECB
 
             Dim buffer As Byte() = Convert.FromBase64String(encryptedString)
-            Return Encoding.ASCII.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
+            Return Encoding.UTF8.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
         Catch
             Return String.Empty
         End Try
