@@ -257,7 +257,7 @@ Public Class DataSourceJobList
                 MsgBox(My.Resources.Language.Msg_ErrorExecutingSqlOnDatabase & " (Read)" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, My.Resources.Language.Global_Title)
             End If
         Finally
-            Connection.Close()
+            If _connection IsNot Nothing Then _connection.Close()
         End Try
 
         Return dataTable
@@ -281,7 +281,7 @@ Public Class DataSourceJobList
                 MsgBox(My.Resources.Language.Msg_ErrorExecutingSqlOnDatabase & " (Execute)" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, My.Resources.Language.Global_Title)
             End If
         Finally
-            Connection.Close()
+            If _connection IsNot Nothing Then _connection.Close()
         End Try
         Return returnValue
     End Function
@@ -340,7 +340,7 @@ Public Class DataSourceJobList
                             MsgBox(msg, MsgBoxStyle.OkOnly)
                         End If
                     Finally
-                        Connection.Close()
+                        If _connection IsNot Nothing Then _connection.Close()
                     End Try
 
                 End Using
@@ -445,7 +445,7 @@ Public Class DataSourceJobList
             Catch ex As Exception
                 MsgBox(My.Resources.Language.Msg_ErrorExecutingSqlOnDatabase & " (Fields)" & vbNewLine & vbNewLine & ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, My.Resources.Language.Global_Title)
             Finally
-                Connection.Close()
+                If _connection IsNot Nothing Then _connection.Close()
             End Try
         End If
 
