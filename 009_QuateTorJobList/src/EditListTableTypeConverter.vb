@@ -24,11 +24,13 @@ Friend Class EditListTableTypeConverter
 
         If _lstConditions Is Nothing Then
             _lstConditions = New ListBox() With {.Height = 120, .MultiColumn = False, .SelectionMode = SelectionMode.One, .BackColor = Color.White}
+        End If
+        If _lstConditions.Items.Count = 0 Then
             Try
                 _lstConditions.Items.Add("") ' Add 1. blank line
                 _lstConditions.Items.AddRange(JobListSettings.Datasource.Tables.ToArray)
             Catch ex As Exception
-
+                _lstConditions.Items.Clear()
             End Try
         End If
 
