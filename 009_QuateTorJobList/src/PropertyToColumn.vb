@@ -43,7 +43,7 @@ Public Class PropertyToColumn
         Set(value As String)
             ' PropertyChanged is raised only when the value actually changes. String.Equals
             ' compares ordinally, so a change in letter case counts as a change.
-            If Not value.Equals(_columnName) Then
+            If Not String.Equals(value, _columnName) Then
                 _columnName = value
                 RaisePropertyChanged(Function() ColumnName)
             End If
@@ -57,7 +57,7 @@ Public Class PropertyToColumn
         End Get
 
         Set(value As String)
-            If Not value.Equals(_property) Then
+            If Not String.Equals(value, _property) Then
                 _property = value
                 RaisePropertyChanged(Function() [Property])
             End If
