@@ -25,6 +25,13 @@ Public Class TrulyObservableCollection(Of T As INotifyPropertyChanged)
         End If
     End Sub
 
+    Protected Overrides Sub ClearItems()
+        For Each item As INotifyPropertyChanged In Items
+            RemoveHandler item.PropertyChanged, AddressOf item_PropertyChanged
+        Next
+        MyBase.ClearItems()
+    End Sub
+
     Private Sub item_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
         ' The sender is the changed item, not the collection.
         RaiseEvent ItemPropertyChanged(sender, e)
