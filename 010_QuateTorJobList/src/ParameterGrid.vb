@@ -353,7 +353,7 @@ Public Class ParameterGrid
             End If
             Select Case True
                 Case TypeOf c Is SolrotiaComboBox
-                    RemoveHandler TryCast(c, SolrotiaComboBox).TextChanged, AddressOf ControlChanged
+                    RemoveHandler TryCast(c, SolrotiaComboBox).SelectedIndexChanged, AddressOf ControlChanged
                 Case TypeOf c Is PathTextBox
                     RemoveHandler TryCast(c, PathTextBox).TextChanged, AddressOf ControlChanged
                 Case TypeOf c Is SolrotiaTextBox
@@ -657,6 +657,7 @@ Public Class ParameterGrid
 
             Next
         Next
+        linePen.Dispose()
     End Sub
     Private Sub ControlGridResize()
         For Each c As Control In Panel1.Controls
