@@ -38,6 +38,7 @@ Public Class PathTextBox
       txtPath.Text = dialog.SelectedPath
       RaiseEvent TextChanged(Me, e)
     End If
+    dialog.Dispose()
     dialog = Nothing
   End Sub
 End Class
