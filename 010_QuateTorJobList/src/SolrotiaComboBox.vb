@@ -62,6 +62,8 @@ Public Class SolrotiaComboBox
                 Else
                     ComboBox1.ForeColor = value
                 End If
+            Else
+                ComboBox1.ForeColor = value
             End If
         End Set
     End Property
