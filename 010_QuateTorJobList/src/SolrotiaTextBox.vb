@@ -60,6 +60,8 @@ Public Class SolrotiaTextBox
                 Else
                     TextBox1.ForeColor = value
                 End If
+            Else
+                TextBox1.ForeColor = value
             End If
         End Set
     End Property
