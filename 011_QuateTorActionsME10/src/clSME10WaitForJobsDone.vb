@@ -38,7 +38,8 @@ Public Class clSME10WaitForJobsDone
             Dim minimumWait = CLng(context.Variable.Resolve(CStr(Me.MinWait)))
             Dim maximumWait = CLng(context.Variable.Resolve(CStr(Me.MaxWait)))
 
-            Dim cpuCounter = New PerformanceCounter("Process", "% Processor Time", "ME10F", True)
+            Using cpuCounter = New PerformanceCounter("Process", "% Processor Time", "ME10F", True)
+            cpuCounter.NextValue()
 
             Dim startTime = Now
             ' And evaluates both operands, so NextValue is sampled on every pass, even before
@@ -55,6 +56,7 @@ Public Class clSME10WaitForJobsDone
             ' Elapsed milliseconds, including the last sleep, go to the variable named by
             ' WAITTIME.
             context.Variable.Set(Me.WAITTIME, (Now - startTime).TotalMilliseconds)
+            End Using
 
         Catch ex As Exception
             Throw New ApplicationException(ex.Message)
