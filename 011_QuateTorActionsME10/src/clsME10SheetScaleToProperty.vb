@@ -68,8 +68,8 @@ Public Class clsME10SheetScaleToProperty : Implements Interfaces.IAction
             End If
 
             Dim pPropertyName As String = String.Empty
-            ' The name is placed inside single quotes in the final command, so it must not
-            ' contain a single quote.
+            ' The name is placed inside single quotes in the final command, so its single
+            ' quotes are doubled there.
             pPropertyName = context.Variable.Resolve(Me.PropertyName)
 
             Dim intTimeout As Long = CType(context.Variable.Resolve(Me.Timeout), Long)
@@ -82,7 +82,7 @@ Public Class clsME10SheetScaleToProperty : Implements Interfaces.IAction
 
             ' Selects an element through INFOS with the property name, then changes the text
             ' returned by INQ 101 to the value of mastab.
-            pServer.Execute("INQ_SELECTED_ELEM GLOBAL INFOS ('" & pPropertyName & "') END CHANGE_TEXT mastab GLOBAL (INQ 101) END", CType(intTimeout, Integer))
+            pServer.Execute("INQ_SELECTED_ELEM GLOBAL INFOS ('" & pPropertyName.Replace("'", "''") & "') END CHANGE_TEXT mastab GLOBAL (INQ 101) END", CType(intTimeout, Integer))
 
         Catch ex As Exception
             ' Any failure reaches the caller as ApplicationException carrying only the

@@ -65,7 +65,7 @@ Public Class clsME10WriteProperty
             ' The inquiry and the change travel in one string, so INQ 101 reads the result of this
             ' INQ_SELECTED_ELEM. Splitting this into two Execute calls would separate the change
             ' from its inquiry.
-            ME10.Execute("INQ_SELECTED_ELEM GLOBAL INFOS ('" & PropertyName & "') END CHANGE_TEXT '" & PropertyValue & "' GLOBAL (INQ 101) END", Timeout)
+            ME10.Execute("INQ_SELECTED_ELEM GLOBAL INFOS ('" & PropertyName.Replace("'", "''") & "') END CHANGE_TEXT '" & PropertyValue.Replace("'", "''") & "' GLOBAL (INQ 101) END", Timeout)
 
         Catch ex As Exception
             Throw New ApplicationException(ex.Message)
