@@ -129,6 +129,7 @@ Public Class CloseExcelFile
           Throw New ApplicationException(My.Resources.Language.CloseExcelFile_Msg_SaveWorkbookError, ex)
         Finally
           ' The workbook is closed whether or not the save succeeded.
+          context.Variable.Set(ExcelFileObject, Nothing)
           CloseExcel(wbSpreadsheetGear, wbExcel)
         End Try
       End If
