@@ -111,6 +111,7 @@ Public Class SpreadsheetGearWorkbook
     Private Sub activeWorkbook_ShowError(sender As Object, e As SpreadsheetGear.Windows.Forms.ShowErrorEventArgs) Handles activeWorkbook.ShowError
         ' Need to handle the show erro message here because it contains OK Cancel dialog buttons.
         e.Caption = Me.Titel
+        MessageBox.Show(Me, e.Message, e.Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
         e.Handled = True
     End Sub
 
@@ -172,6 +173,7 @@ Public Class SpreadsheetGearWorkbook
         Dim vc = activeWorkbook.ActiveWorksheet.UsedRange.ColumnCount
         Dim vr = activeWorkbook.ActiveWorksheet.UsedRange.RowCount
 
+        Dim wrapped As Boolean = False
         Do
             cc += 1
             If (cc > vc) Then
@@ -194,6 +196,8 @@ Public Class SpreadsheetGearWorkbook
 
                 rc = 0
                 cc = 0
+                If wrapped Then Exit Sub
+                wrapped = True
             End If
 
             ' Back at the start means no unlocked cell was found, so the cancelled selection stays
@@ -222,6 +226,7 @@ Public Class SpreadsheetGearWorkbook
 
         Dim vc = activeWorkbook.ActiveWorksheet.UsedRange.ColumnCount
         Dim vr = activeWorkbook.ActiveWorksheet.UsedRange.RowCount
+        Dim wrapped As Boolean = False
         Do
             cc -= 1
             If (cc < 0) Then
@@ -243,6 +248,8 @@ Public Class SpreadsheetGearWorkbook
 
                 rc = vr
                 cc = vc
+                If wrapped Then Exit Sub
+                wrapped = True
             End If
 
             If cc = cellStart AndAlso rc = rowStart Then
