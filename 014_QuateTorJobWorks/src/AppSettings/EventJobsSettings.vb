@@ -12,10 +12,11 @@ Friend NotInheritable Class EventJobsSettings
         Public Sub New(settingsPath As String)
             Try
                 Dim path = IO.Path.Combine(settingsPath, "EventJobsSettings.config")
-                Config = New DPS.FrameWork.Common.Settings(path)
+                Dim settings = New DPS.FrameWork.Common.Settings(path)
                 ' If reading fails, the error is shown and Config stays Nothing, so save() then
                 ' does nothing.
-                Config.ReadClassProperties(Me)
+                settings.ReadClassProperties(Me)
+                Config = settings
             Catch ex As Exception
                 MainSettings.ShowSettingsError(ex)
             End Try
