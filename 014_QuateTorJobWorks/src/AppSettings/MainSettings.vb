@@ -16,8 +16,9 @@ Friend NotInheritable Class MainSettings
 
         Public Sub New()
             Try
-                Config = New Settings(Settings.Destination.LocalAppData, "JobWorks", "Settings")
-                Config.ReadClassProperties(Me)
+                Dim localConfig = New Settings(Settings.Destination.LocalAppData, "JobWorks", "Settings")
+                localConfig.ReadClassProperties(Me)
+                Config = localConfig
             Catch ex As Exception
                 ShowSettingsError(ex)
             End Try
@@ -39,7 +40,8 @@ Friend NotInheritable Class MainSettings
         Public Property Silent As Boolean = False
 
         Public Sub Save()
-            ' Unlike the other Save methods, this one does not check Config for Nothing.
+            ' Like the other Save methods, this one checks Config for Nothing.
+            If Config Is Nothing Then Exit Sub
             Config.WriteClassProperties(Me)
         End Sub
     End Class
@@ -53,8 +55,9 @@ Friend NotInheritable Class MainSettings
         Public Sub New(settingsPath As String)
             Try
                 Dim path = IO.Path.Combine(settingsPath, "Settings.config")
-                Config = New Settings(path)
-                Config.ReadClassProperties(Me)
+                Dim remoteConfig = New Settings(path)
+                remoteConfig.ReadClassProperties(Me)
+                Config = remoteConfig
             Catch ex As Exception
                 ShowSettingsError(ex)
             End Try
