@@ -60,7 +60,7 @@ Namespace Events
 
         Public Overrides Sub Load()
             ' Outside full-function mode nothing is loaded and the properties keep their defaults.
-            ' Save has no such check and writes those defaults over the stored values.
+            ' Save applies the same check, so those defaults never replace the stored values.
             If Not UiEnabled Then Return
             Dim props = GetType(AssemblyDocumenEventJobs).GetProperties().Where(Function(p) p.CanWrite AndAlso p.Name.EndsWith("job", StringComparison.InvariantCultureIgnoreCase))
             For Each e In EventJobsSettings.AssemblyEventJobs
@@ -70,6 +70,7 @@ Namespace Events
         End Sub
 
         Public Overrides Sub Save()
+            If Not UiEnabled Then Return
             Dim props = GetType(EventJobs).GetProperties().Where(Function(p) p.CanWrite AndAlso p.Name.EndsWith("job", StringComparison.InvariantCultureIgnoreCase))
             EventJobsSettings.AssemblyEventJobs = props.ToDictionary(Function(prop As Reflection.PropertyInfo) prop.Name, Function(prop As Reflection.PropertyInfo) CStr(prop.GetValue(Me)))
             EventJobsSettings.Save()
@@ -100,6 +101,7 @@ Namespace Events
         End Sub
 
         Public Overrides Sub Save()
+            If Not UiEnabled Then Return
             Dim props = GetType(EventJobs).GetProperties().Where(Function(p) p.CanWrite AndAlso p.Name.EndsWith("job", StringComparison.InvariantCultureIgnoreCase))
             EventJobsSettings.DrawingEventJobs = props.ToDictionary(Function(prop As Reflection.PropertyInfo) prop.Name, Function(prop As Reflection.PropertyInfo) CStr(prop.GetValue(Me)))
             EventJobsSettings.Save()
