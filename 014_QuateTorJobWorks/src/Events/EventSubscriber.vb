@@ -81,6 +81,7 @@ Public Class EventSubscriber
         ' The document is looked up again by file name, so the job gets the open IModelDoc2 rather
         ' than the path.
         Dim model = subject.Application.GetOpenDocument(subject.FileName)
+        If model Is Nothing Then Return
         ' The handler is attached before the open job runs, so document events raised while the
         ' job works already reach the hub.
         AddNewEventHandler(model)
