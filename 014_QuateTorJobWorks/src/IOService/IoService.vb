@@ -132,11 +132,33 @@ Public Class IoService
     End Function
 
     Public Function SendMessage(message As String, title As String, possibleReactions As MessageReaction, messageType As MessageType, defaultResult As MessageResult) As MessageResult Implements IMessageService.SendMessage
-        Return Forms.MessageBox.Show(OwnerWin, message, title, possibleReactions, messageType, defaultResult)
+        Return Forms.MessageBox.Show(OwnerWin, message, title, possibleReactions, messageType, ToDefaultButton(possibleReactions, defaultResult))
+    End Function
+
+    Private Shared Function ToDefaultButton(possibleReactions As MessageReaction, defaultResult As MessageResult) As Forms.MessageBoxDefaultButton
+        Dim results As Forms.DialogResult()
+        Select Case CType(possibleReactions, Forms.MessageBoxButtons)
+            Case Forms.MessageBoxButtons.OKCancel
+                results = {Forms.DialogResult.OK, Forms.DialogResult.Cancel}
+            Case Forms.MessageBoxButtons.AbortRetryIgnore
+                results = {Forms.DialogResult.Abort, Forms.DialogResult.Retry, Forms.DialogResult.Ignore}
+            Case Forms.MessageBoxButtons.YesNoCancel
+                results = {Forms.DialogResult.Yes, Forms.DialogResult.No, Forms.DialogResult.Cancel}
+            Case Forms.MessageBoxButtons.YesNo
+                results = {Forms.DialogResult.Yes, Forms.DialogResult.No}
+            Case Forms.MessageBoxButtons.RetryCancel
+                results = {Forms.DialogResult.Retry, Forms.DialogResult.Cancel}
+            Case Else
+                Return Forms.MessageBoxDefaultButton.Button1
+        End Select
+        Dim index = Array.IndexOf(results, CType(defaultResult, Forms.DialogResult))
+        If index = 2 Then Return Forms.MessageBoxDefaultButton.Button3
+        If index = 1 Then Return Forms.MessageBoxDefaultButton.Button2
+        Return Forms.MessageBoxDefaultButton.Button1
     End Function
 
     Public Function SendMessage(message As String, title As String, possibleReactions As MessageReaction, messageType As MessageType, defaultResult As MessageResult, messageOption As MessageOption) As MessageResult Implements IMessageService.SendMessage
-        Return Forms.MessageBox.Show(OwnerWin, message, title, possibleReactions, messageType, defaultResult, messageOption)
+        Return Forms.MessageBox.Show(OwnerWin, message, title, possibleReactions, messageType, ToDefaultButton(possibleReactions, defaultResult), messageOption)
     End Function
 End Class
 End Namespace
