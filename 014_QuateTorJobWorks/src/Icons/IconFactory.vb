@@ -304,12 +304,15 @@ Namespace Icons
                 If lstNeededDirs.Contains(Path.GetDirectoryName(strIcon), StringComparer.OrdinalIgnoreCase) Then
                   'Try to get Image with correct Resolution
                   Dim strName As String = Path.GetFileNameWithoutExtension(strIcon)
-                  ' The name must contain an underscore. For example, Icons\32\gear_32px.png at
+                  ' Only a name containing an underscore is looked up. For example, Icons\32\gear_32px.png at
                   ' resolution 64 looks for Icons\64\gear_64px.png.
-                  strName = strName.Substring(0, strName.LastIndexOf("_", StringComparison.InvariantCultureIgnoreCase))
-                  Dim strHighResPath As String = Path.Combine(Directory.GetParent(Path.GetDirectoryName(strIcon)).FullName, resolution.ToString, String.Format("{0}_{1}px{2}", strName, resolution, Path.GetExtension(strIcon)))
-                  'Check if Exists
-                  If File.Exists(strHighResPath) Then strIcon = strHighResPath
+                  Dim intUnderscore As Integer = strName.LastIndexOf("_", StringComparison.InvariantCultureIgnoreCase)
+                  If intUnderscore >= 0 Then
+                    strName = strName.Substring(0, intUnderscore)
+                    Dim strHighResPath As String = Path.Combine(Directory.GetParent(Path.GetDirectoryName(strIcon)).FullName, resolution.ToString, String.Format("{0}_{1}px{2}", strName, resolution, Path.GetExtension(strIcon)))
+                    'Check if Exists
+                    If File.Exists(strHighResPath) Then strIcon = strHighResPath
+                  End If
                 End If
 
                 'Now get the icon
@@ -324,7 +327,9 @@ Namespace Icons
                 If bmp.Height <> resolution OrElse bmp.Width <> resolution Then
                   ' Non-square or differently sized images are fitted inside the square, keeping
                   ' their aspect ratio and centred.
-                  bmp = GetBitmapInSize(bmp, resolution, resolution)
+                  Dim bmpResized As Bitmap = GetBitmapInSize(bmp, resolution, resolution)
+                  bmp.Dispose()
+                  bmp = bmpResized
                 End If
               End If
             End If
