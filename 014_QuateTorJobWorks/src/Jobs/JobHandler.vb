@@ -44,7 +44,7 @@ Namespace Jobs
 		End Sub
 		Public Sub RunJob(ByVal jobpath As String, ByVal model As IModelDoc2, ByVal async As Boolean)
 			' A blank or whitespace-only path does nothing.
-			If String.IsNullOrEmpty(jobpath.Trim()) Then
+			If String.IsNullOrWhiteSpace(jobpath) Then
 				Return
 			End If
 
