@@ -45,6 +45,7 @@ Namespace Jobs
 		Private ReadOnly _jobs As IEnumerable(Of Interop.Job)
 		Private ReadOnly _enumerator As IEnumerator(Of Interop.Job) = Nothing
 		Private _jobIndex As Integer = 0
+		Private _sequenceEnded As Boolean = False
 		Private _progress As Integer
 
 #End Region
@@ -102,7 +103,9 @@ Namespace Jobs
 
 				If Not async Then
 					For Each job In _jobs
-						CurrentJob.Run()
+						If _sequenceEnded Then Exit For
+						CurrentJob = job
+						job.Run()
 					Next
 				Else
 					CurrentJob.RunAsync()
@@ -157,6 +160,7 @@ Namespace Jobs
 				End If
 				' A cancelled job ends the whole sequence; later jobs are not started.
 				If e.Cancelled Then
+					_sequenceEnded = True
 					If ProgressBar IsNot Nothing Then
 						ProgressBar.[End]()
 					End If
@@ -182,6 +186,7 @@ Namespace Jobs
 					End If
 				End If
 			Catch ex As Exception
+				_sequenceEnded = True
 				If Not MainSettings.RunJobsSilent Then
 					If MessageService IsNot Nothing Then
 						MessageService.SendMessage(ex.Message, My.Resources.Language.RunContext_ErrorCaption, MessageReaction.MessageBoxOnly, MessageType.[Error])
