@@ -451,7 +451,7 @@ Public Class SwAddin
 	Private Sub InitQuateTor()
 		Try
 			' Library loading runs on a separate STA thread. The path is read first on the
-			' calling thread, and any failure is swallowed so connect continues.
+			' calling thread, and any failure is logged so connect continues.
 			Dim t = New System.Threading.Thread(AddressOf QuateTorInit_Thread)
 			t.SetApartmentState(Threading.ApartmentState.STA)
 			Dim lpath As String = String.Empty
@@ -462,7 +462,7 @@ Public Class SwAddin
 			End Using
 			t.Start(lpath)
 		Catch ex As Exception
-
+			LogHelper.Log(LogHelper.LogLevel.[Error], ex.Message, ex)
 		End Try
 	End Sub
 
@@ -474,7 +474,7 @@ Public Class SwAddin
 			Interop.QuateTorLib.GetActions(False, path.ToString)
 			LogHelper.InitQuateTor(True, path)
 		Catch ex As Exception
-
+			LogHelper.Log(LogHelper.LogLevel.[Error], ex.Message, ex)
 		End Try
 	End Sub
 
