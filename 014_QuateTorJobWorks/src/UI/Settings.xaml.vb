@@ -169,6 +169,7 @@ Public Class Settings
         MessageBox.Show(My.Resources.Language.SettingsDialog_ChangesRestartInformation, My.Resources.Language.SettingsDialog_ChangesRestartInformationCaption, MessageBoxButton.OK, MessageBoxImage.Information)
 
         Me.Close()
+        Return True
 
     End Function
 
