@@ -47,22 +47,26 @@ Public Class JobworksTaskPaneViewWpf
         ' While this is set, OnDocumentChanged leaves _selection alone, so document switches
         ' during the loop cannot clear the list being indexed.
         _changeOnListRun = True
-        For i = 0 To _selection.Count - 1
-            ' The active document is processed in place and is not opened or closed.
-            If _selection.Item(i) Is _swApp.ActiveDoc Then
-                _jobHandler.RunJob(selectedJob)
-            Else
-                Dim errors As Integer
-                Dim warnings As Integer
-                Dim newDoc As ModelDoc2
-                newDoc = _swApp.OpenDoc6(_selection.Item(i).GetPathName, _selection.Item(i).GetType, swOpenDocOptions_e.swOpenDocOptions_Silent, "", errors, warnings)
-                ' If the file is already open, the open copy is activated and used instead.
-                If warnings = swFileLoadWarning_e.swFileLoadWarning_AlreadyOpen Then newDoc = _swApp.ActivateDoc2(_selection.Item(i).GetPathName, True, errors)
-                _jobHandler.RunJob(selectedJob, newDoc, True)
-                _swApp.CloseDoc(newDoc.GetPathName)
-            End If
-        Next
-        _changeOnListRun = False
+        Try
+            For i = 0 To _selection.Count - 1
+                ' The active document is processed in place and is not opened or closed.
+                If _selection.Item(i) Is _swApp.ActiveDoc Then
+                    _jobHandler.RunJob(selectedJob)
+                Else
+                    Dim errors As Integer
+                    Dim warnings As Integer
+                    Dim newDoc As ModelDoc2
+                    newDoc = _swApp.OpenDoc6(_selection.Item(i).GetPathName, _selection.Item(i).GetType, swOpenDocOptions_e.swOpenDocOptions_Silent, "", errors, warnings)
+                    ' If the file is already open, the open copy is activated and used instead.
+                    If warnings = swFileLoadWarning_e.swFileLoadWarning_AlreadyOpen Then newDoc = _swApp.ActivateDoc2(_selection.Item(i).GetPathName, True, errors)
+                    If newDoc Is Nothing Then Continue For
+                    _jobHandler.RunJob(selectedJob, newDoc, True)
+                    _swApp.CloseDoc(newDoc.GetPathName)
+                End If
+            Next
+        Finally
+            _changeOnListRun = False
+        End Try
     End Sub
 
     Private Sub BtnGetSelection_OnClick(sender As Object, e As RoutedEventArgs)
