@@ -703,6 +703,9 @@ Namespace Controls
 
             Dim contentColumn As DataGridColumn = (From col In DataContentGrid.Columns
                                                    Where DataGridColumnUtil.GetName(col).Equals(colName)).FirstOrDefault()
+            If contentColumn Is Nothing Then
+                Return
+            End If
 
             DataContentGrid.Items.SortDescriptions.Clear()
             DataContentGrid.Items.SortDescriptions.Add(New SortDescription(contentColumn.SortMemberPath, direction))
@@ -798,7 +801,7 @@ Namespace Controls
                 LogHelper.Log(LogHelper.LogLevel.Diagnostic, "ViewBox.Gui.WPF.FilterGrid2.DoFilter: Cancel filter")
                 ' If filter is invalid, reset filter and use old value
                 Beep()
-                filterTimer.FilterValue.UndoFilter()
+                filterTimer.FilterValue?.UndoFilter()
             Else
                 LogHelper.Log(LogHelper.LogLevel.Diagnostic, "ViewBox.Gui.WPF.FilterGrid2.DoFilter: Filter ok")
 
@@ -1236,7 +1239,7 @@ Namespace Controls
                                         Value = ""
                                         Op = ""
                                     ElseIf Value.Length > 0 Then
-                                        Value = CStr(Convert.ChangeType(Convert.ChangeType(Value, table.Columns(kvp.Key).DataType,
+                                        Value = CStr(Convert.ChangeType(Convert.ChangeType(Value, realType,
                                             Global.System.Globalization.CultureInfo.CurrentCulture),
                                             GetType(String), Global.System.Globalization.CultureInfo.InvariantCulture))
                                     End If
@@ -1337,7 +1340,7 @@ Namespace Controls
                                                 Value = Value.Replace("'", "''")
                                                 Dim columnName As String = $"[{kvp.Key}]"
                                                 If typeName.Equals("text", StringComparison.OrdinalIgnoreCase) Then
-                                                    columnName = $"CONVERT(VarChar(255),SUBSTRING({kvp.Key},1,255))"
+                                                    columnName = $"CONVERT(VarChar(255),SUBSTRING([{kvp.Key}],1,255))"
                                                 End If
 
                                                 ' Convert to VarChar(255) to prevent Text datatype error
@@ -1356,7 +1359,7 @@ Namespace Controls
                                                     ' Convert to VarChar(255) to prevent Text datatype error
                                                     Dim columnName As String = "[" & kvp.Key & "]"
                                                     If typeName.Equals("text", StringComparison.OrdinalIgnoreCase) Then
-                                                        columnName = $"CONVERT(VarChar(255),SUBSTRING({kvp.Key},1,255))"
+                                                        columnName = $"CONVERT(VarChar(255),SUBSTRING([{kvp.Key}],1,255))"
                                                     End If
 
                                                     filterText += $"{columnName} {Value.Substring(0, 1)} '{Value.Substring(1).Replace("'", "''")}'"
