@@ -50,7 +50,7 @@ Public Class WebView
             Dim td As Uri = TryCast(e.NewValue, Uri)
             ' Reassigns only when the address text differs, so a two-way binding that feeds back
             ' the same address does not reload the page.
-            If browser.Source Is Nothing OrElse e.NewValue Is Nothing OrElse Not browser.Source.OriginalString.Equals(td.OriginalString) Then
+            If td IsNot Nothing AndAlso (browser.Source Is Nothing OrElse Not browser.Source.OriginalString.Equals(td.OriginalString)) Then
                 browser.Source = td
             End If
         End If
