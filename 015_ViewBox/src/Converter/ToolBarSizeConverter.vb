@@ -28,7 +28,7 @@ Public Class ToolBarSizeConverter
             Convert = Nothing
             Exit Function
         End If
-        Select Case parameter.ToString.ToLower
+        Select Case If(parameter, String.Empty).ToString.ToLower
             Case "height"
                 Convert = he + 10
             Case Else
