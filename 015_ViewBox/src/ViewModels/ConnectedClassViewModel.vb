@@ -168,6 +168,7 @@ Namespace ViewModels
                 If _detailViewVisibility = Visibility.Visible Then _dataVisibility = Visibility.Hidden
 
                 OnPropertyChanged("DetailViewVisibility")
+                OnPropertyChanged("DataVisibilty")
             End Set
         End Property
 
@@ -411,13 +412,13 @@ Namespace ViewModels
             Return True
         End Function
         ''' <summary>
-        ''' Runs ReloadData on a thread-pool task with storeSelection False, so the selection is not
+        ''' Runs ReloadData through the UI dispatcher with storeSelection False, so the selection is not
         ''' restored.
         ''' </summary>
         Private Sub ReloadDataArea(parameter As Object)
-            Task.Factory.StartNew(Sub()
+            Application.Current.Dispatcher.BeginInvoke(New System.Action(Sub()
                                       ReloadData(False)
-                                  End Sub)
+                                  End Sub))
         End Sub
 
         Public Property ClearFilterCommand As ICommand
@@ -692,10 +693,12 @@ Namespace ViewModels
         Private Function MeasureTextSize(text As String, fontFamily As FontFamily, fontStyle As FontStyle,
                                          fontWeight As FontWeight, fontStretch As FontStretch,
                                          fontSize As Double) As Size
-            ' Pixels per dip come from the window that is active at this moment.
+            ' Pixels per dip come from the window that is active at this moment, or from the main
+            ' window when none is active.
+            Dim dpiWindow = Application.Current.Windows.OfType(Of Window)().SingleOrDefault(Function(x) x.IsActive)
+            If dpiWindow Is Nothing Then dpiWindow = Application.Current.MainWindow
             Dim ft = New FormattedText(text, CultureInfo.CurrentCulture, FlowDirection.LeftToRight,
-                                       New Typeface(fontFamily, fontStyle, fontWeight, fontStretch), fontSize, Brushes.Black, VisualTreeHelper.GetDpi(Application.Current.Windows.OfType(
-    Of Window)().SingleOrDefault(Function(x) x.IsActive)).PixelsPerDip)
+                                       New Typeface(fontFamily, fontStyle, fontWeight, fontStretch), fontSize, Brushes.Black, VisualTreeHelper.GetDpi(dpiWindow).PixelsPerDip)
 
             Return New Size(ft.Width, ft.Height)
 
