@@ -456,7 +456,7 @@ Namespace ViewModels
                     GlobalEventHubs.EventHub.Publish(Of SelectedClassItemsChanged)(New SelectedClassItemsChanged(value.Select(Function(r) TryCast(r, DataRowView)).ToList))
                     ' Setting an empty list is ignored while a selection exists, and so is setting
                     ' the same instance. The change event above is still published in both cases.
-                    If value IsNot Nothing And Not Me.SelectedClassItems Is value AndAlso Not (Me.SelectedClassItems.Count > 0 And value.Count <= 0) Then
+                    If value IsNot Nothing And Not Me.SelectedClassItems Is value AndAlso Not (Me.SelectedClassItems IsNot Nothing AndAlso Me.SelectedClassItems.Count > 0 AndAlso value.Count <= 0) Then
                         _selectedClassItems = value
                         SetDragData()
                         OnPropertyChanged("SelectedClassItems")
@@ -508,7 +508,7 @@ Namespace ViewModels
                 Return _selectedStructuredClass
             End Get
             Set(ByVal value As StructuredClassViewModel)
-                If Not Me._selectedClassItem Is value Then
+                If Not Me._selectedStructuredClass Is value Then
                     Me._selectedStructuredClass = value
                     ' Nothing clears the actions. A structured class remembers its current node
                     ' and leaves Actions as they are. The Standard entry gets the class-area
@@ -622,13 +622,13 @@ Namespace ViewModels
             Return True
         End Function
         ''' <summary>
-        ''' Reloads on a background task and returns at once. ClassAreaData is then set from that
-        ''' thread.
+        ''' Queues the reload on the UI dispatcher and returns at once. ClassAreaData is then set
+        ''' on the UI thread.
         ''' </summary>
         Private Sub ReloadDataArea(parameter As Object)
-            Task.Factory.StartNew(Sub()
-                                      Me.ReloadData(False)
-                                  End Sub)
+            Application.Current.Dispatcher.BeginInvoke(New System.Action(Sub()
+                                                                      Me.ReloadData(False)
+                                                                  End Sub))
         End Sub
 
 
