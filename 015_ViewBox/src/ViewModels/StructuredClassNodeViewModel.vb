@@ -249,9 +249,9 @@ Namespace ViewModels
         Case "Columns".ToLower
           result = Columns
         Case "ClassName".ToLower
-          result = [Class].Name
+          result = [Class]?.Name
         Case "ClassGuid".ToLower
-          result = [Class].Guid
+          result = [Class]?.Guid
         Case Else
           If Columns.Contains(membername) Then
             ' DBNull is returned as Nothing so bindings show an empty value.
