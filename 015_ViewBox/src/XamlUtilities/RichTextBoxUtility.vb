@@ -1,6 +1,8 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Documents
+Imports System.IO
+Imports System.Text
 
 Namespace XamlUtilities
 ''' <summary>
@@ -31,10 +33,27 @@ Public NotInheritable Class RichTextBoxUtility
     End Sub
 
     Public Shared Function GetDocumentXaml(ByVal obj As DependencyObject) As String
-        Return CStr(obj.GetValue(DocumentXamlProperty))
+        Dim doc As FlowDocument = TryCast(obj.GetValue(DocumentXamlProperty), FlowDocument)
+        If doc Is Nothing Then
+            Return Nothing
+        End If
+        Dim range As New TextRange(doc.ContentStart, doc.ContentEnd)
+        Using stream As New MemoryStream()
+            range.Save(stream, DataFormats.Xaml)
+            Return Encoding.UTF8.GetString(stream.ToArray())
+        End Using
     End Function
     Public Shared Sub SetDocumentXaml(ByVal obj As DependencyObject, ByVal value As String)
-        obj.SetValue(DocumentXamlProperty, value)
+        If String.IsNullOrEmpty(value) Then
+            obj.SetValue(DocumentXamlProperty, Nothing)
+            Return
+        End If
+        Dim doc As New FlowDocument()
+        Dim range As New TextRange(doc.ContentStart, doc.ContentEnd)
+        Using stream As New MemoryStream(Encoding.UTF8.GetBytes(value))
+            range.Load(stream, DataFormats.Xaml)
+        End Using
+        obj.SetValue(DocumentXamlProperty, doc)
     End Sub
 End Class
 End Namespace
