@@ -60,13 +60,19 @@ Partial Public Class CustomBootstrapperApplication
             bapplicationViewModel.WaitForDetectCompleted()
             Me.Engine.CloseSplashScreen()
 
-            ' With Display.None the window is never shown, so ApplyComplete must end the
-            ' dispatcher instead of the Closed event.
+            ' With Display.None the window is never shown, so ApplyComplete, or a failed plan that
+            ' starts no apply, must end the dispatcher instead of the Closed event.
             If LaunchAction = LaunchAction.Uninstall Then
                 If LaunchDisplay = Display.None Then
                     AddHandler Me.ApplyComplete, Sub(sender As Object, e As ApplyCompleteEventArgs)
                                                      BootstrapperDispatcher.InvokeShutdown()
                                                  End Sub
+                    AddHandler Me.PlanComplete, Sub(sender As Object, e As PlanCompleteEventArgs)
+                                                    If e.Status < 0 Then
+                                                        bapplicationViewModel.FinalResult = e.Status
+                                                        BootstrapperDispatcher.InvokeShutdown()
+                                                    End If
+                                                End Sub
                 Else
                     mainWindow.Show()
                 End If
@@ -80,6 +86,7 @@ Partial Public Class CustomBootstrapperApplication
             Me.Engine.Quit(bapplicationViewModel.FinalResult)
         Catch ex As Exception
             Me.Engine.Log(LogLevel.Error, $"ERROR: {ex.Message}")
+            Me.Engine.Quit(ex.HResult)
         End Try
     End Sub
 
@@ -138,21 +145,27 @@ Partial Public Class CustomBootstrapperApplication
                         upgradecode = upgradecode.Replace("{", "")
                         upgradecode = upgradecode.Replace("}", "")
                     End If
-                    hive = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
-                    hive = hive.OpenSubKey("SOFTWARE\SOLROTIA Software\" & upgradecode)
-                    If (hive IsNot Nothing) Then
-                        ' A REG_EXPAND_SZ value is returned with its %VARIABLES% left unexpanded.
-                        folder = hive.GetValue("InstallFolder", String.Empty, RegistryValueOptions.DoNotExpandEnvironmentNames).ToString()
-                    End If
+                    Using baseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
+                        hive = baseKey.OpenSubKey("SOFTWARE\SOLROTIA Software\" & upgradecode)
+                    End Using
+                    Using hive
+                        If (hive IsNot Nothing) Then
+                            ' A REG_EXPAND_SZ value is returned with its %VARIABLES% left unexpanded.
+                            folder = hive.GetValue("InstallFolder", String.Empty, RegistryValueOptions.DoNotExpandEnvironmentNames).ToString()
+                        End If
+                    End Using
 
                     ' The 64-bit view is tried only when the 32-bit view had no key or an empty or
                     ' whitespace value.
                     If String.IsNullOrEmpty(folder) Or String.IsNullOrWhiteSpace(folder) Then
-                        hive = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-                        hive = hive.OpenSubKey("SOFTWARE\SOLROTIA Software\" & upgradecode)
-                        If (hive IsNot Nothing) Then
-                            folder = hive.GetValue("InstallFolder", String.Empty, RegistryValueOptions.DoNotExpandEnvironmentNames).ToString()
-                        End If
+                        Using baseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+                            hive = baseKey.OpenSubKey("SOFTWARE\SOLROTIA Software\" & upgradecode)
+                        End Using
+                        Using hive
+                            If (hive IsNot Nothing) Then
+                                folder = hive.GetValue("InstallFolder", String.Empty, RegistryValueOptions.DoNotExpandEnvironmentNames).ToString()
+                            End If
+                        End Using
                     End If
 
                     If (hive IsNot Nothing) Then
