@@ -432,10 +432,10 @@ Namespace ViewModel
 				End If
 			ElseIf _executeOption = ExecuteOption.Modify = True Then
 				' For modify, checked packages are requested present. Unchecked ones that are
-				' installed are requested as cache only, and others get nothing.
+				' installed are requested absent, and others get nothing.
 				If package.IsChecked = False Then
 					If package.State = PackageState.Present Then
-						e.State = RequestState.Cache
+						e.State = RequestState.Absent
 					Else
 						e.State = RequestState.None
 					End If
@@ -461,8 +461,11 @@ Namespace ViewModel
 			Dim package As BundlePackage = Model.GetAllBundlePackages(Packages).Where(Function(x) x.Id = e.PackageId).First()
 			If package Is Nothing Then Return
 			Dim feature As PackageFeature = package.Childs.Select(Function(feature1) CType(feature1, PackageFeature)).Where(Function(f) f.FeatureId = e.FeatureId).First()
-			' Updates the feature object in the model, not e.
-			If feature.IsChecked = False Then feature.State = FeatureState.Unknown
+			' Updates the feature object in the model and the requested state in e.
+			If feature.IsChecked = False Then
+				feature.State = FeatureState.Unknown
+				e.State = FeatureState.Absent
+			End If
 		End Sub
 
 		Private Sub ApplyBegin(ByVal sender As Object, ByVal e As ApplyBeginEventArgs)
@@ -501,9 +504,9 @@ Namespace ViewModel
 						ExecutingPackageMode = "Install"
 					End If
 				Case Else
-					' For install, the mode keeps its previous text and is cleared only when no
-					' package id is reported.
-					If String.IsNullOrEmpty(ExecutingPackageName) Then ExecutingPackageMode = ""
+					' For install, the mode is Install and is cleared only when no package id is
+					' reported.
+					If String.IsNullOrEmpty(ExecutingPackageName) Then ExecutingPackageMode = "" Else ExecutingPackageMode = "Install"
 			End Select
 
 			ExecutionProgressPercentage = e.ProgressPercentage
