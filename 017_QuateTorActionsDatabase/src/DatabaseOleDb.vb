@@ -45,6 +45,7 @@ Friend Class DatabaseOleDb
         If Not String.IsNullOrEmpty(database) Then builder("Initial Catalog") = database
         If Not String.IsNullOrEmpty(user) Then builder("User ID") = user
         If Not String.IsNullOrEmpty(password) Then builder("Password") = password
+        If integratedSecurity Then builder("Integrated Security") = "SSPI"
 
         cn.ConnectionString = builder.ConnectionString
         ' The connection is returned open, and the caller must close it.
