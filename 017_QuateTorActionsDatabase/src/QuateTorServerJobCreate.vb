@@ -142,7 +142,7 @@ Public Class QuateTorServerJobCreate
         ' Values are placed inside N'...' text literals, so their single quotes are doubled
         ' first. Date and time come from the local clock as dd.MM.yyyy and HH:mm text. New
         ' jobs start with JOB_STATE 0.
-        sql &= $"(N'CUST', N'{Apo2DblApo(resolvedJobName)}', N'{Apo2DblApo(param)}', N'{Format(Now.ToString("dd.MM.yyyy"))}', N'{Format(Now.ToString("HH:mm"))}', N'{Apo2DblApo(fromUser)}', '{Apo2DblApo(fromMachine)}', 0, {jobPriority})"
+        sql &= $"(N'CUST', N'{Apo2DblApo(resolvedJobName)}', N'{Apo2DblApo(param)}', N'{Format(Now.ToString("dd.MM.yyyy"))}', N'{Format(Now.ToString("HH:mm"))}', N'{Apo2DblApo(fromUser)}', N'{Apo2DblApo(fromMachine)}', 0, {jobPriority})"
         ' SCOPE_IDENTITY returns the identity created by this insert in the same batch, and it
         ' is read below as the first cell.
         sql &= $"; {vbNewLine} SELECT SCOPE_IDENTITY() AS [SCOPE_IDENTITY];"
