@@ -116,15 +116,15 @@ Public Class Resultlist
             If Not IsInteger(rowString) Then
                 Throw New ApplicationException(My.Resources.Language.Resultlist_Run_RowNotInteger)
             End If
-            ' Row "1" maps to index 0. The error messages below receive this zero-based value,
-            ' so Row "0" reports -1.
+            ' Row "1" maps to index 0. The error messages below report the one-based row as
+            ' entered, so Row "0" reports 0.
             rowNumber = CInt(rowString) - 1
             If rowNumber < 0 Then
-                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_RowNotGreaterZero, rowNumber.ToString))
+                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_RowNotGreaterZero, (rowNumber + 1).ToString))
             End If
             ' With 5 rows, Row "6" gives index 5 and is rejected.
             If rowNumber >= resultTable.Rows.Count Then
-                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_GreaterRowThanRowCount, rowNumber.ToString, resultTable.Rows.Count.ToString))
+                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_GreaterRowThanRowCount, (rowNumber + 1).ToString, resultTable.Rows.Count.ToString))
             End If
         End If
 
@@ -155,10 +155,10 @@ Public Class Resultlist
         If IsInteger(colString) Then
             colItem = CInt(colString) - 1
             If colItem < 0 Then
-                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_ColumnNotGreaterZero, colItem.ToString))
+                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_ColumnNotGreaterZero, (colItem + 1).ToString))
             End If
             If colItem >= resultTable.Columns.Count Then
-                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_GreaterColumnThanColumnCount, colItem.ToString, resultTable.Columns.Count.ToString))
+                Throw New ApplicationException(String.Format(My.Resources.Language.Resultlist_Run_GreaterColumnThanColumnCount, (colItem + 1).ToString, resultTable.Columns.Count.ToString))
             End If
         Else
             'colum string
@@ -172,16 +172,16 @@ Public Class Resultlist
 
         'set result null
         Dim result As Object = Nothing
-        ' Any lookup failure, such as an unknown column name, is swallowed. result then stays
-        ' Nothing, and Nothing is still stored in Variable and logged as "Nothing".
+        ' Any lookup failure, such as an unknown column name, is passed on to the caller and
+        ' nothing is stored in Variable.
         Try
-            If Row = My.Resources.Language.Resultlist_Row_List1 Then
+            If Row.ToLower = My.Resources.Language.Resultlist_Row_List1.ToLower Then
                 result = resultTable.Columns.Item(colItem).ColumnName
             Else
                 result = resultTable.Rows(rowNumber).Item(colItem)
             End If
         Catch ex As Exception
-
+            Throw
         End Try
         'Result
         context.Variable.Set(Variable, result)
