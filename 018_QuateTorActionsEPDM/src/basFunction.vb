@@ -43,7 +43,7 @@ Module basFunction
             Loop
 
         Catch ex As Exception
-            Throw New ApplicationException("Failed to copy: " & objRef.LockPath, ex)
+            Throw New ApplicationException("Failed to copy: " & If(objRef Is Nothing, String.Empty, objRef.LockPath), ex)
         End Try
 
     End Sub
@@ -96,7 +96,7 @@ Module basFunction
 
             End If
 
-            fld = edmVault.GetFolderFromPath(edmVault.RootFolderPath.Substring(0, 2) & tempPath.Substring(3))
+            fld = edmVault.GetFolderFromPath(edmVault.RootFolderPath.Substring(0, 2) & tempPath.Substring(2))
 
             If Not fld Is Nothing Then
 
