@@ -64,13 +64,16 @@ Public Class clsEPDM_BULK_Variable_Write
             ' empty string through ToString. An exception inside this loop happens before
             ' CommitUpdate, so none of the queued values are written.
             For Each X_Row As DataRow In X_table.Rows
-                X_Batch.SetVar(lFileID, X_VarMgr.GetVariable(X_Row.Item(0)).ID, X_Row.Item(2).ToString, X_Row.Item(1).ToString, AllConfigurations)
+                Dim X_Var As IEdmVariable5 = X_VarMgr.GetVariable(X_Row.Item(0))
+                If X_Var Is Nothing Then Throw New System.ApplicationException("Variable not found: " & X_Row.Item(0).ToString)
+                X_Batch.SetVar(lFileID, X_Var.ID, X_Row.Item(2).ToString, X_Row.Item(1).ToString, If(AllConfigurations, CInt(EdmBatchFlags.EdmBatch_AllConfigs), 0))
             Next
 
             'End batch job
             Dim X_Errors As EdmBatchError2() = Nothing
             ' All values queued in the loop are written here in one commit.
-            X_Batch.CommitUpdate(X_Errors, Nothing)
+            Dim lErrCount As Integer = X_Batch.CommitUpdate(X_Errors, Nothing)
+            If lErrCount > 0 Then Throw New System.ApplicationException("Writing the variables failed: " & lErrCount.ToString & " value(s) were not written.")
 
             '' End Action-Code
         Catch ex As System.Exception

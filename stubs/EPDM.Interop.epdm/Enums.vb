@@ -36,6 +36,12 @@ Namespace EPDM.Interop.epdm
         EdmBf_AsBuilt = 1
     End Enum
 
+    ''' <summary>Flags of a batch variable write; 1 writes the value into every configuration.</summary>
+    Public Enum EdmBatchFlags
+        EdmBatch_Nothing = 0
+        EdmBatch_AllConfigs = 1
+    End Enum
+
     ''' <summary>What a BOM column shows: a card variable of the row's file, or the file name.</summary>
     Public Enum EdmBomColumnType
         EdmBomCol_Variable = 0
