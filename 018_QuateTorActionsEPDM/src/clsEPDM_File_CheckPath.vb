@@ -71,8 +71,10 @@ Public Class clsEPDM_File_CheckPath
 
 			' Path is used only when the file ID is 0.
 			strTmp = context.Variable.Resolve(Me.Path)
-			lngFileID = context.Variable.Resolve(Me.FileID)
-			lngFolderID = context.Variable.Resolve(Me.FolderID)
+			Dim strFileID As String = context.Variable.Resolve(Me.FileID)
+			Dim strFolderID As String = context.Variable.Resolve(Me.FolderID)
+			lngFileID = If(String.IsNullOrEmpty(strFileID), 0, CLng(strFileID))
+			lngFolderID = If(String.IsNullOrEmpty(strFolderID), 0, CLng(strFolderID))
 
 
 			If lngFileID = 0 Then 'ID of the file is not known
