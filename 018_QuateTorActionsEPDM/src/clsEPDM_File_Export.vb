@@ -165,11 +165,12 @@ Public Class clsEPDM_File_Export
                 Throw New ApplicationException(My.Resources.Language.FILE_EXPORT_FILEPATH_INVALID)
             End If
 
-            ' If the resolved value does not convert to Long, the error is swallowed and
-            ' lVersionNo stays 0.
+            ' If the resolved value does not convert to Long, the error is passed on to the
+            ' caller.
             Try
                 lVersionNo = context.Variable.Resolve(Version)
             Catch
+                Throw
             End Try
 
             Dim oFolder As IEdmFolder5
@@ -220,6 +221,7 @@ Public Class clsEPDM_File_Export
     Private Sub CopyFile(oFile As IEdmFile5, lVersionNo As Long, oFolder As IEdmFolder5, sTargetPath As String, fCopyReferences As Boolean, fOverwrite As Boolean, fRemoveWriteProtection As Boolean)
         Try
             'avoid circular references
+            Dim fAlreadyCopied As Boolean = _colCopyList.Contains(oFile.Name)
             If Not _colCopyList.Contains(oFile.Name) Then
                 If oFile.ObjectType <> EdmObjectType.EdmObject_File Then
                     Exit Sub
@@ -242,11 +244,11 @@ Public Class clsEPDM_File_Export
             End If
 
             'copy references
-            If fCopyReferences Then
+            If fCopyReferences AndAlso Not fAlreadyCopied Then
                 Dim oReference As IEdmReference5
                 Dim oTree As IEdmReference5
                 Dim oPos As IEdmPos5
-                ' The references are walked even when the file itself was skipped as already
+                ' The references are walked only when the file itself was not skipped as already
                 ' copied. Each child recurses with its own referenced version and folder, so
                 ' nested references are copied too.
                 oTree = oFile.GetReferenceTree(oFolder.ID, lVersionNo)
