@@ -133,7 +133,7 @@ Public Class clsEPDM_Rename_File
 			' True when a rename is to be done: the name is non-empty and differs from the
 			' current one, ignoring case.
 			blnRenameSucceeded = Not String.IsNullOrEmpty(strNewFilename) AndAlso Not strNewFilename.Equals(strActualFilename, StringComparison.OrdinalIgnoreCase)
-			Dim blnMoveSucceeded As Boolean = Not String.IsNullOrEmpty(NewFolderPath) AndAlso Not NewFolderPath.Equals(strActualFolderPath, StringComparison.OrdinalIgnoreCase)
+			Dim blnMoveSucceeded As Boolean = Not String.IsNullOrEmpty(NewFolderPath) AndAlso Not NewFolderPath.TrimEnd("\"c).Equals(strActualFolderPath.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)
 
 			' The name is sanitized after the rename decision, so that decision uses the
 			' unsanitized name. For example, "A*B" becomes "A_B".
@@ -163,7 +163,7 @@ Public Class clsEPDM_Rename_File
 				strTargetFolderPath = CurrentFileId.GetLocalPath(CurrentFolderID)
 			End If
 
-			context.Log(IRunContext.LogLevel.Info, String.Format("{0}: {1} = {2}", My.Resources.Language.FILE_RENAME_TITLE, My.Resources.Language.FILE_RENAME_NEWFILENAME_TITLE, strFilepath))
+			context.Log(IRunContext.LogLevel.Info, String.Format("{0}: {1} = {2}", My.Resources.Language.FILE_RENAME_TITLE, My.Resources.Language.FILE_RENAME_NEWFILENAME_TITLE, strTargetFolderPath))
 
 			'-----------------------------------------------------------------------------	
 			' store action result in runcontext	
