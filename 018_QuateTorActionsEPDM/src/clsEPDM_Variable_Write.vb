@@ -108,6 +108,8 @@ Public Class clsEPDM_Variable_Write
             Dim cfg As IEdmStrLst5 = ThisFile.GetConfigurations()
             Dim errors As EdmBatchError2() = Nothing
             Dim IVariable As IEdmVariableMgr5 = EPDMObj.CreateUtility(EdmUtility.EdmUtil_VariableMgr)
+            Dim ThisVariable As IEdmVariable5 = IVariable.GetVariable(variable_name)
+            If ThisVariable Is Nothing Then Throw New ApplicationException("Variable not found: " & variable_name)
 
             ' The batch call with flag 1 and an empty configuration name runs only when all
             ' configurations are requested and the file does not have exactly one; a
@@ -118,8 +120,10 @@ Public Class clsEPDM_Variable_Write
 
                 ' The batch call takes a variable ID, so the name is looked up through the
                 ' variable manager first.
-                updater2.SetVar(ThisFile.ID, IVariable.GetVariable(variable_name).ID, var_value, "", 1)
-                updater2.CommitUpdate(errors, Nothing)
+                updater2.SetVar(ThisFile.ID, ThisVariable.ID, var_value, "", 1)
+                If updater2.CommitUpdate(errors, Nothing) > 0 OrElse (errors IsNot Nothing AndAlso errors.Length > 0) Then
+                    Throw New ApplicationException("The variable value could not be written to the file.")
+                End If
 
             Else
                 ' A file with exactly one configuration is always written with an empty name,
@@ -128,8 +132,10 @@ Public Class clsEPDM_Variable_Write
                 If cfg.Count = 1 Then config_name = String.Empty
                 Dim updater2 As IEdmBatchUpdate2 = EPDMObj.CreateUtility(EdmUtility.EdmUtil_BatchUpdate)
 
-                updater2.SetVar(ThisFile.ID, IVariable.GetVariable(variable_name).ID, var_value, config_name, 0)
-                updater2.CommitUpdate(errors, Nothing)
+                updater2.SetVar(ThisFile.ID, ThisVariable.ID, var_value, config_name, 0)
+                If updater2.CommitUpdate(errors, Nothing) > 0 OrElse (errors IsNot Nothing AndAlso errors.Length > 0) Then
+                    Throw New ApplicationException("The variable value could not be written to the file.")
+                End If
             End If
 
         Catch ex As Exception
