@@ -325,17 +325,17 @@ Public Class UpdateMetaAndParentChild
                         For Each dpsguid_1 As String In dtSource.Rows.Cast(Of Object)().Select(Function(r) CType(r, DataRow)).Select(Function(r) r("DPSGUID_1").ToString()).Distinct().ToList()
 
                             ' alleen actuele
-                            dvSource.RowFilter = String.Format("DPSGUID_1='{0}'", dpsguid_1)
+                            dvSource.RowFilter = String.Format("DPSGUID_1='{0}'", SqlText(dpsguid_1))
                             ' Only parents present in the source are visited. Destination rows
                             ' whose DPSGUID_1 never occurs in the source stay untouched.
-                            dvDestinationCopy.RowFilter = String.Format("DPSGUID_1='{0}'", dpsguid_1)
+                            dvDestinationCopy.RowFilter = String.Format("DPSGUID_1='{0}'", SqlText(dpsguid_1))
 
                             ' The pair list is materialized before dtSource rows are removed
                             ' below.
                             For Each dpsguid_2 As String In dvSource.Cast(Of Object)().Select(Function(r) CType(r, DataRowView)).Select(Function(r) r("DPSGUID_2").ToString()).Distinct().ToList()
 
                                 ' alle parent/childs in de setten (destination)
-                                Dim parentChildFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}' ", dpsguid_1, dpsguid_2)
+                                Dim parentChildFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}' ", SqlText(dpsguid_1), SqlText(dpsguid_2))
                                 dvDestinationMulti.RowFilter = parentChildFilter
                                 dvDestination.RowFilter = parentChildFilter
                                 ' These are the source rows for this parent/child pair.
@@ -419,16 +419,16 @@ Public Class UpdateMetaAndParentChild
     End Sub
 
     ''' <summary>
-    ''' The caller guarantees exactly one destination row for the pair. The text form is stored
-    ''' and the column converts it to its own type.
+    ''' The caller guarantees exactly one destination row for the pair. The text form is stored,
+    ''' or DBNull for a null source value, and the column converts it to its own type.
     ''' </summary>
     Private Sub RowUpdateParentChild(ByVal dt As DataTable, ByVal row As DataRow, ByVal cols As List(Of String))
 
         Using dv As DataView = New DataView(dt)
-            dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", row("DPSGUID_1").ToString(), row("DPSGUID_2").ToString())
+            dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", SqlText(row("DPSGUID_1")), SqlText(row("DPSGUID_2")))
             For Each col As String In cols
                 If dv.Item(0).Row(col).ToString() <> row(col).ToString() Then
-                    dv.Item(0).Row(col) = row(col).ToString()
+                    dv.Item(0).Row(col) = If(Convert.IsDBNull(row(col)), CObj(DBNull.Value), CObj(row(col).ToString()))
                 End If
             Next
         End Using
@@ -445,7 +445,7 @@ Public Class UpdateMetaAndParentChild
             Dim rowsFiltered As List(Of DataRow) = New List(Of DataRow)()
             For Each parentChild In rows
                 ' Alle rows bezitten
-                dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", parentChild.Parent, parentChild.Child)
+                dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", SqlText(parentChild.Parent), SqlText(parentChild.Child))
                 ' The Contains check keeps a row from being listed twice when the same pair
                 ' appears more than once.
                 rowsFiltered.AddRange(dv.Cast(Of Object)().Select(Function(dvrow) CType(dvrow, DataRowView)).Where(Function(dvrow) rowsFiltered.Contains(dvrow.Row) = False).Select(Function(dvrow) dvrow.Row))
@@ -470,7 +470,7 @@ Public Class UpdateMetaAndParentChild
             Dim rowsFiltered As List(Of DataRow) = New List(Of DataRow)()
             For Each parentChild As ParentChild In rows
                 ' Alle rows bezitten
-                dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", parentChild.Parent, parentChild.Child)
+                dv.RowFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}'", SqlText(parentChild.Parent), SqlText(parentChild.Child))
                 rowsFiltered.AddRange(dv.Cast(Of Object)().Select(Function(dvrow) CType(dvrow, DataRowView)).Where(Function(dvrow) rowsFiltered.Contains(dvrow.Row) = False).Select(Function(dvrow) dvrow.Row))
             Next
 
