@@ -241,7 +241,7 @@ Friend Class ViewBoxEditorForm
                             value = Convert.ToDateTime(drv.Row("Value")).ToShortDateString()
                         Else
                             ' This uses current-culture text, which ConvertToType parses back
-                            ' with CurrentUICulture.
+                            ' with CurrentCulture.
                             value = drv.Row("Value").ToString()
                         End If
                         ' An empty entry becomes DBNull only when the field allows it.
@@ -249,15 +249,17 @@ Friend Class ViewBoxEditorForm
                         If Not [column].Field Is Nothing AndAlso [column].Field.AllowDbNull AndAlso String.IsNullOrEmpty(value) Then
                             Me._write.Rows(0)(column.Name) = DBNull.Value
                         Else
-                            ' A conversion failure is ignored. The field keeps its previous
-                            ' value and the write below still runs.
+                            ' A conversion failure is reported. The record below is not
+                            ' written and the dialog stays open.
                             Try
                                 If [column].Editable = [Column].EditableEnum.Date Then
                                     Me._write.Rows(0)(column.Name) = value
                                 Else
                                     SetColumnValue(Me._write.Rows(0), [column].Name, value)
                                 End If
-                            Catch
+                            Catch ex As Exception
+                                MsgBox(ex.Message, MsgBoxStyle.OkOnly, Language.Global_Title)
+                                Return
                             End Try
                         End If
                     Next
@@ -299,7 +301,7 @@ Friend Class ViewBoxEditorForm
     ''' <summary>
     ''' Converts value to type, unwrapping Nullable: "42" with Nullable(Of Integer) gives
     ''' Integer 42. A Nothing type returns Nothing. Nothing is rejected for a non-nullable type.
-    ''' Parsing follows CurrentUICulture, so "1,5" becomes 1.5 under a German UI.
+    ''' Parsing follows CurrentCulture, so "1,5" becomes 1.5 under German regional settings.
     ''' </summary>
     Private Function ConvertToType(value As Object, type As Type) As Object
         Dim convertedValue As Object = Nothing
@@ -315,7 +317,7 @@ Friend Class ViewBoxEditorForm
                 Throw New Exception("Cant attrib null on non nullable. ")
             End If
 
-            convertedValue = If(value Is Nothing OrElse Convert.IsDBNull(value), Nothing, Convert.ChangeType(value, underlyingType, CultureInfo.CurrentUICulture))
+            convertedValue = If(value Is Nothing OrElse Convert.IsDBNull(value), Nothing, Convert.ChangeType(value, underlyingType, CultureInfo.CurrentCulture))
         End If
         Return convertedValue
     End Function
@@ -596,7 +598,7 @@ Friend Class ViewBoxEditorForm
                     ctl.Value = Convert.ToDateTime(Me.Value, CultureInfo.InvariantCulture)
                 Catch
                     Try
-                        ctl.Value = Convert.ToDateTime(Me.Value, CultureInfo.InvariantCulture)
+                        ctl.Value = Convert.ToDateTime(Me.Value, CultureInfo.CurrentCulture)
                     Catch
                         Try
                             ctl.Value = Convert.ToDateTime(Me.Value, CultureInfo.CreateSpecificCulture("de-DE"))
