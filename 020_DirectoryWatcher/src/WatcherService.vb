@@ -305,10 +305,11 @@ Public Class WatcherService
             If Me.IsInstalled Then
                 ' Each read makes a fresh ServiceController, so the status is current rather than
                 ' cached.
-                Dim svc As New ServiceController(Me.Name)
-                If svc.Status = ServiceControllerStatus.Running Then
-                    Return True
-                End If
+                Using svc As New ServiceController(Me.Name)
+                    If svc.Status = ServiceControllerStatus.Running Then
+                        Return True
+                    End If
+                End Using
             End If
             Return False
         End Get
@@ -319,8 +320,9 @@ Public Class WatcherService
     Public ReadOnly Property [Status]() As String
         Get
             If Me.IsInstalled Then
-                Dim svc As New ServiceController(Me.Name)
-                Return svc.[Status].ToString()
+                Using svc As New ServiceController(Me.Name)
+                    Return svc.[Status].ToString()
+                End Using
             End If
             Return "not installed"
         End Get
@@ -482,16 +484,18 @@ Public Class WatcherService
 
     Public Sub InstallService()
         Dim sc As String
-        ' sc requires the space after "binPath="; name and path are quoted so spaces survive.
+        ' sc requires the space after "binPath="; name and path are quoted so spaces survive, and
+        ' the path is quoted twice so the registered binary path keeps its own quotes.
         sc = String.Format("create {0} binPath= {1}",
                            QuoteArgument(Me.Name),
-                           QuoteArgument(IO.Path.Combine(My.Application.Info.DirectoryPath,
-                                                         ServiceExeName)))
+                           QuoteArgument(QuoteArgument(IO.Path.Combine(My.Application.Info.DirectoryPath,
+                                                         ServiceExeName))))
 
-        ' Process.Start does not wait for sc to exit; the sleep gives it time to register the
-        ' service, because the following calls check IsInstalled and skip silently if it is not
-        ' yet there.
-        Process.Start("sc", sc)
+        ' Waits for sc to exit so the service is registered, because the following calls check
+        ' IsInstalled and skip silently if it is not yet there.
+        Using p = Process.Start("sc", sc)
+            p.WaitForExit()
+        End Using
         Threading.Thread.Sleep(1500)
         ChangeStartMode()
         ChangeUserCredentials()
@@ -531,7 +535,8 @@ Public Class WatcherService
     Private Sub ChangeDescription()
         If Me.IsInstalled Then
             ' Not waited on; the description may be applied after this method returns.
-            Process.Start("sc", String.Format("description {0} {1}", QuoteArgument(Me.Name), QuoteArgument(Me.Description)))
+            Using Process.Start("sc", String.Format("description {0} {1}", QuoteArgument(Me.Name), QuoteArgument(Me.Description)))
+            End Using
         End If
     End Sub
 
