@@ -64,6 +64,7 @@ Public Class ConnectedGrid
 
     Private ReadOnly _bs As New BindingSource
     Private ReadOnly _gridSaveName As String = ""
+    Private ReadOnly _blankIcon As New Bitmap(32, 32)
 
     Public Event RefreshClassArea(ByVal sender As Object, ByVal e As EventArgs)
     Public Sub New(ByVal cls As [Class], ByVal connected As ConnectedClass, ByVal username As String)
@@ -187,12 +188,13 @@ Public Class ConnectedGrid
 
     Private Sub dgvConnected_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles dgvConnected.CellFormatting
         ' Icon columns have no DataPropertyName, so their image comes only from here, looked up by
-        ' column name. A blank 32x32 bitmap replaces the image column's default placeholder when
+        ' column name, or by the attribute field for attribute columns. A blank 32x32 bitmap replaces the image column's default placeholder when
         ' no icon is found.
         If e.DesiredType Is GetType(Image) Then
             Dim col As Column = TryCast(dgvConnected.Columns(e.ColumnIndex).Tag, Column)
             If col.Icon Then
                 Dim dataPropertyName As String = dgvConnected.Columns(e.ColumnIndex).Name
+                If col.Attribute <> 0 Then dataPropertyName = "SOLROTIAAttribute" & col.Attribute.ToString.Trim
                 Dim drv As DataRowView = TryCast(dgvConnected.Rows(e.RowIndex).DataBoundItem, DataRowView)
                 If drv.DataView.Table.Columns.Contains(dataPropertyName) AndAlso drv(dataPropertyName) IsNot DBNull.Value Then
                     Dim identification As String = drv(dataPropertyName).ToString.Trim
@@ -204,7 +206,7 @@ Public Class ConnectedGrid
                     End If
                 End If
                 If e.Value Is Nothing Then
-                    e.Value = New Bitmap(32, 32)
+                    e.Value = _blankIcon
                 End If
             End If
         End If
@@ -322,13 +324,19 @@ Public Class ConnectedGrid
             End If
             dgvConnected.ClearSelection()
             If selectedDpsGuids.Count > 0 Then
+                Dim matchedRows As New List(Of DataGridViewRow)
                 For Each c As DataGridViewRow In dgvConnected.Rows
                     If selectedDpsGuids.Contains(TryCast(c.DataBoundItem, DataRowView).Row(_classLinkArea.Class.Datasource.Index)) Then
-                        c.Selected = True
-                        ' CurrentCell ends on the last matching row, in the first displayed
-                        ' column.
-                        dgvConnected.CurrentCell = c.Cells(dgvConnected.FirstDisplayedCell.ColumnIndex)
+                        matchedRows.Add(c)
                     End If
+                Next
+                If matchedRows.Count > 0 Then
+                    ' CurrentCell ends on the last matching row, in the first displayed
+                    ' column. It is set before the rows are selected, since setting it clears the selection.
+                    dgvConnected.CurrentCell = matchedRows(matchedRows.Count - 1).Cells(dgvConnected.FirstDisplayedCell.ColumnIndex)
+                End If
+                For Each c As DataGridViewRow In matchedRows
+                    c.Selected = True
                 Next
             End If
         End If
