@@ -6,6 +6,7 @@ Public Class FilterGrid
   Private ReadOnly _bs As New BindingSource
   Private _gridSaveName As String = ""
   Private WithEvents _timerComboClear As New Timer
+  Private ReadOnly _blankIcon As New System.Drawing.Bitmap(32, 32)
   Public Sub New()
     ' Dieser Aufruf ist für den Designer erforderlich.
     InitializeComponent()
@@ -98,7 +99,9 @@ Public Class FilterGrid
     dgvFilter.Rows.Add()
     If solrotiaGuid.Length > 0 Then
       If dgvFilter.Columns.Contains("filter" & _cls.Datasource.Index) Then
+        _lockRefresh = True
         dgvFilter.Rows(0).Cells("filter" & _cls.Datasource.Index).Value = solrotiaGuid
+        _lockRefresh = False
       End If
     End If
     If dgvData.RowCount > 0 Then dgvData.CurrentCell = dgvData.Rows(0).Cells(dgvData.FirstDisplayedCell.ColumnIndex)
@@ -173,8 +176,8 @@ Public Class FilterGrid
           dgvData.ClearSelection()
           For Each row As DataGridViewRow In dgvData.Rows
             If lSelectedItems.Contains(TryCast(row.DataBoundItem, DataRowView).Row(_cls.Datasource.Index)) Then
+              If dgvData.SelectedRows.Count = 0 Then dgvData.CurrentCell = row.Cells(dgvData.FirstDisplayedCell.ColumnIndex)
               row.Selected = True
-              dgvData.CurrentCell = row.Cells(dgvData.FirstDisplayedCell.ColumnIndex)
             End If
           Next
         End If
@@ -294,7 +297,7 @@ Public Class FilterGrid
                   ' form, so under a German culture "1,5" becomes "1.5" in the condition. Text
                   ' that does not parse marks this column as invalid and returns an empty
                   ' condition.
-                  filter = CStr(Convert.ChangeType(Convert.ChangeType(filter, dt.Columns(dgcol.DataPropertyName).DataType, Globalization.CultureInfo.CurrentCulture), GetType(String), Globalization.CultureInfo.InvariantCulture)) ' check valid number otherwise exit
+                  filter = CStr(Convert.ChangeType(Convert.ChangeType(filter, colType, Globalization.CultureInfo.CurrentCulture), GetType(String), Globalization.CultureInfo.InvariantCulture)) ' check valid number otherwise exit
                 End If
               Catch ex As Exception
                 invalidColumn = dgcol.Index
@@ -466,7 +469,7 @@ Public Class FilterGrid
         End If
         ' A blank 32x32 bitmap stands in when there is no icon, so the image column never draws
         ' its default missing-image picture.
-        If e.Value Is Nothing Then e.Value = New System.Drawing.Bitmap(32, 32)
+        If e.Value Is Nothing Then e.Value = _blankIcon
       Catch ex As Exception
       End Try
     End If
