@@ -5,6 +5,7 @@ Public Class CustomMessageBox
     Private ReadOnly _customMessageBoxData As CustomMessageBoxData
     Private _thread As Thread = Nothing
     Private _window As CustomMessageBoxWindow = Nothing
+    Private _error As Exception = Nothing
 
     Public Sub New(message As String, title As String, style As MsgBoxAct.StyleEnum, button As MsgBoxAct.ButtonEnum)
         _customMessageBoxData = New CustomMessageBoxData With {
@@ -31,10 +32,16 @@ Public Class CustomMessageBox
     Public Sub ShowModal()
         _customMessageBoxData.ExitOnButton = True
         _thread.Join()
+        If _error IsNot Nothing Then Throw _error
     End Sub
 
     Private Sub OpenWin()
-        _window = New CustomMessageBoxWindow(_customMessageBoxData) With {.ShowInTaskbar = True}
+        Try
+            _window = New CustomMessageBoxWindow(_customMessageBoxData) With {.ShowInTaskbar = True}
+        Catch ex As Exception
+            _error = ex
+            Return
+        End Try
         _window.ShowDialog()
     End Sub
 

@@ -25,7 +25,7 @@ Partial Friend Class CustomMessageBoxWindow
         Try
             InitializeComponent()
         Catch ex As Exception
-
+            Throw
         End Try
         Me.DataContext = data
     End Sub
