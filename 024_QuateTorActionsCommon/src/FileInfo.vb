@@ -67,10 +67,13 @@ Public Class FileInfo
         End If
 
         If Not String.IsNullOrEmpty(Me.FolderPath) Then
-            Dim folder As String = System.IO.Path.GetDirectoryName(fullPath)
+            Dim folder As String = String.Empty
+            If Not String.IsNullOrEmpty(fullPath) Then
+                folder = If(System.IO.Path.GetDirectoryName(fullPath), System.IO.Path.GetPathRoot(fullPath))
+            End If
             ' A trailing backslash lets jobs append a file name directly: "C:\Data\in.csv"
             ' gives "C:\Data\".
-            If Not folder.EndsWith("\") Then
+            If Not String.IsNullOrEmpty(folder) AndAlso Not folder.EndsWith("\") Then
                 folder &= "\"
             End If
 
