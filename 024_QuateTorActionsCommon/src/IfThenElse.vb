@@ -134,8 +134,8 @@ Public Class IfThenElse
                 Case ">="
                     test = (zahl1 >= zahl2)
                 Case "Like"
-                    ' This exception is caught by the Try around the operators, so Like on numbers
-                    ' or yes/no values ends with test False and no log line.
+                    ' This exception is passed on by the Try around the operators, so Like on numbers
+                    ' or yes/no values stops the step before any result is stored.
                     If Art <> WertArt.Zeichenkette Then
                         'Note: Like geht nur mit Zeichenketten
                         Throw New ApplicationException(String.Format(My.Resources.Language.IfThenElse_Msg_LikeOnlyWithString, "1"))
@@ -162,10 +162,11 @@ Public Class IfThenElse
 
         Catch ex As Exception
             'Vergleichsoperator kann nicht verglichen werden
+            Throw
         End Try
 
-        ' The result is stored under this step's Id even when the comparison failed, and the
-        ' sub-steps below run whatever the outcome.
+        ' The result is stored under this step's Id only when the comparison succeeded, and the
+        ' sub-steps below run whether it is True or False.
         context.RunInfo(options.Id) = test
 
         '-- Subaktion ausfüren
