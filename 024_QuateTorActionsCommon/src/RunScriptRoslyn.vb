@@ -429,7 +429,7 @@ Public Class RunScriptRoslyn
     Private Function BuildHash(strString As String) As String
 
         Dim hash As New System.Security.Cryptography.MD5CryptoServiceProvider
-        Dim byteHash As Byte() = hash.ComputeHash(System.Text.Encoding.ASCII.GetBytes(strString))
+        Dim byteHash As Byte() = hash.ComputeHash(System.Text.Encoding.UTF8.GetBytes(strString))
 
         Dim hashString As New System.Text.StringBuilder
         For Each SingleByte As Byte In byteHash
