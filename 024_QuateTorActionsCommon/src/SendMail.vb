@@ -206,7 +206,7 @@ Public Class SendMail
 
         ' Credentials are set only when user name or password is non-empty; with both empty the
         ' client sends without authentication.
-        Dim smtpClient As SmtpClient = New SmtpClient() With {
+        Using smtpClient As SmtpClient = New SmtpClient() With {
             .Host = context.Variable.Resolve(Server),
             .Port = _Port, 'erweitert
             .EnableSsl = UseSsl,
@@ -304,6 +304,7 @@ Public Class SendMail
             '' Typprüfung Ende
 
             smtpClient.Send(mMsg)
+        End Using
         End Using
 
 
