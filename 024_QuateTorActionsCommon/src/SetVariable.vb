@@ -116,7 +116,7 @@ Public Class SetVariable
                     ' log.
                     valueText = If(obj Is Nothing, "{NULL}", obj.ToString)
 
-                    logName = Me.Name & "(" & posVar.ToString & ")"
+                    logName = Me.Name & "(" & pos.ToString & ")"
                 End If
             ElseIf Not Me.Value Is Nothing AndAlso Me.Value.StartsWith("%") AndAlso Me.Value.EndsWith("%") AndAlso Me.StringCount(Me.Value, "%"c, False) = 2 Then
                 ' Get fetches the stored object for a single %name% reference, so a list or typed
