@@ -97,7 +97,11 @@ Public Class UnzipFile
                 fil = New SevenZipExtractor(fileFullName, zipPassword)
             End If
 
-            fil.ExtractArchive(extractPath)
+            Try
+                fil.ExtractArchive(extractPath)
+            Finally
+                fil.Dispose()
+            End Try
 
         Catch ex As Exception
             ' Any failure, from library loading through extraction, surfaces as one

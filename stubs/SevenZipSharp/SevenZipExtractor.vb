@@ -8,6 +8,7 @@ Namespace SevenZip
 
     Public Class SevenZipExtractor
         Inherits SevenZipBase
+        Implements IDisposable
 
         Private ReadOnly _archiveFullName As String
         Private ReadOnly _password As String
@@ -38,6 +39,10 @@ Namespace SevenZip
             Else
                 Throw New NotSupportedException($"The archive '{_archiveFullName}' is no Zip or GZip archive.")
             End If
+        End Sub
+
+        ''' <summary>The real one releases the archive and the native library; the stand-in holds neither open.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
     End Class
