@@ -182,12 +182,12 @@ Public Class ZipFiles
     End Function
 
     Private Sub SetFileAccess(file As String)
-        ' Access rules for Authenticated Users exist on Windows only.
+        ' Access rules exist on Windows only.
         If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return
         Dim fileInfo As New IO.FileInfo(file)
 
         Dim fileSecurity = fileInfo.GetAccessControl
-        Dim sid As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
+        Dim sid As System.Security.Principal.SecurityIdentifier = System.Security.Principal.WindowsIdentity.GetCurrent().User
         fileSecurity.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(sid, System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow))
         fileInfo.SetAccessControl(fileSecurity)
     End Sub
