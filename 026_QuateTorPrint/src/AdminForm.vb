@@ -996,7 +996,7 @@ Public Class AdminForm
       ' before the required-field check and the save read it.
       If OutputGroupConfiguration1.Visible Then OutputGroupConfiguration1.EndEdit()
       If GroupConfiguration1.Visible Then GroupConfiguration1.EndEdit()
-      If Not CheckItemsToSave() Then Return Save.Ok
+      If Not CheckItemsToSave() Then Return Save.Cancel
       Dim dlgFile As New SaveFileDialog
       ' The file dialog only appears for Save As or for a configuration that has never had a file.
       ' Otherwise the stored path is overwritten directly.
@@ -1028,7 +1028,7 @@ Public Class AdminForm
         ' other value lets a close, open or new go ahead.
         Return CType(-1, Save)
       Else
-        Return Save.Ok
+        Return Save.Cancel
       End If
     Else
       Return CType(-1, Save)
