@@ -23,6 +23,7 @@ Public Class PropertySorter
 
         Dim pdc As PropertyDescriptorCollection = _
            TypeDescriptor.GetProperties(value, attributes)
+        _order = Integer.MaxValue - pdc.Count
         Dim orderedProperties As New ArrayList()
         For Each pd As PropertyDescriptor In pdc
 
@@ -36,10 +37,9 @@ Public Class PropertySorter
                 orderedProperties.Add( _
                    New PropertyOrderPair(pd.Name, poa.Order))
             Else
-                ' A property without the attribute gets the next counter value. The counter is a
-                ' field, so numbering continues across calls. For example, declared orders 1 and 2
-                ' plus one unmarked property on a first call give it 1, which ties with the
-                ' declared 1.
+                ' A property without the attribute gets the next counter value. The counter is
+                ' reset on each call to just below Integer.MaxValue, so unmarked properties keep
+                ' their relative order and are placed after the declared orders.
                 _order += 1
                 orderedProperties.Add( _
                    New PropertyOrderPair(pd.Name, _order))
