@@ -53,6 +53,8 @@ Public Class SolrotiaPropertyGrid : Inherits PropertyGrid
             Return Me._selectedObject
         End Get
         Set(ByVal value As Object)
+            Dim oldNotify As INotifyPropertyChanged = TryCast(Me._selectedObject, INotifyPropertyChanged)
+            If oldNotify IsNot Nothing Then RemoveHandler oldNotify.PropertyChanged, AddressOf OnNotifyPropertyChanged
             Me._selectedObject = value
 
             If value Is Nothing Then
