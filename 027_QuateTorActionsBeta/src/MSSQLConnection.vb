@@ -56,6 +56,7 @@ Partial Class MSSQLConnection
             End If
             Return False
         Catch ex As Exception
+            LogException(ex, "MSSQLConnection:Open")
             Return False
         End Try
     End Function
@@ -82,6 +83,7 @@ Partial Class MSSQLConnection
             End If
 
             m_DBFactory = DbProviderFactories.GetFactory("System.Data.SqlClient")
+            If m_DbConnection IsNot Nothing Then m_DbConnection.Dispose()
             m_DbConnection = m_DBFactory.CreateConnection()
 
             m_DbConnection.ConnectionString = m_SQLConnectionString
