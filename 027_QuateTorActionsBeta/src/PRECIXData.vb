@@ -159,13 +159,15 @@ Friend Class PRECIXData
                 Throw New Exception("Client non connecté")
             End If
             Dim Iden As Integer = NoCdeMax + 1
+            ' NoCdeMax returns -1 on failure, which gives 0 here; no order is inserted then.
+            If Iden < 1 Then Return False
             Dim SQLCmd As System.Data.Common.DbCommand = MSSQLConnection.ConnectionInstance.m_DbConnection.CreateCommand()
             SQLCmd.CommandText = "INSERT INTO com_cde (no_cde) VALUES (" & Iden & ")"
             MSSQLConnection.ConnectionInstance.Open()
             Try
                 ReturnValue = SQLCmd.ExecuteNonQuery() > 0
             Catch excep As System.Exception
-                ReturnValue = True
+                ReturnValue = False
             End Try
             MSSQLConnection.ConnectionInstance.Close()
             Return ReturnValue
@@ -192,7 +194,7 @@ Friend Class PRECIXData
             Try
                 ReturnValue = SQLCmd.ExecuteNonQuery() > 0
             Catch excep As System.Exception
-                ReturnValue = True
+                ReturnValue = False
             End Try
             MSSQLConnection.ConnectionInstance.Close()
             Return ReturnValue
@@ -218,7 +220,7 @@ Friend Class PRECIXData
             Try
                 ReturnValue = SQLCmd.ExecuteNonQuery() > 0
             Catch excep As System.Exception
-                ReturnValue = True
+                ReturnValue = False
             End Try
             MSSQLConnection.ConnectionInstance.Close()
             Return ReturnValue
@@ -241,7 +243,7 @@ Friend Class PRECIXData
             Try
                 ReturnValue = SQLCmd.ExecuteNonQuery() > 0
             Catch excep As System.Exception
-                ReturnValue = True
+                ReturnValue = False
             End Try
             MSSQLConnection.ConnectionInstance.Close()
             Return ReturnValue
