@@ -188,7 +188,7 @@ Public Class PackAndGo
         swPackAndGo.IncludeDrawings = IncludeDrawings
         swPackAndGo.IncludeSimulationResults = IncludeSimulationResults
         ' A False result aborts before SavePackAndGo runs, so nothing has been written yet.
-        If swPackAndGo.SetSaveToName(True, directory) = False Then
+        If swPackAndGo.SetSaveToName(Not directory.EndsWith(".zip", StringComparison.OrdinalIgnoreCase), directory) = False Then
             Throw New ApplicationException(My.Resources.Language.PackAndGo_Msg_CouldNotOverwritten)
         End If
         swPackAndGo.AddPrefix = AddPrefix
