@@ -67,6 +67,7 @@ Public Class RestClient
     ''' </summary>
     Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
         Dim _HttpClient As New System.Net.Http.HttpClient
+        Try
         ' Url must be an absolute URI. The default empty string makes the Uri constructor
         ' throw UriFormatException before any request is sent.
         _HttpClient.BaseAddress = New Uri(Url)
@@ -87,8 +88,10 @@ Public Class RestClient
             Console.WriteLine("{0} ({1})", CInt(_Response.StatusCode), _Response.ReasonPhrase)
         End If
 
-        ' Reached only when nothing above threw.
+        Finally
+        ' Reached whether or not anything above threw.
         _HttpClient.Dispose()
+        End Try
     End Sub
 
 
@@ -143,7 +146,7 @@ Public Class RestClient
                 If childNode.ChildNodes.Count = 1 AndAlso childNode.ChildNodes.Item(0).NodeType = XmlNodeType.Text Then
 
                     If lstMetaDataAlias.Contains(childNode.Name, StringComparer.OrdinalIgnoreCase) Then
-                        rowMetaData.Item($"Attribute{(lstMetaDataAlias.IndexOf(childNode.Name) + 1).ToString("00")}") = childNode.InnerText
+                        rowMetaData.Item($"Attribute{(lstMetaDataAlias.FindIndex(Function(s As String) s.Equals(childNode.Name, StringComparison.OrdinalIgnoreCase)) + 1).ToString("00")}") = childNode.InnerText
                     End If
                 End If
             Next
@@ -152,7 +155,7 @@ Public Class RestClient
             ' same alias, the attribute value is kept.
             For Each attrib As XmlAttribute In node.Attributes
                 If lstMetaDataAlias.Contains(attrib.Name, StringComparer.OrdinalIgnoreCase) Then
-                    rowMetaData.Item($"Attribute{(lstMetaDataAlias.IndexOf(attrib.Name) + 1).ToString("00")}") = attrib.Value
+                    rowMetaData.Item($"Attribute{(lstMetaDataAlias.FindIndex(Function(s As String) s.Equals(attrib.Name, StringComparison.OrdinalIgnoreCase)) + 1).ToString("00")}") = attrib.Value
                 End If
             Next
 
