@@ -14,7 +14,7 @@ Public Class SetMaterial
   Implements IAction
 
   Private _SolidWorks As String = "SOLIDWORKS"
-  Private _allConfigs As Boolean
+  Private _allConfigs As Boolean = True
   Private _MaterialName As String
   Private _MaterialDataBaseName As String
 
