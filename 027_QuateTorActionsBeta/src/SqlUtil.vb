@@ -137,8 +137,8 @@ Public Class SqlUtil
     End Function
 
     ''' <summary>
-    ''' User and password are set only when integrated security is off. If the builder fails, an
-    ''' empty string is returned and the error only surfaces when a connection is created or opened.
+    ''' User and password are set only when integrated security is off. If the builder fails, the
+    ''' error is passed on to the caller.
     ''' </summary>
     Private Function GetConnectionString() As String
         Try
@@ -155,6 +155,7 @@ Public Class SqlUtil
             sqlBuilder.MultipleActiveResultSets = True
             Return sqlBuilder.ConnectionString
         Catch ex As Exception
+            Throw
         End Try
         Return String.Empty
     End Function
