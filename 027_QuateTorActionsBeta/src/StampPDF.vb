@@ -88,7 +88,7 @@ Public Class StampPDF
 
       ' Resolve variables
       Dim SourcePDF As String = context.PathCompletion(_context.Variable.Resolve(Me.SourcePDF))
-      Dim TargetPDFPath As String = _context.Variable.Resolve(Me.TargetPdf)
+      Dim TargetPDFPath As String = context.PathCompletion(_context.Variable.Resolve(Me.TargetPdf))
       Dim MaskPDF As String = context.PathCompletion(_context.Variable.Resolve(Me.MaskPDF))
 
       '1 PDF in einzelseiten klöppeln
@@ -156,6 +156,13 @@ Public Class StampPDF
       _context.Log(IRunContext.LogLevel.Errors, System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message)
       ' Each failure is logged here and rethrown so the job step fails.
       Throw New ApplicationException(ex.Message)
+    Finally
+      If Not String.IsNullOrEmpty(TmpDir) AndAlso Directory.Exists(TmpDir) Then
+        Try
+          Directory.Delete(TmpDir, True)
+        Catch
+        End Try
+      End If
     End Try
 
   End Sub
