@@ -127,20 +127,20 @@ Public Class XmlImport
 
         '<Node>...<Node>
         If lstMetaDataAlias.Contains("Node", StringComparer.OrdinalIgnoreCase) Then
-            Dim indexPropertyAlias As Integer = lstMetaDataAlias.IndexOf("Node")
+            Dim indexPropertyAlias As Integer = lstMetaDataAlias.FindIndex(Function(s As String) String.Equals(s, "Node", StringComparison.OrdinalIgnoreCase))
             ' "Node" and "{NodeName}" both store the element name, each in its own column.
             rowMetaData.Item($"Attribute{(indexPropertyAlias + 1).ToString("00")}") = node.Name
         End If
 
         '<NodeName></NodeName>
         If lstMetaDataAlias.Contains("{NodeName}", StringComparer.OrdinalIgnoreCase) Then
-            Dim indexPropertyAlias As Integer = lstMetaDataAlias.IndexOf("{NodeName}")
+            Dim indexPropertyAlias As Integer = lstMetaDataAlias.FindIndex(Function(s As String) String.Equals(s, "{NodeName}", StringComparison.OrdinalIgnoreCase))
             rowMetaData.Item($"Attribute{(indexPropertyAlias + 1).ToString("00")}") = node.Name
         End If
 
         '<NodePosition></NodePosition>
         If lstMetaDataAlias.Contains("{NodePosition}", StringComparer.OrdinalIgnoreCase) Then
-            Dim indexPropertyAlias As Integer = lstMetaDataAlias.IndexOf("{NodePosition}")
+            Dim indexPropertyAlias As Integer = lstMetaDataAlias.FindIndex(Function(s As String) String.Equals(s, "{NodePosition}", StringComparison.OrdinalIgnoreCase))
             ' Counts in call order, which is document pre-order of the written rows. For <A><B
             ' x="1"/><C><D y="2"/></C></A>, A=1, B=2, C=3, D=4.
             position += 1
@@ -198,7 +198,7 @@ Public Class XmlImport
                 If childNode.ChildNodes.Count = 1 AndAlso childNode.ChildNodes.Item(0).NodeType = XmlNodeType.Text Then
 
                     If lstMetaDataAlias.Contains(childNode.Name, StringComparer.OrdinalIgnoreCase) Then
-                        rowMetaData.Item($"Attribute{(lstMetaDataAlias.IndexOf(childNode.Name) + 1).ToString("00")}") = childNode.InnerText
+                        rowMetaData.Item($"Attribute{(lstMetaDataAlias.FindIndex(Function(s As String) String.Equals(s, childNode.Name, StringComparison.OrdinalIgnoreCase)) + 1).ToString("00")}") = childNode.InnerText
                     End If
                 End If
             Next
@@ -207,7 +207,7 @@ Public Class XmlImport
             ' same alias, the attribute value is kept.
             For Each attrib As XmlAttribute In node.Attributes
                 If lstMetaDataAlias.Contains(attrib.Name, StringComparer.OrdinalIgnoreCase) Then
-                    rowMetaData.Item($"Attribute{(lstMetaDataAlias.IndexOf(attrib.Name) + 1).ToString("00")}") = attrib.Value
+                    rowMetaData.Item($"Attribute{(lstMetaDataAlias.FindIndex(Function(s As String) String.Equals(s, attrib.Name, StringComparison.OrdinalIgnoreCase)) + 1).ToString("00")}") = attrib.Value
                 End If
             Next
 
