@@ -249,9 +249,9 @@ Public Class clsBookmark
                         End If
 
                     Else
-                        ' A failed read still sets an empty list, so the Bookmarks property does
-                        ' not retry until Refresh or ReadBookmarks(True) is called.
-                        mlstChildBookmarks = New List(Of clsBookmark)
+                        ' A failed read is raised to the caller and nothing is cached, so the
+                        ' Bookmarks property tries again on its next access.
+                        Throw New System.Exception(sJSON)
                     End If
 
                 End If
