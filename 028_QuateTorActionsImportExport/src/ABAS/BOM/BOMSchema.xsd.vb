@@ -112,7 +112,7 @@ Namespace ABAS.BOM
 
                 ' The reader detects a byte-order mark the writer may have emitted and strips it,
                 ' so the string starts at the XML declaration.
-                streamReader = New IO.StreamReader(memoryStream)
+                streamReader = New IO.StreamReader(memoryStream, encoding)
                 xml = streamReader.ReadToEnd
             Finally
                 ' Disposing the reader also closes the memory stream. The second Dispose on the
@@ -234,7 +234,7 @@ Namespace ABAS.BOM
                 Dim xml As String = Serialize(encoding)
                 ' Append is False, so an existing file is overwritten from the start and a missing
                 ' file is created. A missing directory makes this throw.
-                streamWriter = New IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                streamWriter = New IO.StreamWriter(fileName, False, encoding)
                 ' WriteLine adds a line break after the closing tag. Deserialize ignores that
                 ' trailing whitespace.
                 streamWriter.WriteLine(xml)
@@ -406,7 +406,7 @@ Namespace ABAS.BOM
                 ' yields an empty string.
                 memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                streamReader = New IO.StreamReader(memoryStream)
+                streamReader = New IO.StreamReader(memoryStream, encoding)
                 xml = streamReader.ReadToEnd
             Finally
                 If (Not (streamReader) Is Nothing) Then
@@ -514,7 +514,7 @@ Namespace ABAS.BOM
                 Dim xml As String = Serialize(encoding)
                 ' Overwrites any existing file. The XML is built before the file is opened, so a
                 ' serialization error leaves the old file intact.
-                streamWriter = New IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                streamWriter = New IO.StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xml)
                 streamWriter.Close()
             Finally
@@ -728,7 +728,7 @@ Namespace ABAS.BOM
                 ' Rewind so the following read starts at the first byte written.
                 memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                streamReader = New IO.StreamReader(memoryStream)
+                streamReader = New IO.StreamReader(memoryStream, encoding)
                 xml = streamReader.ReadToEnd
             Finally
                 If (Not (streamReader) Is Nothing) Then
@@ -833,7 +833,7 @@ Namespace ABAS.BOM
             Try
                 Dim xml As String = Serialize(encoding)
                 ' Opened only after Serialize succeeded. Existing content is replaced.
-                streamWriter = New IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                streamWriter = New IO.StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xml)
                 streamWriter.Close()
             Finally
@@ -1007,7 +1007,7 @@ Namespace ABAS.BOM
                 ' empty.
                 memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                streamReader = New IO.StreamReader(memoryStream)
+                streamReader = New IO.StreamReader(memoryStream, encoding)
                 xml = streamReader.ReadToEnd
             Finally
                 If (Not (streamReader) Is Nothing) Then
@@ -1112,7 +1112,7 @@ Namespace ABAS.BOM
             Try
                 ' The full document is built in memory before the target file is opened.
                 Dim xml As String = Serialize(encoding)
-                streamWriter = New IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                streamWriter = New IO.StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xml)
                 streamWriter.Close()
             Finally

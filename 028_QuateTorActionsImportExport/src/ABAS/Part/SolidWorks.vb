@@ -74,10 +74,10 @@ Public Class Link
             ' Writing leaves the position at the end of the stream. Without rewinding, ReadToEnd
             ' would return an empty string.
             stream.Seek(0, System.IO.SeekOrigin.Begin)
-            ' This reader honours a byte order mark and otherwise decodes as UTF-8. The encoding
-            ' argument affects the written bytes and the XML declaration, but the caller receives
-            ' an ordinary string.
-            reader = New System.IO.StreamReader(stream)
+            ' This reader honours a byte order mark and otherwise decodes with the encoding
+            ' argument, which also set the written bytes and the XML declaration. The caller
+            ' receives an ordinary string.
+            reader = New System.IO.StreamReader(stream, encoding)
             Return reader.ReadToEnd()
         Finally
             If (Not reader Is Nothing) Then
@@ -176,7 +176,7 @@ Public Class Link
             Dim xmlString As String = Me.Serialize(encoding)
             ' False replaces an existing file instead of appending to it. A missing file is
             ' created, but a missing directory throws.
-            streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             ' WriteLine leaves a line break after the XML.
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
@@ -308,7 +308,7 @@ Public Class Direction
             Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(stream, settings)
             Direction.Serializer.Serialize(writer, Me)
             stream.Seek(0, System.IO.SeekOrigin.Begin)
-            reader = New System.IO.StreamReader(stream)
+            reader = New System.IO.StreamReader(stream, encoding)
             Return reader.ReadToEnd()
         Finally
             If (Not reader Is Nothing) Then
@@ -383,7 +383,7 @@ Public Class Direction
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Try
             Dim xmlString As String = Me.Serialize(encoding)
-            streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
         Finally
@@ -581,7 +581,7 @@ Public Class [Object]
             Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(stream, settings)
             [Object].Serializer.Serialize(writer, Me)
             stream.Seek(0, System.IO.SeekOrigin.Begin)
-            reader = New System.IO.StreamReader(stream)
+            reader = New System.IO.StreamReader(stream, encoding)
             Return reader.ReadToEnd()
         Finally
             If (Not reader Is Nothing) Then
@@ -658,7 +658,7 @@ Public Class [Object]
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Try
             Dim xmlString As String = Me.Serialize(encoding)
-            streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
         Finally
@@ -793,7 +793,7 @@ Public Class SolidWorks
             Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(stream, settings)
             SolidWorks.Serializer.Serialize(writer, Me)
             stream.Seek(0, System.IO.SeekOrigin.Begin)
-            reader = New System.IO.StreamReader(stream)
+            reader = New System.IO.StreamReader(stream, encoding)
             Return reader.ReadToEnd()
         Finally
             If (Not reader Is Nothing) Then
@@ -868,7 +868,7 @@ Public Class SolidWorks
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Try
             Dim xmlString As String = Me.Serialize(encoding)
-            streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
         Finally
