@@ -98,7 +98,7 @@ Namespace ABAS.Part
                 ' Rewind required. Reading from the end position would return an empty string.
                 memoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                streamReader = New IO.StreamReader(memoryStream)
+                streamReader = New IO.StreamReader(memoryStream, encoding)
                 xml = streamReader.ReadToEnd
             Finally
                 If (Not (streamReader) Is Nothing) Then
@@ -207,7 +207,7 @@ Namespace ABAS.Part
                 ' existing file.
                 Dim xml As String = Serialize(encoding)
                 ' Overwrites an existing file and creates a missing one.
-                streamWriter = New IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                streamWriter = New IO.StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xml)
                 streamWriter.Close()
             Finally
