@@ -180,7 +180,7 @@ Public Class AbasBomExport
           ' Top-level assemblies are parents that never appear as a child; duplicates are removed
           ' and null parents are skipped. Example: links A→B and B→C give the single root A.
           For Each r In (From rr As DataRow In dtParentChild.Rows Where Not (From rrr As DataRow In dtParentChild.Rows Select rrr("DPSGUIDChild")).Contains(rr("DPSGUIDParent")) Select rr("DPSGUIDParent")).Distinct.ToList
-            If r IsNot Nothing Then
+            If r IsNot Nothing AndAlso Not IsDBNull(r) Then
               lstGuids.Add(r)
             End If
           Next
@@ -209,7 +209,7 @@ Public Class AbasBomExport
           dvMetaData.RowFilter = String.Format("{0}='{1}'", "DPSGUID", g)
 
           Dim drMetaData = dvMetaData(0).Row
-          Dim fileNameXml = drMetaData(fileNameColumn).ToString
+          Dim fileNameXml = If(dtMetaData.Columns.Contains(fileNameColumn), drMetaData(fileNameColumn).ToString, String.Empty)
 
           If String.IsNullOrEmpty(fileNameXml) Then
             isIncomplete = True
