@@ -80,11 +80,12 @@ Public Class AliasSets
                 Catch
                 End Try
 
-                Dim dialog As New AliasSetsEditor(startFile, jobFileDirectory)
-                If dialog.ShowDialog(control) = DialogResult.OK Then
-                    ' Cancel keeps the previous value.
-                    value = dialog.GetRelativePath
-                End If
+                Using dialog As New AliasSetsEditor(startFile, jobFileDirectory)
+                    If dialog.ShowDialog(control) = DialogResult.OK Then
+                        ' Cancel keeps the previous value.
+                        value = dialog.GetRelativePath
+                    End If
+                End Using
             End If
             Return CStr(value)
         End Function
