@@ -131,10 +131,10 @@ Public Class EPDM_XML_Export
 
 			' check output path "sTargetDirectory"
 			Try
-				' Only the parent of XMLDirectory is checked and created. For C:\Out\Bom,
-				' C:\Out is ensured.
-				If Not Directory.Exists(IO.Path.GetDirectoryName(sBomXMLOutputPath)) Then
-					Directory.CreateDirectory((Path.GetDirectoryName(sBomXMLOutputPath)))
+				' XMLDirectory itself is checked and created, including missing parents. For
+				' C:\Out\Bom, C:\Out\Bom is ensured.
+				If Not Directory.Exists(sBomXMLOutputPath) Then
+					Directory.CreateDirectory(sBomXMLOutputPath)
 				End If
 			Catch ex As Exception
 				' Any failure here, including a malformed path, is reported with this one
@@ -346,7 +346,7 @@ Public Class EPDM_XML_Export
 			' as the property.
 			Dim iValueAttribut = GetValueMetaDataTable(resultMetaData, parentGuid, SqlAttributeInfo.Name)
 
-			If iValueAttribut Is Nothing Then
+			If iValueAttribut Is Nothing OrElse IsDBNull(iValueAttribut) Then
 				Continue For
 			End If
 
