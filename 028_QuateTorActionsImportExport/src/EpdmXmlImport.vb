@@ -189,6 +189,7 @@ Public Class EpdmXmlImport
         Dim sParentChild As String = String.Empty
         Dim sBackUpFolder As String = String.Empty
         Dim sSolrotiaTaskId As String = String.Empty
+        Dim bImported As Boolean = False
 
         Try
             sXML_File = context.Variable.Resolve(XML_File)
@@ -285,6 +286,7 @@ Public Class EpdmXmlImport
                     Dim sParentGUID As String = String.Empty
 
                     For Each oBomTransaction In oXMLFile.SelectNodes("/xml/transactions/transaction/bom")
+                        oProcessNode = Nothing
 
                         oBomHeader = oBomTransaction.SelectSingleNode("bomheader")
                         Dim lstAttributes As New List(Of AttributeMapping)
@@ -336,7 +338,7 @@ Public Class EpdmXmlImport
                                         iNumber = (From oAtt As AttributeMapping In lstAttributeMapping Where lstParentChildCols.Contains(oAtt.Name) Select oAtt).Count
                                         If iNumber = 1 Then
                                             sFields &= "[" & lstAttributeMapping.First.Name & "],"
-                                            sValues &= "'" & Apo2DblApo(oBomCol.Attributes("value").Value) & "',"
+                                            sValues &= "N'" & Apo2DblApo(oBomCol.Attributes("value").Value) & "',"
                                         End If
                                     Next
 
@@ -354,6 +356,7 @@ Public Class EpdmXmlImport
             End Select
             'Execute SQL Statements
             oSQL.Execute(lstSqlStatements)
+            bImported = True
 
         Catch exApp As ApplicationException
             Throw exApp
@@ -363,7 +366,7 @@ Public Class EpdmXmlImport
             If File.Exists(sXML_File) And Directory.Exists(sBackUpFolder) Then
                 File.Copy(sXML_File, Path.Combine(sBackUpFolder, Path.GetFileName(sXML_File)), True)
             End If
-            If File.Exists(sXML_File) Then
+            If File.Exists(sXML_File) And (bImported Or Directory.Exists(sBackUpFolder)) Then
                 File.Delete(sXML_File)
             End If
         End Try
