@@ -116,8 +116,8 @@ Public Class IFS_BOM_XML_Export
             Dim sExportMarker As String = context.Variable.Resolve(ExportMarker)
 
             Try
-                If System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(sXMLDirectory)) = False Then
-                    System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(sXMLDirectory))
+                If System.IO.Directory.Exists(sXMLDirectory) = False Then
+                    System.IO.Directory.CreateDirectory(sXMLDirectory)
                 End If
             Catch ex As Exception
                 ' Any exception while checking or creating the folder is reported with this single
@@ -339,7 +339,7 @@ Public Class IFS_BOM_XML_Export
                 ' table. Link-table values are used only when the metadata has no such column.
                 If resultMetaData.Columns.Contains(attributeName) Then
                     ' Get data from metadata
-                    If Not IsDBNull(componentMetadata(attributeName)) AndAlso componentMetadata(attributeName).ToString.Length > 0 Then
+                    If componentMetadata IsNot Nothing AndAlso Not IsDBNull(componentMetadata(attributeName)) AndAlso componentMetadata(attributeName).ToString.Length > 0 Then
                         ' Component values have trailing blanks removed, while header values are
                         ' written as stored.
                         subelement.InnerText = Convert.ChangeType(componentMetadata(attributeName), GetType(String)).ToString.TrimEnd
