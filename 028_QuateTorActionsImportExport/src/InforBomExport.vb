@@ -77,7 +77,7 @@ Public Class InforBomExport
 
 	<CategoryOrder("Global_Category_FileOutput", CategoryOrderAttribute.CategoryPosition.FileOutput),
 	  DisplayName("Global_XmlFile_DisplayName"),
-	  Description("Global_XmlFile_DisplayName"),
+	  Description("Global_XmlFile_Description"),
 	  PropertyOrder(1),
 	  Required,
 	  Variable(False)>
@@ -119,9 +119,9 @@ Public Class InforBomExport
 				Case AliasSetsUtil.Result.NoAliasSet
 					Throw New ApplicationException(My.Resources.Language.Global_Msg_NoAliasSets)
 				Case AliasSetsUtil.Result.NoAlias
-					Throw New ApplicationException(My.Resources.Language.Global_Msg_AliasSetNotFoundForMetaData)
+					Throw New ApplicationException(My.Resources.Language.Global_Msg_AliasSetNotFoundForParentChild)
 				Case AliasSetsUtil.Result.AliasSetNotFound
-					Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_AliasSetNameNotFoundForMetaData, Split(ParentChildAlias, vbNewLine).First))
+					Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_AliasSetNameNotFoundForParentChild, Split(ParentChildAlias, vbNewLine).First))
 			End Select
 
 			' One list serves both checks. The first check throws when anything is missing, so

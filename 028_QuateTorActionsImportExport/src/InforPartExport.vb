@@ -85,7 +85,7 @@ Public Class InforPartExport : Implements IAction
 
     <CategoryOrder("Global_Category_FileOutput", CategoryOrderAttribute.CategoryPosition.Third)>
     <DisplayName("Global_XmlFile_DisplayName")>
-    <Description("Global_XmlFile_DisplayName")>
+    <Description("Global_XmlFile_Description")>
     <PropertyOrder(1)>
     <Required>
     <VariableAttribute(False)>
