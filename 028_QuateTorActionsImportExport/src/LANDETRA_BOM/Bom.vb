@@ -75,10 +75,9 @@ Namespace LANDETRA_BOM
                 ms.Seek(0, SeekOrigin.Begin)
                 ' Rewinds after writing; without it ReadToEnd starts at the end of the stream and
                 ' returns an empty string.
-                sr = New StreamReader(ms)
-                ' No encoding is given here, so the reader takes it from the byte order mark the
-                ' XmlWriter wrote for the chosen encoding, and falls back to UTF-8 when that
-                ' encoding has no preamble.
+                sr = New StreamReader(ms, encoding)
+                ' The reader takes the encoding from the byte order mark the XmlWriter wrote for
+                ' the chosen encoding, and falls back to that encoding when it has no preamble.
                 Return sr.ReadToEnd
             Finally
                 ' Disposing the reader also closes the memory stream, so the second Dispose then
@@ -319,7 +318,7 @@ Namespace LANDETRA_BOM
                 Dim writer As XmlWriter = XmlWriter.Create(ms, xmlWriterSetting)
                 Serializer.Serialize(writer, Me)
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New StreamReader(ms)
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd
             Finally
                 If sr IsNot Nothing Then sr.Dispose()
@@ -544,7 +543,7 @@ Namespace LANDETRA_BOM
                 Dim writer As XmlWriter = XmlWriter.Create(ms, xmlWriterSetting)
                 Serializer.Serialize(writer, Me)
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New StreamReader(ms)
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd
             Finally
                 If sr IsNot Nothing Then sr.Dispose()
@@ -818,7 +817,7 @@ Namespace LANDETRA_BOM
                 Dim writer As XmlWriter = XmlWriter.Create(ms, xmlWriterSetting)
                 Serializer.Serialize(writer, Me)
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New StreamReader(ms)
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd
             Finally
                 If sr IsNot Nothing Then sr.Dispose()

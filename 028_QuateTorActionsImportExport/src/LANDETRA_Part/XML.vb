@@ -110,9 +110,9 @@ Namespace LANDETRA_Part
                 Serializer.Serialize(xtw, Me)
 
                 sStream.Seek(0, System.IO.SeekOrigin.Begin)
-                ' No encoding is given, so the reader follows a byte order mark written by the
-                ' XmlWriter and otherwise decodes as UTF-8.
-                sReader = New System.IO.StreamReader(sStream)
+                ' The reader follows a byte order mark written by the XmlWriter and otherwise
+                ' decodes with the same encoding the writer used.
+                sReader = New System.IO.StreamReader(sStream, encoding)
                 xmlString = sReader.ReadToEnd
             Finally
                 ' Disposing the reader also closes the memory stream, and the second Dispose
@@ -730,7 +730,7 @@ Namespace LANDETRA_Part
                 Serializer.Serialize(xtw, Me)
 
                 sStream.Seek(0, System.IO.SeekOrigin.Begin)
-                sReader = New System.IO.StreamReader(sStream)
+                sReader = New System.IO.StreamReader(sStream, encoding)
                 xmlString = sReader.ReadToEnd
             Finally
                 If sReader IsNot Nothing Then sReader.Dispose()
@@ -861,7 +861,7 @@ Namespace LANDETRA_Part
                 ' existing file as it was.
                 Dim xmlString As String = Me.Serialize(encoding)
 
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.Default)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xmlString)
                 sw.Close()
 
@@ -1070,7 +1070,7 @@ Namespace LANDETRA_BOM
                 Dim xtw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(sStream, xws)
                 Serializer.Serialize(xtw, Me)
                 sStream.Seek(0, System.IO.SeekOrigin.Begin)
-                sReader = New System.IO.StreamReader(sStream)
+                sReader = New System.IO.StreamReader(sStream, encoding)
                 xmlString = sReader.ReadToEnd
             Finally
                 If sReader IsNot Nothing Then sReader.Dispose()
@@ -1211,8 +1211,8 @@ Namespace LANDETRA_BOM
                 Dim xmlString As String = Serialize(encoding)
 
                 ' Append is False, so an existing file is replaced. The StreamWriter writes
-                ' the UTF-16 big-endian byte order mark first.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.BigEndianUnicode)
+                ' the encoding's byte order mark first when it has one.
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xmlString)
                 sw.Close()
 
@@ -1388,7 +1388,7 @@ Namespace LANDETRA_BOM
                 Dim xtw As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(sStream, xws)
                 Serializer.Serialize(xtw, Me)
                 sStream.Seek(0, System.IO.SeekOrigin.Begin)
-                sReader = New System.IO.StreamReader(sStream)
+                sReader = New System.IO.StreamReader(sStream, encoding)
                 xmlString = sReader.ReadToEnd
             Finally
                 If sReader IsNot Nothing Then sReader.Dispose()
@@ -1526,8 +1526,8 @@ Namespace LANDETRA_BOM
                 Dim xmlString As String = Serialize(encoding)
 
                 ' Append is False, so an existing file is replaced. The StreamWriter writes
-                ' the UTF-16 big-endian byte order mark first.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.BigEndianUnicode)
+                ' the encoding's byte order mark first when it has one.
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xmlString)
                 sw.Close()
 

@@ -51,7 +51,7 @@ Namespace LANDETRA_Part_V2
                 Dim xmlWriter As Global.System.Xml.XmlWriter = Global.System.Xml.XmlWriter.Create(mem, settings)
                 Serializer.Serialize(xmlWriter, Me)
                 mem.Seek(0, System.IO.SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(mem)
+                sr = New System.IO.StreamReader(mem, encoding)
                 Return sr.ReadToEnd
             Finally
                 If (Not (sr) Is Nothing) Then
@@ -250,7 +250,7 @@ Namespace LANDETRA_Part_V2
                 Dim xmlWriter As Global.System.Xml.XmlWriter = Global.System.Xml.XmlWriter.Create(mem, settings)
                 Serializer.Serialize(xmlWriter, Me)
                 mem.Seek(0, System.IO.SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(mem)
+                sr = New System.IO.StreamReader(mem, encoding)
                 Return sr.ReadToEnd
             Finally
                 If (Not (sr) Is Nothing) Then
@@ -456,7 +456,7 @@ Namespace LANDETRA_Part_V2
                 Dim xmlWriter As Global.System.Xml.XmlWriter = Global.System.Xml.XmlWriter.Create(mem, settings)
                 Serializer.Serialize(xmlWriter, Me)
                 mem.Seek(0, System.IO.SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(mem)
+                sr = New System.IO.StreamReader(mem, encoding)
                 Return sr.ReadToEnd
             Finally
                 If (Not (sr) Is Nothing) Then
