@@ -39,6 +39,7 @@ Public Class LANDETRA_Part_XML_Export
     ' The counter stays 0, so there is one file per call, e.g. GUID "A" and DPSGUID "B" give
     ' "A_B_0.xml".
     sNameXML = IO.Path.Combine(_sFolderPath, _sGUID & "_" & _sDPSGUID & "_" & iXMLCounter.ToString & ".xml")
+    metaDataNames = Nothing
 
     Select Case Version
       Case xmlVersion_e.v1_Before2022
@@ -47,9 +48,8 @@ Public Class LANDETRA_Part_XML_Export
         ' The instance is reused, so parts from an earlier run must be cleared before writing.
         xml.Part.Clear()
         For Each guidsToProcessEntry In guidsToProcess
-          ' Column names come from the first entry only and are kept in the field for the life
-          ' of this instance, so later runs reuse them and every part must carry the same
-          ' columns.
+          ' Column names come from the first entry of this run only and are read again on each
+          ' run, so every part within a run must carry the same columns.
           If metaDataNames Is Nothing Then
             metaDataNames = TempDBInformation.GetTempDBAttributeNames(resultMetaDataEntriesToProcess, guidsToProcessEntry.Value.BOMEntries, True)           'Metadaten-Spaltennamen kopieren
           End If
