@@ -66,7 +66,7 @@ Public Class METADATA
             Dim xwr As XmlWriter = XmlWriter.Create(mstream, xws)
             METADATA.Serializer.Serialize(xwr, Me)
             mstream.Seek(0, SeekOrigin.Begin)
-            sr = New StreamReader(mstream)
+            sr = New StreamReader(mstream, encoding)
             result = sr.ReadToEnd
         Finally
             If (Not (sr) Is Nothing) Then
@@ -282,7 +282,7 @@ Public Class METADATAProperty
             Dim xwr As XmlWriter = XmlWriter.Create(mstream, xws)
             METADATAProperty.Serializer.Serialize(xwr, Me)
             mstream.Seek(0, SeekOrigin.Begin)
-            sr = New StreamReader(mstream)
+            sr = New StreamReader(mstream, encoding)
             result = sr.ReadToEnd
         Finally
             If (Not (sr) Is Nothing) Then
@@ -350,14 +350,14 @@ Public Class METADATAProperty
     
     ''' <summary>
     ''' Unlike METADATA.SaveToFile, this keeps the schema namespace declarations. The stream is
-    ''' always opened as UTF-8, while the declaration names the passed encoding.
+    ''' opened with the passed encoding, which the declaration also names.
     ''' </summary>
     Public Overridable Sub SaveToFile(ByVal fileName As String, ByVal encoding As Encoding)
         Dim sw As StreamWriter = Nothing
         Try 
             Dim xml As String = Me.Serialize(encoding)
             
-            sw = New StreamWriter(fileName, false, Encoding.UTF8)
+            sw = New StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
