@@ -130,9 +130,9 @@ Public Class PdmpXmlExport
             Dim sExportMarker As String = context.Variable.Resolve(Me.ExportMarker)
 
             Try
-                ' Creates the parent of xmlDir, not xmlDir itself. Any failure is replaced by
+                ' Creates xmlDir together with any missing parents. Any failure is replaced by
                 ' one generic message and the original exception is dropped.
-                If Not System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(xmlDir)) Then System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(xmlDir))
+                If Not System.IO.Directory.Exists(xmlDir) Then System.IO.Directory.CreateDirectory(xmlDir)
             Catch ex As Exception
                 Throw New ApplicationException(My.Resources.Language.EPDM_XML_OUTPUT_FOLDER_NOT_EXISTING)
             End Try
@@ -316,7 +316,9 @@ Public Class PdmpXmlExport
 
         For Each pi As Reflection.PropertyInfo In transaction.GetType().GetProperties()
             Dim columnvalue As Object = GetValueMetaDataTable(resultMetaData, aliasMetaData, parentGuid, pi.Name)
-            If columnvalue IsNot Nothing Then
+            If IsDBNull(columnvalue) Then
+                pi.SetValue(transaction, Nothing)
+            ElseIf columnvalue IsNot Nothing Then
                 Dim propertyType As Type = GetTypeOfProperty(pi)
                 pi.SetValue(transaction, Convert.ChangeType(columnvalue, propertyType))
             End If
