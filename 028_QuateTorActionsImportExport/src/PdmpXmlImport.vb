@@ -136,6 +136,7 @@ Public Class PdmpXmlImport
 
     ' backupfolder
     Dim sBackUp As String = context.Variable.Resolve(Me.BackUpFolder)
+    Dim bImported As Boolean = False
 
     ' Checks above this Try throw before the Finally is reached, so a missing task id,
     ' datasource or file leaves the source file in place. Any failure from here on still reaches
@@ -212,6 +213,7 @@ Public Class PdmpXmlImport
 
           For Each oBom As Xml.XmlNode In xmlDoc.SelectNodes("/xml/transactions/transaction/bom")
             '* bom
+            oParentFixed = Nothing
             Dim oBomHeader As Xml.XmlNode = oBom.SelectSingleNode("bomheader")
             ' Header children must carry name and col_no attributes. A missing one raises a
             ' NullReferenceException, which is rethrown below as an ApplicationException.
@@ -281,7 +283,7 @@ Public Class PdmpXmlImport
                       Dim sField As String = aParentChildAlias.Attribute(lParentChild.First.Name)
                       If dtExistPC.Columns.Contains(sField) Then
                         sFields += String.Format("[{0}],", sField)
-                        sValues += String.Format("'{0}',", Apo2DblApo(oRowAtt.Attributes("value").Value))
+                        sValues += String.Format("N'{0}',", Apo2DblApo(oRowAtt.Attributes("value").Value))
                       End If
                     End If
 
@@ -297,6 +299,7 @@ Public Class PdmpXmlImport
 
       'insert into db
       pSql.Execute(aSql)
+      bImported = True
 
     Catch ex As ApplicationException
       Throw ex
@@ -312,9 +315,8 @@ Public Class PdmpXmlImport
       If bXmlExists And bBackUpDir Then
         File.Copy(sFile, Path.Combine(sBackUp, Path.GetFileName(sFile)), True)
       End If
-      ' The source file is deleted even when the backup folder is empty or missing, in which
-      ' case no copy is kept.
-      If bXmlExists Then File.Delete(sFile)
+      ' The source file is deleted after a successful import, or once a backup copy was made.
+      If bXmlExists And (bImported Or bBackUpDir) Then File.Delete(sFile)
 
     End Try
 
