@@ -98,8 +98,8 @@ Public Class objectType
             ' without this rewind.
             ms.Seek(0, System.IO.SeekOrigin.Begin)
             ' The reader takes its encoding from the byte order mark the writer put out, and uses
-            ' UTF-8 when there is none.
-            sr = New System.IO.StreamReader(ms)
+            ' the given encoding when there is none.
+            sr = New System.IO.StreamReader(ms, encoding)
             xml = sr.ReadToEnd()
 
         Finally
@@ -179,10 +179,9 @@ Public Class objectType
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            ' The file is always written as UTF-8, whatever encoding was passed. The encoding only
-            ' sets the declaration that Serialize writes. WriteLine also adds a line break after
-            ' the XML.
-            sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            ' The file is written in the encoding passed, the one named in the declaration that
+            ' Serialize writes. WriteLine also adds a line break after the XML.
+            sw = New System.IO.StreamWriter(fileName, False, encoding)
             sw.WriteLine(xml)
             sw.Close()
         Finally
@@ -307,7 +306,7 @@ Public Class fieldType
 
             ' As in objectType, the rewind is needed or the result is empty.
             ms.Seek(0, System.IO.SeekOrigin.Begin)
-            sr = New System.IO.StreamReader(ms)
+            sr = New System.IO.StreamReader(ms, encoding)
             xml = sr.ReadToEnd()
 
         Finally
@@ -378,9 +377,8 @@ Public Class fieldType
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            ' As in objectType, the file is always UTF-8, and the given encoding only reaches the
-            ' declaration.
-            sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+            ' As in objectType, the file is written in the given encoding.
+            sw = New System.IO.StreamWriter(fileName, False, encoding)
             sw.WriteLine(xml)
             sw.Close()
         Finally

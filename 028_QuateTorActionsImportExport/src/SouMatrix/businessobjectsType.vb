@@ -88,7 +88,7 @@ Namespace SouMatrix
 
 				' StreamReader consumes the byte order mark the writer emits, so it does not
 				' appear in the returned string.
-				sr = New StreamReader(ms)
+				sr = New StreamReader(ms, encoding)
 				Return sr.ReadToEnd()
 			Finally
 				If sr IsNot Nothing Then
@@ -177,7 +177,7 @@ Namespace SouMatrix
 				Dim xml As String = Serialize(encoding)
 
 				' An existing file is overwritten, and WriteLine adds a line break after the XML.
-				sw = New StreamWriter(fileName, False, Encoding.UTF8)
+				sw = New StreamWriter(fileName, False, encoding)
 				sw.WriteLine(xml)
 				sw.Close()
 			Finally
