@@ -111,10 +111,9 @@ Namespace TruTopsFab
 
                 ' get the serialized object
                 memoryStream.Seek(0, System.IO.SeekOrigin.Begin)
-                ' StreamReader decodes as UTF-8 unless a byte-order mark says otherwise. The
-                ' returned string is therefore read back correctly for UTF-8 and for encodings
-                ' that emit a mark.
-                stringReader = New System.IO.StreamReader(memoryStream)
+                ' StreamReader decodes with the given encoding unless a byte-order mark says
+                ' otherwise.
+                stringReader = New System.IO.StreamReader(memoryStream, encoding)
 
                 Return stringReader.ReadToEnd()
             Finally
@@ -197,10 +196,9 @@ Namespace TruTopsFab
             Dim streamWriter As System.IO.StreamWriter = Nothing
             Try
                 Dim xml As String = Me.Serialize(encoding)
-                ' The file is always written as UTF-8 and overwritten, never appended. The
-                ' encoding argument changes only the string from Serialize, including its
-                ' declaration. WriteLine adds a line break after the document.
-                streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                ' The file is written in the given encoding, the one its declaration names, and
+                ' overwritten, never appended. WriteLine adds a line break after the document.
+                streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
                 streamWriter.WriteLine(xml)
                 streamWriter.Close()
             Finally

@@ -93,9 +93,9 @@ Namespace TruTopsFab
                 Serializer.Serialize(writer, Me)
                 ' The buffer is rewound so the reader sees the whole document from its first byte.
                 ms.Seek(0, SeekOrigin.Begin)
-                ' This StreamReader detects a byte order mark, so UTF-8 or UTF-16 output decodes
-                ' correctly. Bytes without a mark are read as UTF-8.
-                sr = New StreamReader(ms)
+                ' This StreamReader detects a byte order mark. Bytes without a mark are read in
+                ' the given encoding.
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 ' Both readers are released even when serialization throws. Nothing is returned in
@@ -194,7 +194,7 @@ Namespace TruTopsFab
                 Dim xml As String = Serialize(encoding)
                 ' Append is False, so an existing file is overwritten and a missing one is
                 ' created.
-                sr = New StreamWriter(fileName, false, Encoding.UTF8)
+                sr = New StreamWriter(fileName, false, encoding)
                 ' WriteLine adds a line break after the closing root tag. The XML reader accepts
                 ' this trailing whitespace.
                 sr.WriteLine(xml)
@@ -895,7 +895,7 @@ Namespace TruTopsFab
                 Dim writer As XmlWriter = XmlWriter.Create(ms, settings)
                 Serializer.Serialize(writer, Me)
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New StreamReader(ms)
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 If (Not (sr) Is Nothing) Then
@@ -971,7 +971,7 @@ Namespace TruTopsFab
             Dim sr As StreamWriter = Nothing
             Try
                 Dim xml As String = Serialize(encoding)
-                sr = New StreamWriter(fileName, false, Encoding.UTF8)
+                sr = New StreamWriter(fileName, false, encoding)
                 sr.WriteLine(xml)
                 sr.Close()
             Finally
@@ -1328,7 +1328,7 @@ Namespace TruTopsFab
                 Dim writer As XmlWriter = XmlWriter.Create(ms, settings)
                 Serializer.Serialize(writer, Me)
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New StreamReader(ms)
+                sr = New StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 If (Not (sr) Is Nothing) Then
@@ -1404,7 +1404,7 @@ Namespace TruTopsFab
             Dim sr As StreamWriter = Nothing
             Try
                 Dim xml As String = Serialize(encoding)
-                sr = New StreamWriter(fileName, false, Encoding.UTF8)
+                sr = New StreamWriter(fileName, false, encoding)
                 sr.WriteLine(xml)
                 sr.Close()
             Finally
