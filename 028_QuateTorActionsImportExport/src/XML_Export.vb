@@ -213,9 +213,9 @@ Public MustInherit Class XML_Export
 
             'Checkfolder
             Try
-                ' The directory part of the resolved path is created if it does not exist.
-                If Not Directory.Exists(Path.GetDirectoryName(_sFolderPath)) Then
-                    Directory.CreateDirectory(Path.GetDirectoryName(_sFolderPath))
+                ' The resolved folder is created if it does not exist.
+                If Not Directory.Exists(_sFolderPath) Then
+                    Directory.CreateDirectory(_sFolderPath)
                 End If
             Catch ex As Exception
                 ' The cause of the directory failure is replaced by a fixed message.
