@@ -84,6 +84,7 @@ Public MustInherit Class XML_Import
     Public Sub Run(ByVal context As IRunContext, ByVal options As IRunOptions) Implements IAction.Run
         Dim sFilePath As String = String.Empty
         Dim sBackupPath As String = String.Empty
+        Dim bImported As Boolean = False
         Try
             ' Every text setting passes through variable resolution before it is checked, so
             ' the checks apply to the resolved values.
@@ -138,9 +139,11 @@ Public MustInherit Class XML_Import
             If numRows > 0 Then
                 Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
             End If
-            numRows = sqlComm.Read("SELECT TOP(1) * FROM " & sSqlParentChildTable & " WHERE GUID='" & sSqlTaskId & "'", False).Rows.Count
-            If numRows > 0 Then
-                Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
+            If Not sParentChildTable = String.Empty Then
+                numRows = sqlComm.Read("SELECT TOP(1) * FROM " & sSqlParentChildTable & " WHERE GUID='" & sSqlTaskId & "'", False).Rows.Count
+                If numRows > 0 Then
+                    Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
+                End If
             End If
 
             ' The GUID was just shown to be unused, so this returns an empty table with the
@@ -157,18 +160,20 @@ Public MustInherit Class XML_Import
             FillDataTables(sFilePath, sSolrotiaTaksID, metaDataTbl, parentChildTbl)
             sqlComm.Insert(metaDataTbl)
             If Not parentChildTbl Is Nothing Then sqlComm.Insert(parentChildTbl)
+            bImported = True
 
         Catch ex As Exception
             ' Callers receive only the original message, wrapped in an ApplicationException.
             Throw New ApplicationException(ex.Message)
         Finally
-            ' The Finally block runs on both success and failure, so the source file is
-            ' deleted even when the import throws. The backup copy is made only when the
-            ' backup folder exists, and a backup with the same file name is overwritten.
+            ' The Finally block runs on both success and failure. The source file is deleted
+            ' after a successful import, or once a backup copy was made. The backup copy is made
+            ' only when the backup folder exists, and a backup with the same file name is
+            ' overwritten.
             If IO.File.Exists(sFilePath) And IO.Directory.Exists(sBackupPath) Then
                 IO.File.Copy(sFilePath, Path.Combine(sBackupPath, IO.Path.GetFileName(sFilePath)), True)
             End If
-            If IO.File.Exists(sFilePath) Then IO.File.Delete(sFilePath)
+            If IO.File.Exists(sFilePath) And (bImported Or IO.Directory.Exists(sBackupPath)) Then IO.File.Delete(sFilePath)
         End Try
     End Sub
 
