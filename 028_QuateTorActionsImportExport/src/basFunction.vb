@@ -133,7 +133,7 @@ Module basFunction
             If pi.CanWrite Then
                 ' A property whose type is a class outside System is never listed itself. Only its
                 ' settable members are listed, and only when traversing.
-                If Not pi.PropertyType.GetInterfaces.Contains(GetType(Collections.ICollection)) AndAlso Not pi.PropertyType.FullName.StartsWith("System.") Then
+                If Not pi.PropertyType.IsEnum AndAlso Not pi.PropertyType.GetInterfaces.Contains(GetType(Collections.ICollection)) AndAlso Not pi.PropertyType.FullName.StartsWith("System.") Then
                     If traverseSubClasses Then
                         Dim childClasses = PropertiesOfClass(pi.PropertyType, traverseSubClasses)
                         For Each child In childClasses
