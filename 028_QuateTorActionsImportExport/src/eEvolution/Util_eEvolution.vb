@@ -109,7 +109,7 @@ Namespace eEvolution
                 If (node.HasChildNodes AndAlso Not node.IsValue) OrElse Not node.IsNull Then
                     EmptyCollections = False
                 End If
-                If Not node.IsValue AndAlso Not node.HasChildNodes Then
+                If Not node.IsValue AndAlso Not node.HasChildNodes AndAlso node.IsNull Then
                     removeCollections.Add(node)
                 End If
             Next
