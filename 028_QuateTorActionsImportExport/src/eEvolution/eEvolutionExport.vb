@@ -268,7 +268,7 @@ Public Class eEvolutionExport
     Private _XmlFile As String = ""
     <QuateTor.Interfaces.CategoryOrderAttribute("Global_Category_Output", 4),
      DisplayName("Global_XmlFile_DisplayName"),
-     Description("Global_XmlFile_DisplayName"),
+     Description("Global_XmlFile_Description"),
      PropertyOrder(1),
      QuateTor.Interfaces.Required(),
      QuateTor.Interfaces.Variable(False)>
@@ -334,10 +334,10 @@ Public Class eEvolutionExport
             Case AliasSetsUtil.Result.NoAliasSet
                 Throw New System.ApplicationException(My.Resources.Language.Global_Msg_NoAliasSets)
             Case AliasSetsUtil.Result.NoAlias
-                Throw New System.ApplicationException(My.Resources.Language.Global_Msg_AliasSetNotFoundForMetaData)
+                Throw New System.ApplicationException(My.Resources.Language.Global_Msg_AliasSetNotFoundForParentChild)
             Case AliasSetsUtil.Result.AliasSetNotFound
                 '"Die angegebene ALIAS-Set ({0}) konnte nicht gefunden werden."
-                Throw New System.ApplicationException(String.Format(My.Resources.Language.Global_Msg_AliasSetNameNotFoundForMetaData, Split(MetaDataAlias, vbCrLf).First))
+                Throw New System.ApplicationException(String.Format(My.Resources.Language.Global_Msg_AliasSetNameNotFoundForParentChild, Split(ParentChildAlias, vbCrLf).First))
             Case Else
         End Select
 
