@@ -35,7 +35,7 @@ Public Class clsLOGOCAD_CreateInstance
     <Category("GLOBAL_CATEGORY_OUTPUT")>
     <DisplayName("GLOBAL_LOGOCAD")>
     <Description("GLOBAL_LOGOCAD_DESCRIPTION")>
-    <DefaultValue("EPDM")>
+    <DefaultValue("LogoCAD")>
     <RequiredAttribute()>
     <VariableAttribute(True)>
     Public Property LogoCAD As String
