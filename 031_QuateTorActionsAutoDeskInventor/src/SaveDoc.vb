@@ -74,6 +74,7 @@ Implements IAction
 			Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoSolidWorksInVariable, InventorApp))
 		End Try
 
+		Dim blnPrevSilent As Boolean = iApplication.SilentOperation
 		Try
 			Dim varFilePath As String = context.Variable.Resolve(Me.FilePath)
 			Dim iDoc As Inventor.Document = iApplication.ActiveDocument
@@ -96,6 +97,8 @@ Implements IAction
 			' Every failure, including the missing-document check, is rethrown as
 			' ApplicationException carrying the full exception text with stack trace.
 			Throw New ApplicationException(ex.ToString)
+		Finally
+			iApplication.SilentOperation = blnPrevSilent
 		End Try
 
 	End Sub
