@@ -86,14 +86,18 @@ Public Class PrintPdf
       Throw New ApplicationException(String.Format(My.Resources.Language.PrintPdf_Msg_ErrorLoadingFilePrtCfg, sFilePrtCfg))
     End If
 
+    Dim sPrintDocumentPdf As PrintDocumentPdf = Nothing
+    Dim bLoaded As Boolean = False
+
     Try
       ' Objekt PrintDocument
-      Dim sPrintDocumentPdf As New PrintDocumentPdf With {
+      sPrintDocumentPdf = New PrintDocumentPdf With {
         .Context = context
       }
 
       ' PDF-Dokument laden ...
       sPrintDocumentPdf.Load(sFilePdf)
+      bLoaded = True
 
       context.Log(IRunContext.LogLevel.Normal, "Untersuche Dokument.")
 
@@ -111,9 +115,16 @@ Public Class PrintPdf
       sPrintPreparations.Run(sPrintDocumentPdf)
 
       context.Log(IRunContext.LogLevel.Normal, $"Schließe Dokument '{sFilePdf}'.")
+      bLoaded = False
       sPrintDocumentPdf.Close()
 
     Catch ex As Exception
+      If bLoaded Then
+        Try
+          sPrintDocumentPdf.Close()
+        Catch
+        End Try
+      End If
       ' Every failure after the configuration loads, including a bad copy count, surfaces as
       ' this one message, with the cause kept as the inner exception.
       Throw New ApplicationException(My.Resources.Language.PrintPdf_Msg_ErrorRunPrint, ex)
