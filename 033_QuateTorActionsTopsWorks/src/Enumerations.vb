@@ -220,7 +220,7 @@ Module Enumerations
 
 		' Leichte Warnings
 		<Description("TopsWorksWarnings_PrefferedToolGroupNotAvailable_Description")>
-		PrefferedToolGroupNotAvailable = &H7FE
+		PrefferedToolGroupNotAvailable = &H800
 		'1st ToolGroup
 		<Description("TopsWorksWarnings_BendAllowanceIsReadOnly_Description")>
 		BendAllowanceIsReadOnly = &H1000
@@ -238,7 +238,7 @@ Module Enumerations
 
 	''' <summary>
 	''' Writes one heading line, then one indented line per set bit, in the order of the checks
-	''' below rather than numeric order. Bits with no check, such as &amp;H800, produce no line.
+	''' below rather than numeric order. Bits with no check, such as &amp;H10000, produce no line.
 	''' Example: Warnings = &amp;H1001 logs the heading, the OneOrMoreBendsWithoutToPsBend4Attribute
 	''' text and the BendAllowanceIsReadOnly text.
 	''' </summary>
