@@ -267,17 +267,20 @@ Public Class TopsWorks
 		Try
 			' Registry64 reads the 64-bit view of HKEY_CLASSES_ROOT even when this process
 			' runs as 32-bit.
-			Dim Reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.ClassesRoot, Microsoft.Win32.RegistryView.Registry64)
-			Dim GuidsReg As Microsoft.Win32.RegistryKey = Reg.OpenSubKey(Key)
+			Using Reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.ClassesRoot, Microsoft.Win32.RegistryView.Registry64)
+			Using GuidsReg As Microsoft.Win32.RegistryKey = Reg.OpenSubKey(Key)
 			Dim Subs As String() = GuidsReg.GetSubKeyNames()
 			Array.Sort(Subs)
-			Dim GuidReg As Microsoft.Win32.RegistryKey = Reg.OpenSubKey(Key & "\" & Subs(Subs.Length - 1), False)
+			Using GuidReg As Microsoft.Win32.RegistryKey = Reg.OpenSubKey(Key & "\" & Subs(Subs.Length - 1), False)
 			Dim CodeBase As String = CType(GuidReg.GetValue("CodeBase"), String)
 			GuidsReg.Close()
 			GuidReg.Close()
 			' CodeBase is a file URI. Dropping the prefix leaves a local path with forward
 			' slashes, which File.Exists accepts.
 			ReturnValue = CodeBase.Replace("file:///", "")
+			End Using
+			End Using
+			End Using
 		Catch ex As Exception
 			ReturnValue = ""
 		End Try
