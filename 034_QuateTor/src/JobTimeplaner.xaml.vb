@@ -80,7 +80,7 @@ Partial Public Class JobTimeplaner
             'Zeitplannung
             CheckBoxTimeplanner.IsChecked = True
 
-            For Each item As ScheduleView.Appointment In myscheduleview.AppointmentsSource
+            For Each item As ScheduleView.Appointment In myscheduleview.AppointmentsSource.Cast(Of ScheduleView.Appointment)().ToList()
 
                 myscheduleview.Remove(item)
 
@@ -201,10 +201,13 @@ Partial Public Class JobTimeplaner
                 myJob.DayList.Add(ConvertAppointmentToDateandStartEnd(appointment.Start, appointment.End))
 
             Next
-            ' A plan with no slots gets a one-hour slot from now. This keeps DayList non-empty, so
+            ' A plan with no slots gets a slot from now of up to one hour, ending the same day. This keeps DayList non-empty, so
             ' the job reopens in planner mode rather than falling back to time-span mode.
             If counterStartEnd = 0 Then
-                myJob.DayList.Add(ConvertAppointmentToDateandStartEnd(Date.Now, Date.Now + (New TimeSpan(1, 0, 0))))
+                Dim nowTime As Date = Date.Now
+                Dim endTime As Date = nowTime + (New TimeSpan(1, 0, 0))
+                If endTime.Date <> nowTime.Date Then endTime = nowTime.Date.AddDays(1).AddTicks(-1)
+                myJob.DayList.Add(ConvertAppointmentToDateandStartEnd(nowTime, endTime))
             End If
 
         End If
