@@ -73,10 +73,12 @@ Namespace JobTimer
                     Result = New Date(Result.Year, Result.Month, Result.Day, 0, 0, 0).AddDays(1)
                 End If
                 '
+                Dim searchFrom As Date = Result
                 Result = GetNextTimer(Result)
-                ' A result more than ten years past the current year stops the search. Otherwise a
-                ' timer whose windows never match a run would loop forever.
-                If Not Result.Equals(Date.MinValue) AndAlso (Result.Year - Now.Year <= 10) Then
+                ' A result more than ten years past the current year, or one that does not move
+                ' forward, stops the search. Otherwise a timer whose windows never match a run
+                ' would loop forever.
+                If Not Result.Equals(Date.MinValue) AndAlso Result >= searchFrom AndAlso (Result.Year - Now.Year <= 10) Then
                 Else
                     Return Date.MinValue
                 End If
@@ -109,7 +111,7 @@ Namespace JobTimer
                         ' the result is 08:30 + 15 = 08:45.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Double = dteDiff Mod Me.Every
+                        Dim dteDivides As Double = ((dteDiff Mod Me.Every) + Me.Every) Mod Me.Every
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every)
                     End If
@@ -122,7 +124,7 @@ Namespace JobTimer
                         ' 120 minutes = 10:30.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Long = dteDiff Mod (Me.Every * 60)
+                        Dim dteDivides As Long = ((dteDiff Mod (Me.Every * 60)) + Me.Every * 60) Mod (Me.Every * 60)
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every * 60)
                     End If
@@ -135,7 +137,7 @@ Namespace JobTimer
                         ' day 2 22:00 + 1440 minutes = day 3 22:00.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Long = dteDiff Mod (Me.Every * 60 * 24)
+                        Dim dteDivides As Long = ((dteDiff Mod (Me.Every * 60 * 24)) + Me.Every * 60 * 24) Mod (Me.Every * 60 * 24)
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every * 60 * 24)
                     End If
@@ -292,8 +294,7 @@ Namespace JobTimer
         End Function
 
         ''' <summary>
-        ''' Writes either Timer or Timeframes, never both. When windows exist, Starttime, Every,
-        ''' Repeat, Parameter and Machine are not stored and read back as their defaults.
+        ''' Always writes Timer, and also writes Timeframes when windows exist.
         ''' </summary>
         Public Function WriteXml() As String
             Dim xmlDoc As New System.Xml.XmlDocument
@@ -306,15 +307,14 @@ Namespace JobTimer
             xmlDoc.AppendChild(xmlRootElement)
             '
             Try
-                If Me.DayList.Count = 0 Then
-                    newXmlChild = xmlDoc.CreateElement("Timer")
-                    newXmlChild.SetAttribute("Starttime", Me.Starttime.ToString(System.Globalization.CultureInfo.InvariantCulture))
-                    newXmlChild.SetAttribute("Every", Me.Every.ToString)
-                    newXmlChild.SetAttribute("Repeat", CInt(Me.Repeat).ToString)
-                    newXmlChild.SetAttribute("Parameter", Me.Parameter)
-                    newXmlChild.SetAttribute("Machine", Me.Machine)
-                    xmlRootElement.AppendChild(newXmlChild)
-                Else
+                newXmlChild = xmlDoc.CreateElement("Timer")
+                newXmlChild.SetAttribute("Starttime", Me.Starttime.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                newXmlChild.SetAttribute("Every", Me.Every.ToString)
+                newXmlChild.SetAttribute("Repeat", CInt(Me.Repeat).ToString)
+                newXmlChild.SetAttribute("Parameter", Me.Parameter)
+                newXmlChild.SetAttribute("Machine", Me.Machine)
+                xmlRootElement.AppendChild(newXmlChild)
+                If Me.DayList.Count > 0 Then
                     Dim timeframeChild As System.Xml.XmlElement = xmlDoc.CreateElement("Timeframes")
                     For Each myTf As StartEnd In Me.DayList
                         newXmlChild = xmlDoc.CreateElement("Timeframe")
