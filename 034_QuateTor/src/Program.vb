@@ -22,12 +22,14 @@ Module Program
                 ShowStartWindow()
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "QuateTor Server", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             ' A failure while logging is ignored so it does not hide the original error.
             Try
                 QuateTor.Utils.Log(QuateTor.Interfaces.IRunContext.LogLevel.ERROR, "ERROR", ex)
             Catch
             End Try
+            If Not (args.Length > 0 AndAlso args(0).ToUpper = "SERVICE") Then
+                MessageBox.Show(ex.Message, "QuateTor Server", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End If
         End Try
     End Sub
 
