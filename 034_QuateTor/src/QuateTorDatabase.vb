@@ -133,6 +133,8 @@ Public Class QuateTorDatabase
                     End If
                 End If
             Catch ex As Exception
+                paramValue = defaultValue
+                Utils.Log(IRunContext.LogLevel.Warning, "GetConfigValue Error", ex)
 
             Finally
                 If Connection IsNot Nothing Then
@@ -205,6 +207,7 @@ Public Class QuateTorDatabase
                     End If
                 End Using
             Catch ex As Exception
+                Utils.Log(IRunContext.LogLevel.Warning, "SetConfigValue Error", ex)
             Finally
                 If Connection IsNot Nothing Then
                     Try
