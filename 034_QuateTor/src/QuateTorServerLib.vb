@@ -823,8 +823,8 @@ SetStopped:
         ' Polling is spread over ten ticks. Each tick adds a tenth of ProgressMaximum, and only
         ' the tick that finds Progress equal to ProgressMaximum queries the database. With the
         ' default 4000 the step is 400 and the tick 400 ms, so a query happens about every 4 s.
-        If Progress <> ProgressMaximum Then
-            Progress += CInt(ProgressMaximum / 10)
+        If Progress < ProgressMaximum Then
+            Progress = Math.Min(Progress + CInt(ProgressMaximum / 10), ProgressMaximum)
             GoTo SetTimerEnable
         End If
 
@@ -1227,6 +1227,8 @@ SetTimerEnable:
             Utils.Log(LogLevel.Error, String.Format(My.Resources.Language.Error_JobHasNotLoadedActions, jobFileName), Nothing)
             ServerErrors += 1
             CloseJob(jobParams, False)
+            _jobToDispose = Job
+            Job = Nothing
             Return 3
         End If
 
@@ -1374,11 +1376,10 @@ SetTimerEnable:
     ''' <returns></returns>
     Private Function DeleteJobDir(ByVal jobDir As String) As Boolean
         ' Returns False when deletion fails; CloseJob ignores the result.
-        Dim dirInfo As New DirectoryInfo(jobDir)
-
         Try
+            Dim dirInfo As New DirectoryInfo(jobDir)
             If dirInfo.Exists Then
-                For Each oneFile In dirInfo.GetFiles
+                For Each oneFile In dirInfo.GetFiles("*", SearchOption.AllDirectories)
                     ' Attributes are reset because Delete(True) refuses read-only files.
                     oneFile.Attributes = FileAttributes.Normal
                 Next
@@ -1677,8 +1678,8 @@ SetTimerEnable:
                               ByVal logfile As String) As Boolean
         ' Sender and SMTP server are required. User and password may be empty, and the port
         ' defaults to 25.
-        Dim client As SmtpClient
-        Dim mail As MailMessage
+        Dim client As SmtpClient = Nothing
+        Dim mail As MailMessage = Nothing
 
         Dim mailSender As String = ""
         Dim smtpServer As String = ""
@@ -1753,6 +1754,9 @@ SetTimerEnable:
             WriteEmailLog("Fehler beim Emailversand: " & e.Message, tabCount, jobDir)
             ' Any failure, including a non-numeric MAIL_SMTP_PORT, ends here with False.
             Return False
+        Finally
+            If mail IsNot Nothing Then mail.Dispose()
+            If client IsNot Nothing Then client.Dispose()
         End Try
 
         WriteEmailLog("Ende - OK ", tabCount, jobDir)
