@@ -47,17 +47,19 @@ Partial Public Class StartWindow
         ' Matches services whose path contains this executable's file name and whose state is
         ' anything but Stopped. A starting or paused service therefore also prevents a second
         ' server.
-        Dim searcher As New ManagementObjectSearcher(
+        Using searcher As New ManagementObjectSearcher(
             $"SELECT * FROM Win32_Service WHERE PathName LIKE '%{asmName }%' AND State<>'Stopped'")
-        Dim collection As ManagementObjectCollection = searcher.Get()
-        If collection.Count = 0 Then
-            ' Ok stays False when the server could not be started.
-            If Not _libVm.StartServerOnce Then
-                Return
-            End If
-        Else
-            _libVm.Message = $"{My.Resources.Language.Msg_Status_Stop} - {My.Resources.Language.Msg_ServiveRunning}"
-        End If
+            Using collection As ManagementObjectCollection = searcher.Get()
+                If collection.Count = 0 Then
+                    ' Ok stays False when the server could not be started.
+                    If Not _libVm.StartServerOnce Then
+                        Return
+                    End If
+                Else
+                    _libVm.Message = $"{My.Resources.Language.Msg_Status_Stop} - {My.Resources.Language.Msg_ServiveRunning}"
+                End If
+            End Using
+        End Using
         Ok = True
     End Sub
 
