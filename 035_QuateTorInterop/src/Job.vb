@@ -58,6 +58,7 @@ Public Class Job
             QuateTorLib.Initialize(quiet, pathToQuateTorLib)
 
             _job = QuateTorLib.NewJob()
+            AddEvents()
         Catch ex As Exception
             If (quiet) Then
                 Throw New Exception("Fehler bei der Initialisierung der QuateTor", ex)
@@ -165,6 +166,7 @@ Public Class Job
             If _job IsNot Nothing Then
                 _job.Dispose()
                 RemoveEvents()
+                _job = Nothing
             End If
 
             _job = QuateTorLib.JobFile.Load([file], withMessage)
@@ -178,6 +180,7 @@ Public Class Job
             If _job IsNot Nothing Then
                 _job.Dispose()
                 RemoveEvents()
+                _job = Nothing
             End If
 
             _job = QuateTorLib.JobFile.LoadXml(xml, withMessage)
