@@ -114,7 +114,7 @@ Public Class QuateTorLib
             _appSettings = Nothing
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
