@@ -64,7 +64,7 @@ Public Class WebServiceRequest
             End If
 
             sendTask = connection.Client.SendAsync(httpRequestMessage)
-            sendTask.Wait()
+            sendTask.GetAwaiter().GetResult()
 
         Catch ex As HttpRequestException
             'example: requestString nicht erreichbar!
