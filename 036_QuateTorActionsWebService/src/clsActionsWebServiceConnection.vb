@@ -329,6 +329,7 @@ Public Class clsActionsWebServiceConnection
 
             If Not result Then
                 context.Log(IRunContext.LogLevel.Error, token)
+                client.Dispose()
                 Throw New ApplicationException(token)
             End If
         ElseIf AuthorizationType = WebServiceConnection.eAuthorization.NTLM Then
