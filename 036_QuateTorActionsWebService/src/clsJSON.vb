@@ -31,6 +31,8 @@ Public Class clsJSON
     End Sub
 
     Public Sub New()
+        'Create new empty JSON Document
+        moJSONDoc = New JObject
     End Sub
 
     '*******************************************************************************
