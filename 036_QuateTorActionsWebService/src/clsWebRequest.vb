@@ -167,7 +167,7 @@ Public Class clsWebRequest
                     httpResponse = Await oHttpClient.PostAsync(mstRequestOptions.URL, oHttpContent).ConfigureAwait(False)
 
                 Case eMethod.PUT
-                    Dim oHttpContent As HttpContent = New StringContent(mstRequestOptions.PayLoad)
+                    Dim oHttpContent As HttpContent = New StringContent(mstRequestOptions.PayLoad, System.Text.Encoding.UTF8, strContentType)
 
                     httpResponse = Await oHttpClient.PutAsync(mstRequestOptions.URL, oHttpContent).ConfigureAwait(False)
 
