@@ -366,7 +366,7 @@ Partial Public Class ActionsConfiguration
     Next
 
     If (Me._rowIndexOfItemUnderMouseToDrop <> -1) Then
-      If (e.Effect = DragDropEffects.Move) Then
+      If (e.Effect = DragDropEffects.Move) AndAlso e.Data.GetDataPresent(GetType(Int32)) Then
         Dim rowIndexFromMouseDown As Integer = CInt(e.Data.GetData(GetType(Int32)))
 
         Dim item = CType(Me._bs(rowIndexFromMouseDown), ActionItem)
