@@ -224,6 +224,8 @@ Public Class AdminForm
             AndAlso OptionsForm.DatasourceChanged Then
             ' start initialisation all components, because maybe completele new DB selected
             ' reset db and relogin
+            _changedList.Clear()
+            _deletedList.Clear()
             ViewBoxSettings.Initialize()
             AdminProtection.Clear()
 
@@ -1951,7 +1953,8 @@ Public Class AdminForm
                             MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                             ' restore old value 
-                            eNew.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, eNew.OldValue)
+                            eNew.ChangedItem.PropertyDescriptor.SetValue(MembersConfiguration1.SelectedObject, eNew.OldValue)
+                            atSources.SelectedNode.Text = CStr(eNew.OldValue)
                             MembersConfiguration1.Refresh()
                         Else
                             atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
@@ -2063,7 +2066,7 @@ Public Class AdminForm
                             MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                             ' restore old value 
-                            eNew.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, eNew.OldValue)
+                            eNew.ChangedItem.PropertyDescriptor.SetValue(StructuredConfiguration1.SelectedObject, eNew.OldValue)
                             atSources.SelectedNode.Text = CStr(eNew.OldValue)
                             StructuredConfiguration1.Refresh()
                         Else
