@@ -61,6 +61,8 @@ Public Class Members
                 ' in either order hides the assigned entries from it.
                 ListItemsRefresh()
             End If
+            ' Rebuild the all-entries list so entries hidden for an earlier selection return.
+            AllItems = _allItems
         End Set
     End Property
 
