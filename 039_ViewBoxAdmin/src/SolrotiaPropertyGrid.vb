@@ -19,6 +19,9 @@ Public Class SolrotiaPropertyGrid : Inherits SolrotiaPropertyGridTab
             Return _selectedObject
         End Get
         Set(ByVal value As Object)
+            If TypeOf _selectedObject Is INotifyPropertyChanged Then
+                RemoveHandler CType(_selectedObject, INotifyPropertyChanged).PropertyChanged, New PropertyChangedEventHandler(AddressOf OnNotifyPropertyChanged)
+            End If
             _selectedObject = value
             If value Is Nothing Then
                 MyBase.SelectedObject = Nothing
