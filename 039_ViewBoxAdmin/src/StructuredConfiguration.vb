@@ -140,7 +140,7 @@ Public Class StructuredConfiguration
                     ic = Me.DgvClasses1.Columns.Add(New DevComponents.DotNetBar.Controls.DataGridViewButtonXColumn() With {.HeaderText = cls.Name, _
                                                                                                                            .Frozen = cls.IsMainClass,
                                                                                                                            .SortMode = DataGridViewColumnSortMode.NotSortable,
-                                                                                                                           .TextAlignment = Me.Left,
+                                                                                                                           .TextAlignment = DevComponents.DotNetBar.eButtonTextAlignment.Left,
                                                                                                                            .ImagePosition = DevComponents.DotNetBar.eImagePosition.Left,
                                                                                                                            .UseColumnTextForButtonValue = False,
                                                                                                                            .Style = DevComponents.DotNetBar.eDotNetBarStyle.StyleManagerControlled,
@@ -502,6 +502,7 @@ Public Class StructuredConfiguration
                         End If
                         Me.cmsDeleteClass.Text = String.Format(My.Resources.Language.StructuredConfiguration_Msg_DeleteClass, String.Format("'{0}'", DgvClasses1.Columns(info.ColumnIndex).HeaderText))
                         Me.cmsDeleteClass.Enabled = True
+                        Me.cmsDeleteClass.Tag = clss
                     End If
                 End If
             End If
@@ -510,7 +511,7 @@ Public Class StructuredConfiguration
             If info.Type = DataGridViewHitTestType.Cell AndAlso info.RowIndex > 0 AndAlso info.ColumnIndex > -1 AndAlso Not DgvClasses1.Rows(info.RowIndex).IsNewRow AndAlso TypeOf DgvClasses1.Columns(info.ColumnIndex).Tag Is StructuredClassItem Then
                 Me.cmsSelectField.Enabled = True
                 Me.cmsDeleteField.Enabled = True
-                Dim col As String = DgvClasses1.SelectedCells(0).Value.ToString
+                Dim col As String = Convert.ToString(DgvClasses1.SelectedCells(0).Value)
                 ' An empty cell has nothing to clear, so the delete entry stays disabled.
                 If String.IsNullOrEmpty(col) Then
                     Me.cmsDeleteField.Text = String.Format(My.Resources.Language.StructuredConfiguration_Msg_DeleteField, "").Replace("  ", " ")
@@ -559,7 +560,7 @@ Public Class StructuredConfiguration
                         Dim b As DevComponents.DotNetBar.Controls.DataGridViewButtonXColumn = New DevComponents.DotNetBar.Controls.DataGridViewButtonXColumn() With {.HeaderText = cls.Name, _
                                                                                                                                .Frozen = cls.IsMainClass,
                                                                                                                                .SortMode = DataGridViewColumnSortMode.NotSortable,
-                                                                                                                               .TextAlignment = Me.Left,
+                                                                                                                               .TextAlignment = DevComponents.DotNetBar.eButtonTextAlignment.Left,
                                                                                                                                .ImagePosition = DevComponents.DotNetBar.eImagePosition.Left,
                                                                                                                                .UseColumnTextForButtonValue = False,
                                                                                                                                .Style = DevComponents.DotNetBar.eDotNetBarStyle.StyleManagerControlled,
@@ -607,10 +608,10 @@ Public Class StructuredConfiguration
         Dim mc As StructuredClass = TryCast(Me.SelectedObject, StructuredClass)
         If mc Is Nothing Then Exit Sub
         If MsgBox(My.Resources.Language.StructuredConfiguration_Msg_DeleteClassQuestion, MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, My.Resources.Language.StructuredConfiguration_Msg_DeleteClass) = MsgBoxResult.Yes Then
-            ' The class is taken from the current cell's column. The Tag match then finds the grid
-            ' column to remove.
+            ' The class is taken from the menu's Tag, or from the current cell's column for the
+            ' toolbar. The Tag match then finds the grid column to remove.
             Dim ind = Me.DgvClasses1.CurrentCell.ColumnIndex
-            Dim cls As StructuredClassItem = TryCast(DgvClasses1.Columns(ind).Tag, StructuredClassItem)
+            Dim cls As StructuredClassItem = If(sender Is cmsDeleteClass, TryCast(cmsDeleteClass.Tag, StructuredClassItem), TryCast(DgvClasses1.Columns(ind).Tag, StructuredClassItem))
             Dim col As DataGridViewColumn = DgvClasses1.Columns.Cast(Of Object).Where(Function(c) c.tag Is cls).FirstOrDefault
             If col IsNot Nothing Then DgvClasses1.Columns.Remove(col)
             mc.Classes.Remove(cls)
@@ -956,7 +957,7 @@ Public Class StructuredConfiguration
         ' -1 means the pointer never found a valid target during this drag, so the order is left
         ' untouched.
         If (Me._rowIndexOfItemUnderMouseToDrop <> -1) Then
-            If (e.Effect = DragDropEffects.Move) Then
+            If (e.Effect = DragDropEffects.Move) AndAlso e.Data.GetDataPresent(GetType(Integer)) Then
                 ' Zeile ermitteln, die gezogen wurde.
                 Dim rowIndexFromMouseDown As Integer = CInt(e.Data.GetData(GetType(Integer)))
                 Dim dv As DataView = TryCast(Me.DgvClasses1.DataSource, DataView)
