@@ -29,8 +29,7 @@ Public Class DatatableToCsv
 
         Dim myDataTable As Data.DataTable
         Try
-            ' A variable holding Nothing passes this cast, so only a value of another type is
-            ' reported here.
+            ' A variable holding Nothing passes this cast, so it is checked separately below.
             myDataTable = CType(context.Variable.[Get](Me.Datatable), Data.DataTable)
         Catch ex As Exception
             Throw New ApplicationException(String.Format(My.Resources.Language.DatatableToCsv_Msg_NoResultlistInVariable, Me.Datatable))
@@ -44,6 +43,9 @@ Public Class DatatableToCsv
 
         If Me.Delimiter Is Nothing OrElse Me.Delimiter.Length = 0 Then
             Throw New ApplicationException(My.Resources.Language.DatatableToCsv_Msg_NoDelimiter)
+        End If
+        If myDataTable Is Nothing Then
+            Throw New ApplicationException(String.Format(My.Resources.Language.DatatableToCsv_Msg_NoResultlistInVariable, Me.Datatable))
         End If
 
         Dim mVariable As Interfaces.IVariable = context.Variable
