@@ -174,15 +174,14 @@ Public Class GetFiles
     Private Sub GetFilesRecursive(ByVal dir As System.IO.DirectoryInfo, ByVal searchPattern As String, ByVal subDirectory As Boolean, ByVal hidden As Boolean, ByVal filenames As Boolean, ByVal files As List(Of String))
         Dim mList As New List(Of String)
         Try
-            ' Each ';'-separated pattern is searched separately and there is no duplicate
-            ' check. A file matching two patterns, for example "a.txt" with "*.txt;*.*", is
-            ' listed twice.
+            ' Each ';'-separated pattern is searched separately. A file matching two patterns,
+            ' for example "a.txt" with "*.txt;*.*", is listed only once.
             Dim strF() As String = Split(searchPattern, ";")
             For Each strSingle As String In strF
                 For Each f As System.IO.FileInfo In dir.GetFiles(strSingle, IO.SearchOption.TopDirectoryOnly)
                     ' An error while checking one file skips only that file.
                     Try
-                        Dim mAdd As Boolean = True
+                        Dim mAdd As Boolean = Not mList.Contains(If(filenames, f.Name, f.FullName))
                         ' This hides hidden files only. Hidden subfolders are still searched
                         ' below.
                         If (hidden = False) AndAlso (f.Attributes And IO.FileAttributes.Hidden) > 0 Then
