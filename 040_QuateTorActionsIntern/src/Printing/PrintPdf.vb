@@ -94,7 +94,7 @@ Public Class PrintPdf
     Private _a1Scaling As String = DinA1
     Private _a2Scaling As String = DinA2
     Private _a3Scaling As String = DinA3
-    Private _a4Scaling As String = DinA3
+    Private _a4Scaling As String = DinA4
 
     Private _a0PrinterName As String
     Private _a1PrinterName As String
@@ -880,6 +880,8 @@ Public Class PrintPdf
             End If
 
             tempPdfFile.Save(tempFile)
+            pdfSharpPrintVersion.Dispose()
+            tempPdfFile.Dispose()
             ' From here on the job refers to the temporary scaled copy.
             printjob.Filepath = tempFile
         Next
