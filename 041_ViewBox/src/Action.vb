@@ -141,7 +141,7 @@ Public Class Action
                 ' GetPathRoot gives "" for a relative path and "\" for a path without a drive.
                 ' A length of 1 or less is resolved against the application directory, e.g.
                 ' "Jobs\a.job" becomes "<app dir>\Jobs\a.job".
-                If path.Length <= 1 Then filename = IO.Path.GetFullPath(IO.Path.Combine(My.Application.Info.DirectoryPath, filename))
+                If path.Length <= 1 Then filename = IO.Path.GetFullPath(IO.Path.Combine(My.Application.Info.DirectoryPath, If(path = "\", filename.TrimStart("\"c, "/"c), filename)))
                 If IO.File.Exists(filename) = False Then
 
                     MsgBox(String.Format(Language.Msg_ExecutingJob_JobNotFound, filename), MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, Language.Global_Title)
