@@ -718,6 +718,7 @@ Public Class ConnectedClass
             ' positions. An Order past the end appends the column.
             For Each col As Column In columnsZeroIndex
                 Dim ix = col.Order
+                If ix = -1 Then Continue For
                 If ix >= _columns.List.Count Then
                     _columns.List.Add(col)
                 Else
@@ -728,7 +729,7 @@ Public Class ConnectedClass
             For Each col In _columns.List
                 col.Order = _columns.List.IndexOf(col)
             Next
-            For Each col In (From c In _columns.List Where c.Order = -1).ToList
+            For Each col In (From c In columnsZeroIndex Where c.Order = -1).ToList
                 _columns.List.Add(col)
             Next
         End If
