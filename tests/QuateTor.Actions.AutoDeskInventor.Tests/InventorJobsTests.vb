@@ -23,7 +23,7 @@ Public Class InventorJobsTests
         Assert.Equal("part A", File.ReadAllText(copy))
         Assert.Equal("part A", File.ReadAllText(part))
         Assert.Equal(part, app.ActiveDocument.FullFileName)
-        Assert.True(app.SilentOperation)
+        Assert.False(app.SilentOperation)
     End Sub
 
     <Fact>

@@ -39,6 +39,19 @@ Public Class DataTests
         Assert.Equal({order, order}, Rows("ParentChild", task).Rows.Cast(Of DataRow).Select(Function(r) r("DPSGUIDParent")))
     End Sub
 
+    ''' <summary>Alias lines match placeholders, attributes and text children in any letter case.</summary>
+    <Fact>
+    Public Sub XmlImportAliasesInOtherLetterCase()
+        Dim file = XmlFile(<Order Name="A-1"><Code>S-1</Code></Order>)
+        Dim task = Guid.NewGuid.ToString
+        Dim run As New BetaJob(DatasourceStep(),
+                               Act("XmlImport", "XmlFile", file, "DpsTaskId", task, "Datasource", "%DS%",
+                                   "MetaDataAlias", String.Join(vbCrLf, "{nodename}", "{NODEPOSITION}", "name", "CODE")))
+        Assert.Null(run.Error)
+        Dim row = Rows("MetaData", task).Rows.Cast(Of DataRow).Single
+        Assert.Equal("Order|1|A-1|S-1", String.Join("|", Enumerable.Range(1, 4).Select(Function(i) row($"Attribute{i:00}").ToString)))
+    End Sub
+
     ''' <summary>A model tree imported from XML comes out as CADFeature objects with their children.</summary>
     <Fact>
     Public Sub XmlImportThenCADFeatureExport()

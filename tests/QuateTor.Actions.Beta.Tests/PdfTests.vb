@@ -51,4 +51,15 @@ Public Class PdfTests
         Assert.Equal({"595x842:True", "842x1191:True"}, Pages(under))
     End Sub
 
+    ''' <summary>A relative target is written beside the job file, as the source and mask are read from there.</summary>
+    <Fact>
+    Public Sub StampPdfWritesARelativeTargetBesideTheJob()
+        Dim dir = TempDir()
+        MakePdf(Path.Combine(dir, "drawing.pdf"), False, 595, 842)
+        MakePdf(Path.Combine(dir, "frames.pdf"), True, 595, 842)
+        Dim run As New BetaJob(Load(dir, Act("StampPDF", "SourcePDF", "drawing.pdf", "MaskPDF", "frames.pdf", "TargetPdf", "stamped.pdf")))
+        Assert.Null(run.Error)
+        Assert.Equal({"595x842:True"}, Pages(Path.Combine(dir, "stamped.pdf")))
+    End Sub
+
 End Class

@@ -39,6 +39,10 @@ Public Class FileJobsTests
         Assert.Equal(False, run.Var("%E%"))
         Assert.Null(run.Var("%S%"))
         Assert.Equal("Es wurde kein Dateipfad angegeben.", New JobRun(Act("FileInfo", "FileExists", "%E%")).Error)
+        ' a path variable that is empty gives an empty folder
+        run = New JobRun(New Dictionary(Of String, Object) From {{"P", ""}}, Act("FileInfo", "FilePath", "%P%", "FolderPath", "%D%"))
+        Assert.Null(run.Error)
+        Assert.Equal("", run.Var("%D%"))
     End Sub
 
     <Fact>

@@ -26,6 +26,7 @@ Public Class FlowJobsTests
         ' 9 < 10 as numbers, where the texts would compare the other way
         Assert.Equal("klein", job("9").Var("%R%"))
         Assert.Equal("Wert 1 ist keine Zahl.", job("zwölf").Error)
+        Assert.Equal("Like geht nur mit Zeichenketten (1).", New JobRun(Act("IfThenElse", "Art", 1, "Wert1", "12", "Vergleichsoperator", "Like", "Wert2", "12")).Error)
     End Sub
 
     ''' <summary>SelectCase hands its value to its Case branches, which compare it as a number by their operator.</summary>
@@ -129,6 +130,13 @@ Public Class FlowJobsTests
         Assert.Equal(42, run.Var("%CS%"))
         Assert.Equal("Fehler im Skript.", New JobRun(Act("RunScriptRoslyn", "FilePath", Path.Combine(dir, "c.vb"))).Error)
         Assert.Equal("Die Methode 'Missing' existiert nicht.", New JobRun(Act("RunScriptRoslyn", "FilePath", Path.Combine(dir, "a.vb"), "ClassSub", "Missing")).Error)
+        ' a script edited only in non-ASCII text runs as edited
+        Dim script = Function(text As String) "Public Class ScriptClass" & vbLf & "  Public Sub Run(context As IRunContext, options As IRunOptions)" & vbLf &
+                                              "    context.Variable.Set(""%U%"", """ & text & """)" & vbLf & "  End Sub" & vbLf & "End Class"
+        File.WriteAllText(Path.Combine(dir, "d.vb"), script("ä"))
+        Assert.Equal("ä", New JobRun(Act("RunScriptRoslyn", "FilePath", Path.Combine(dir, "d.vb"))).Var("%U%"))
+        File.WriteAllText(Path.Combine(dir, "d.vb"), script("ö"))
+        Assert.Equal("ö", New JobRun(Act("RunScriptRoslyn", "FilePath", Path.Combine(dir, "d.vb"))).Var("%U%"))
     End Sub
 
     <Fact>

@@ -79,12 +79,13 @@ Public Class DatabaseJobsTests
         Assert.Equal(2, ok.Var("C"))
         Assert.Equal("five", ok.Var("R"))
         Assert.Equal("3", read("Column name", "2").Var("R"))
+        Assert.Equal("3", read("column name", "2").Var("R"))
         Assert.Equal(5, read("1", "Nr").Var("R"))
-        Assert.Null(read("1", "NoSuchColumn").Var("R"))
+        Assert.NotNull(read("1", "NoSuchColumn").Error)
         Assert.Equal("The row must be a whole number.", read("1.5", "1").Error.Message)
-        Assert.Equal("The row index 1 is not below the row count 1.", read("2", "1").Error.Message)
-        Assert.Equal("The row must be greater than zero (-1).", read("0", "1").Error.Message)
-        Assert.Equal("The column index 2 is not below the column count 2.", read("1", "3").Error.Message)
+        Assert.Equal("The row index 2 is not below the row count 1.", read("2", "1").Error.Message)
+        Assert.Equal("The row must be greater than zero (0).", read("0", "1").Error.Message)
+        Assert.Equal("The column index 3 is not below the column count 2.", read("1", "3").Error.Message)
         Assert.Equal("The column must be a number or a name in quotes.", read("1", """a""b""").Error.Message)
     End Sub
 

@@ -47,6 +47,17 @@ Public Class DraftSightJobsTests
     End Sub
 
     <Fact>
+    Public Sub ClosingANamedUnsavedDocumentWithoutUnsavedKeepsItOpen()
+        Dim dir = TempDir(), drawing = Path.Combine(dir, "plan.dwg"), script = Path.Combine(dir, "s.scr")
+        File.WriteAllText(drawing, "SHEET Layout1")
+        File.WriteAllText(script, "LINE 0,0 400,250")
+        Dim run As New JobRun(DS("OpenDraftSight"), DS("OpenDraftSightDocument", "DocumentPath", drawing), DS("RunDraftSightScript", "ScriptPath", script),
+                              DS("CloseDraftSightDocument", "File", drawing, "IncludeUnsaved", False))
+        Assert.Null(run.Error)
+        Assert.Single(CType(CType(run.Var("DraftSight"), Global.DraftSight.Interop.dsAutomation.Application).GetDocuments(), Object()))
+    End Sub
+
+    <Fact>
     Public Sub GetOpenDraftSightNeedsRunningProgram()
         Assert.Equal("Auf diesem System ist kein DraftSight vorhanden.", New JobRun(DS("GetOpenDraftSight")).Error)
         Dim exe = Path.Combine(TempDir(), "DraftSight")

@@ -57,11 +57,14 @@ Public Class ImportExportJobsTests
             Ie("CsvImport", "Datasource", "%DS%", "DpsTaskId", "T2", "CsvFile", "parts.csv", "TextEncoding", "Utf8WithoutBom", "ParentChildAlias", "Qty"),
             Ie("Sorter", "SqlServer", Server, "SqlDatabase", DbJob.Database, "SqlUser", "sa", "SqlPassword", "x", "SolrotiaTaskId", "T1"),
             Ie("PdmpXmlExport", "Datasource", "%DS%", "DpsTaskId", "T1", "MetaDataAlias", Aliases, "ParentChildAlias", "Qty", "XmlDirectory", out),
+            Ie("PdmpXmlExport", "Datasource", "%DS%", "DpsTaskId", "T1", "MetaDataAlias", Aliases, "ParentChildAlias", "Qty", "XmlDirectory", Path.Combine(out, "new")),
             Ie("RPSNeutralFormatExport", "Datasource", "%DS%", "DpsTaskId", "T2", "MetaDataAlias", "DPSRow" & vbCrLf & "FileName" & vbCrLf & "Description", "Filename", Path.Combine(out, "rps.xml")),
             [Step]("QuateTor.Actions.Database", "SqlCommandDatasource", "Datasource", "%DS%", "Datatable", "%L%", "SqlStatement", "SELECT Attribute01, Level FROM MetaData WHERE GUID = 'T1' ORDER BY Attribute01"))
         Assert.Null(run.Error)
         Assert.Equal({"ASM-1 1", "P-10 2", "P-11 2"}, CType(run.Var("L"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1)))
         Dim bom = XDocument.Load(Path.Combine(out, "T1__0.xml"))
+        ' An output folder that does not exist yet is created.
+        Assert.True(File.Exists(Path.Combine(out, "new", "T1__0.xml")))
         Assert.Equal({"ASM-1 Frame 1", "P-10 Bolt 4", "P-11 Plate 2"}, bom.Descendants("bomrow").Select(Function(r) String.Join(" ", r.Elements("bomcell").Select(Function(c) c.@value))))
         Dim rps = XDocument.Load(Path.Combine(out, "rps.xml"))
         ' The CSV file's own MetaData row, without values, comes first.
@@ -71,6 +74,8 @@ Public Class ImportExportJobsTests
         WriteBomXml(Path.Combine(dir, "bom.xml"))
         Dim again As New DbJob(dir, DatasourceStep(), Ie("PdmpXmlImport", "Datasource", "%DS%", "DpsTaskId", "T1", "XmlFile", "bom.xml", "MetaDataAlias", Aliases))
         Assert.Equal("The task id is already used.", again.Error.Message)
+        ' Without a backup folder the file of a failed import is kept.
+        Assert.True(File.Exists(Path.Combine(dir, "bom.xml")))
     End Sub
 
     ''' <summary>A CSV file of several rows sorted into levels: the file on top (level 1), its rows below it (level 2).</summary>
@@ -165,6 +170,11 @@ Public Class ImportExportJobsTests
         Assert.Equal("ASM-1FrameTCL_Farbe", Texts(out & "ifsart/B1__0.xml", "ITEM"))
         Assert.Equal("ASM-1 Frame   P-10 Bolt  4 P-11 Plate  2", Texts(out & "pdm/B1__0.xml", "@value"))
         Assert.Equal("ASM-1 Frame  P-10 Bolt  P-11 Plate ", Texts(out & "project/B1__0.xml", "Value"))
+        ' A task id in use already is refused, and without a backup folder the file is kept.
+        WriteBomXml(Path.Combine(dir, "bom.xml"), "Artikelnummer;Benennung;StkMenge", "ASM-1;Frame;1")
+        Dim again As New DbJob(dir, DatasourceStep(), Ie("EpdmXmlImport", Sql("GUID", "B1", "XML_File", Path.Combine(dir, "bom.xml"), "MetaDataTable", "Items", "ParentChild", "Links")))
+        Assert.Equal("The task id is already used.", again.Error.Message)
+        Assert.True(File.Exists(Path.Combine(dir, "bom.xml")))
     End Sub
 
     ''' <summary>

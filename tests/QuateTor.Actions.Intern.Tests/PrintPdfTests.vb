@@ -52,9 +52,9 @@ Public Class PrintPdfTests
                       "printer=Plotter|source=Standard|pages=3|color=False|landscape=True"},
                      record.Select(Function(r) String.Join("|", r(0), r(2), r(3), r(5), r(6))))
         Assert.All(record, Sub(r) Assert.Equal("file=" & Path.Combine(Path.GetTempPath(), "QuateTorScaledPdf_plan.pdf"), r(10)))
-        ' The printed copy: the A4 page scaled to A3 (its default) upright, the A3 and A1 pages landscape.
+        ' The printed copy: the A4 page kept at A4 (its default) upright, the A3 and A1 pages landscape.
         Using scaled = PdfSharp.Pdf.IO.PdfReader.Open(Path.Combine(Path.GetTempPath(), "QuateTorScaledPdf_plan.pdf"), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
-            Assert.Equal({"297x420", "420x297", "841x594"}, scaled.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(p) Math.Round(p.Width.Millimeter) & "x" & Math.Round(p.Height.Millimeter)))
+            Assert.Equal({"210x297", "420x297", "841x594"}, scaled.Pages.Cast(Of PdfSharp.Pdf.PdfPage).Select(Function(p) Math.Round(p.Width.Millimeter) & "x" & Math.Round(p.Height.Millimeter)))
         End Using
     End Sub
 

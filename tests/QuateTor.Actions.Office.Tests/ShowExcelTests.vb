@@ -96,4 +96,32 @@ Public Class ShowExcelTests
         Assert.Equal(New Point(1, 1), afterMove)
     End Sub
 
+    ''' <summary>On a protected sheet with no unlocked cell, a locked cell beside the used range is refused: the selection stays and the dialog answers.</summary>
+    <Fact>
+    Public Sub ProtectedSheetWithoutUnlockedCellKeepsTheSelection()
+        Dim file = IO.Path.Combine(TempDir(), "gesperrt.xlsx")
+        Dim book As New NPOI.XSSF.UserModel.XSSFWorkbook()
+        Dim sheet = book.CreateSheet("Sheet1")
+        For r = 0 To 2
+            sheet.CreateRow(r).CreateCell(0).SetCellValue(r)
+        Next
+        sheet.ProtectSheet("x")
+        Using fs = IO.File.Create(file)
+            book.Write(fs)
+        End Using
+        Dim afterMove As Point
+        Answer(Sub(f)
+                   Dim g = Find(Of DataGridView)(f)
+                   g.CurrentCell = g(10, 1)
+                   Application.DoEvents()
+                   afterMove = g.CurrentCellAddress
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub)
+        Dim run = Task.Run(Function() New JobRun(Xl("OpenExcelFile", "FilePath", file), Xl("ShowExcel", "Result", "R")))
+        Assert.True(run.Wait(60000), "the dialog hangs")
+        Assert.Null(run.Result.Error)
+        Assert.Equal("Ok", run.Result.Var("R"))
+        Assert.Equal(New Point(0, 0), afterMove)
+    End Sub
+
 End Class

@@ -71,4 +71,21 @@ Public Class DialogJobsTests
         Assert.Equal(New Object() {"a", 5}, para.ToArray())
     End Sub
 
+    ''' <summary>A list with an element that cannot be copied is shown and written back as it is, not lost.</summary>
+    <Fact>
+    Public Sub ShowParameterTreeJob_ElementNotSerializable()
+        Dim part As New NotSerializable()
+        Answer(Sub(f)
+                   f.Controls.Find("txtTrigger", True)(0).Text = "T2"
+                   CType(f.Controls.Find("cmdOk", True)(0), Button).PerformClick()
+               End Sub)
+        Dim run = RunStep("ShowParameterTree", New Dictionary(Of String, Object) From {{"P", New List(Of Object) From {"a", part}}, {"T", "T1"}}, "Parameter", "P", "Trigger", "T", "Editable", "True")
+        Assert.Null(run.Error)
+        Assert.Equal(New Object() {"a", part}, CType(run.Var("P"), List(Of Object)).ToArray())
+        Assert.Equal("T2", run.Var("T"))
+    End Sub
+
+    Private Class NotSerializable
+    End Class
+
 End Class

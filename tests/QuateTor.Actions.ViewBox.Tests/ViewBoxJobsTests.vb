@@ -70,6 +70,19 @@ Public Class ViewBoxJobsTests
         Assert.Equal("Es wurde keine DPS-Task-ID angegeben.", New JobRun(Act("UpdateMetaAndParentChild", "MetaDataTableSource", "MetaSrc", "ParentChildTableSource", "PcSrc", "ClassGuid", g)).Error)
     End Sub
 
+    ''' <summary>A key id with a quote: its link is stored like any other.</summary>
+    <Fact>
+    Public Sub UpdateParentChildKeyWithQuote()
+        Dim g = ViewBoxDb.Parts.Guid
+        ViewBoxDb.Sql("CREATE TABLE MetaQ (GUID nvarchar(50), DPSGUID nvarchar(50), DPSKeyID nvarchar(50), Name nvarchar(100))")
+        ViewBoxDb.Sql("CREATE TABLE PcQ (GUID nvarchar(50), DPSGUIDParent nvarchar(50), DPSGUIDChild nvarchar(50))")
+        ViewBoxDb.Sql("INSERT INTO MetaQ VALUES ('T9','q1','O''Ring','O-ring'), ('T9','q2','G','Gasket')")
+        ViewBoxDb.Sql("INSERT INTO PcQ VALUES ('T9','q1','q2')")
+        Dim run As New JobRun(Act("UpdateMetaAndParentChild", "MetaDataTableSource", "MetaQ", "ParentChildTableSource", "PcQ", "ClassGuid", g, "DpsTaskId", "T9"))
+        Assert.Null(run.Error)
+        Assert.Equal({"G"}, ViewBoxDb.Rows($"SELECT DPSGUID_2 FROM ViewBox_Connected WHERE GUID_1='{g}' AND DPSGUID_1='O''Ring'").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+    End Sub
+
     ''' <summary>The editor dialog changes the record of the class area: its Name is written through the class's write view.</summary>
     <Fact>
     Public Sub EditorJob()

@@ -141,6 +141,22 @@ Public Class AddinTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub JobListProgramGetsAUserNameWithASpaceAsOneArgument()
+        Dim gui = Path.Combine(_db.Folder, "QuateTor.JobList.Gui.exe")
+        File.WriteAllText(gui, "#!/bin/sh" & vbLf & "sleep 20" & vbLf)
+        Process.Start("chmod", "+x " & gui).WaitForExit()
+        Call New AddOptions(New List(Of String), _db.Folder, "Anna Maier").RunJobListExe()
+        Dim p As Process = Nothing
+        For i = 1 To 100
+            p = Process.GetProcesses().FirstOrDefault(Function(x) CommandLine(x).EndsWith(gui & vbNullChar & "Anna Maier" & vbNullChar))
+            If p IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.NotNull(p)
+        p.Kill()
+    End Sub
+
     Private Shared Function CommandLine(p As Process) As String
         Try
             Return File.ReadAllText($"/proc/{p.Id}/cmdline")

@@ -225,4 +225,23 @@ Partial Public Class AdminTests
         Assert.Equal({"DWG", "PDF"}, JobList.Connectiontypes.Select(Function(c) c.Name))
     End Sub
 
+    <Fact>
+    Public Sub ExportOrderMovedToALaterPositionStays()
+        JobList.SaveJob(New Job With {.Name = "Weld", .dt = "Weld"})
+        Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
+        Using closer = Answering(), form As New AdminForm
+            form.Show()
+            Application.DoEvents()
+            Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources").SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
+            Application.DoEvents()
+            Dim parameters = Field(Of DataGridView)(Field(Of JobConfiguration)(form, "JobConfiguration1"), "dgvParameters")
+            For i = 1 To 3
+                Edit(parameters, i - 1, 2, i.ToString)
+            Next
+            Edit(parameters, 0, 2, "2")
+            Assert.Equal({2, 1, 3}, JobList.Jobs.Single.Parameters.Take(3).Select(Function(p) p.ExportOrder))
+            form.Close()
+        End Using
+    End Sub
+
 End Class

@@ -45,4 +45,19 @@ Partial Public Class AdminTests
         Assert.All(JobList.Jobs, Sub(j) Assert.Equal("Weld", j.dt))
     End Sub
 
+    <Fact>
+    Public Sub CopySavedWithoutEditing()
+        JobList.SaveJob(New Job With {.Name = "Weld", .dt = "Weld"})
+        Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
+        Using form As New AdminForm
+            Dim tree = Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources")
+            form.GetType.GetMethod("TreeShow", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, Nothing)
+            tree.SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
+            Invoke(form, "tsmContextCopy_Click")
+            Invoke(form, "tsbSave_Click")
+        End Using
+        Assert.Equal(JobListSettings.InitializeEnum.Ok, JobListSettings.Initialize())
+        Assert.Equal({"Weld", "Weld - Copy"}, JobList.Jobs.Select(Function(j) j.Name).OrderBy(Function(n) n))
+    End Sub
+
 End Class

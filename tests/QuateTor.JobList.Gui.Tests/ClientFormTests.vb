@@ -125,4 +125,19 @@ Partial Public Class ClientTests
         client.Close()
     End Sub
 
+    ''' <summary>Without a reachable server the data source reports its failure values after its messages.</summary>
+    <Fact>
+    Public Sub UnreachableServerGivesFailureValues()
+        Dim ds As New DataSourceJobList With {.Server = "127.0.0.1,1"}
+        AddHandler _closer.Tick, Sub()
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToArray
+                                         f.DialogResult = DialogResult.OK
+                                     Next
+                                 End Sub
+        _closer.Start()
+        Assert.Null(ds.Read("SELECT * FROM JobList_Files", True))
+        Assert.Equal(-2, ds.Execute("DELETE FROM JobList_Files"))
+        Assert.Empty(ds.Fields("JobList_Files"))
+    End Sub
+
 End Class

@@ -83,4 +83,10 @@ Public Class JobListTests
         Assert.Empty(JobList.ReadCompletedJobListWithColumns("anna").Rows)
     End Sub
 
+    <Fact>
+    Public Sub PasswordWithUmlautsIsReadBackAsSet()
+        JobListSettings.GlobalSettings.Password = "Pässwört"
+        Assert.Equal("Pässwört", JobListSettings.GlobalSettings.Password)
+    End Sub
+
 End Class

@@ -148,6 +148,28 @@ Public Class AddinTests
         host.ExitApp()
     End Sub
 
+    ''' <summary>Jobs run one after another in place: a job that fails ends the sequence and is not run again.</summary>
+    <Fact>
+    Public Sub FailedJobOfASequenceRunsOnce()
+        Dim dir = SettingsFolder
+        Dim runs = Path.Combine(dir, "runs.txt")
+        Call <SOLROTIAJob Version="7">
+                 <Action><ID>1</ID><Parent></Parent><Title>Note</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>WriteFile</ActionType>
+                     <Properties><FilePath><%= runs %></FilePath><Text>run</Text><Append>True</Append><LineBreak>True</LineBreak></Properties></Action>
+                 <Action><ID>2</ID><Parent></Parent><Title>Fail</Title><Enabled>True</Enabled><AssemblyName>QuateTor.Actions.Common</AssemblyName><ActionType>ThrowError</ActionType>
+                     <Properties><Message>broken</Message></Properties></Action>
+             </SOLROTIAJob>.Save(Path.Combine(dir, "fails.dpsjob"))
+        Dim jobs = Enumerable.Range(0, 2).Select(Function(i)
+                                                      Dim j As New QuateTor.Interop.Job(True, "")
+                                                      j.Load(Path.Combine(dir, "fails.dpsjob"), False)
+                                                      Return j
+                                                  End Function).ToList()
+        Dim host As New Sw.SldWorksClass()
+        Dim context As New Global.QuateTor.JobWorks.Jobs.RunContext(host, Nothing, jobs, False)
+        Assert.Equal({"run"}, File.ReadAllLines(runs))
+        host.ExitApp()
+    End Sub
+
     <Fact>
     Public Sub CommandGroupGetsItsTabsAndIds()
         Dim host As New Sw.SldWorksClass()

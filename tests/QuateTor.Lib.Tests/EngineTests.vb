@@ -195,4 +195,13 @@ Public Class EngineTests
         Assert.True(sw.ElapsedMilliseconds < 10000)
         Assert.Contains("'Slow'", r.Error.Message)
     End Sub
+
+    <Fact>
+    Public Sub Settings_PasswordWithUmlautsIsReadBackAsSet()
+        Dim old = QuateTorSettings.DbPassword
+        QuateTorSettings.DbPassword = "Pässwört"
+        Assert.Equal("Pässwört", QuateTorSettings.DbPassword)
+        QuateTorSettings.DbPassword = old
+    End Sub
+
 End Class

@@ -186,6 +186,39 @@ Public Class EditorTests
         Assert.Equal({"Default", "Office"}, saved.OutputGroups.Select(Function(g) g.Name).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Closing with unsaved edits, answered Yes while a required value is empty: the notice is
+    ''' shown and the editor stays open with its edits.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosingWithARequiredValueEmptyKeepsTheEditorOpen()
+        Dim file = EmptyConfiguration()
+        Dim answer = "Yes", notices As New List(Of String)
+        Using form As New AdminForm
+            form.Show()
+            Application.DoEvents()
+            Invoke(form, "LoadPrintConfiguration", file)
+            NewItem(form, "nodeUsers")
+            ' answers the save question and closes the notice that follows it
+            Dim closer As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler closer.Tick, Sub()
+                                        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot form).ToList()
+                                            notices.Add(f.Text)
+                                            Dim button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer)
+                                            If notices.Count = 1 AndAlso button IsNot Nothing Then button.PerformClick() Else f.Close()
+                                        Next
+                                    End Sub
+            form.Close()
+            Assert.Equal(2, notices.Count)
+            Assert.False(form.IsDisposed)
+            Assert.EndsWith("*]", form.Text)
+            notices.Clear()
+            answer = "No"
+            form.Close()
+            closer.Dispose()
+        End Using
+    End Sub
+
     ''' <summary>Selects a property's row in the grid, types the text and presses Enter.</summary>
     Private Shared Sub TypeInto(grid As PropertyGrid, propertyName As String, text As String)
         Dim root = grid.SelectedGridItem

@@ -53,14 +53,14 @@ Public Class ServerTests
     End Sub
 
     ''' <summary>Queues three jobs and a due timer, sees the licence check refuse, then starts the server behind it.</summary>
-    Private Function StartServer() As QuateTor.QuateTorServerLib
+    Private Function StartServer(Optional interval As String = "500") As QuateTor.QuateTorServerLib
         Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
         Job("Stamp") : Job("Timed") : Job("Broken", True)
         ' The global values as the options dialog writes them.
         Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
         db.SetConfigValue("WORKDIR", "GLOBAL", Path.Combine(_dir, "work"))
         db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
-        db.SetConfigValue("TIMERINTERVALL", "GLOBAL", "500")
+        db.SetConfigValue("TIMERINTERVALL", "GLOBAL", interval)
         ' A timer due every minute since 2020 for Timed, as the timer editor saves it.
         db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""01/01/2020 00:00:00"" Every=""1"" Repeat=""3"" Parameter=""&lt;:tick:&gt;"" Machine="""" /></QuateTorTimer>")
         Query("INSERT INTO JOBLIST (JOB_TYP, JOB_NAME, JOB_PARAMETER, JOB_FROMUSER, JOB_STATE, JOB_PRIORITY) VALUES ('CUST', 'Stamp', '<:one:><:two:>', 'me', 0, 5), ('CUST', 'Broken', '', 'me', 0, 1), ('CUST', 'Missing', '', 'me', 0, 1)")
@@ -88,12 +88,12 @@ Public Class ServerTests
         Assert.Equal("CUST <:tick:> 999 ", String.Join(" ", timed.Rows.Cast(Of DataRow).Single().ItemArray))
     End Sub
 
-    ''' <summary>Waits until the four jobs of StartServer are closed, then stops the server.</summary>
-    Private Function WaitForJobs(server As QuateTor.QuateTorServerLib) As DataTable
+    ''' <summary>Waits until the four jobs of StartServer (or count jobs) are closed, then stops the server.</summary>
+    Private Function WaitForJobs(server As QuateTor.QuateTorServerLib, Optional count As Integer = 4) As DataTable
         Dim rows As DataTable = Nothing
         For i = 1 To 150
             rows = Query("SELECT JOB_NAME, JOB_FROMUSER, JOB_STATE, JOB_RETCODE FROM JOBLIST ORDER BY JOB_ID")
-            If rows.Rows.Count = 4 AndAlso rows.Rows.Cast(Of DataRow).All(Function(r) r("JOB_STATE").ToString = "2") Then Exit For
+            If rows.Rows.Count = count AndAlso rows.Rows.Cast(Of DataRow).All(Function(r) r("JOB_STATE").ToString = "2") Then Exit For
             Threading.Thread.Sleep(200)
         Next
         StopServer(server)
@@ -201,6 +201,45 @@ Public Class ServerTests
         timers.Tick(#3/4/2024 6:30:20 AM#)
         timers.Tick(#3/4/2024 6:30:40 AM#)
         Assert.Equal({"04.03.2024 06:30"}, queued())
+    End Sub
+
+    ''' <summary>A job whose actions do not load is closed as failed and the server goes on with the next; a poll
+    ''' interval not divisible by ten still polls.</summary>
+    <Fact>
+    Public Sub JobWithActionsThatDoNotLoadIsClosedAndTheNextOneRuns()
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        File.WriteAllText(Path.Combine(_dir, "jobs", "Unknown.dpsjob"), "<SOLROTIAJob Version=""7""><Action><ID>1</ID><Parent></Parent><Title>X</Title><AssemblyName>QuateTor.Actions.None</AssemblyName><ActionType>None</ActionType><Properties /></Action></SOLROTIAJob>")
+        Query("INSERT INTO JOBLIST (JOB_TYP, JOB_NAME, JOB_PARAMETER, JOB_FROMUSER, JOB_STATE, JOB_PRIORITY) VALUES ('CUST', 'Unknown', '', 'me', 0, 9)")
+        Dim rows = WaitForJobs(StartServer("555"), 5)
+        Assert.Equal({"Unknown 2 False", "Stamp 2 True", "Broken 2 False", "Missing 2 False", "Timed 2 True"}, rows.Rows.Cast(Of DataRow).Select(Function(r) $"{r("JOB_NAME")} {r("JOB_STATE")} {r("JOB_RETCODE")}"))
+    End Sub
+
+    ''' <summary>A timer with a weekday window, saved as the timer editor saves it, queues its job inside the window.</summary>
+    <Fact>
+    Public Sub TimerWithAWeekdayWindowQueuesItsJob()
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        Job("Timed")
+        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
+        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
+        Dim timer As New QuateTor.JobTimer.QuateTorTimer("Timed", "", True) With {.Starttime = #1/1/2020 6:30:00 AM#, .Every = 1, .Repeat = QuateTor.JobTimer.QuateTorTimer.RepeatEnum.Daily}
+        timer.DayList.Add(New QuateTor.JobTimer.StartEnd(QuateTor.JobTimer.StartEnd.DayEnum.Mo, #6:00:00 AM#, #7:00:00 AM#))
+        timers.WriteNewTimer(timer)
+        timers.Tick(#3/4/2024 6:30:20 AM#)
+        Assert.Equal(1, Query("SELECT * FROM JOBLIST WHERE JOB_NAME = 'Timed'").Rows.Count)
+    End Sub
+
+    ''' <summary>A timer of interval 0 whose start lies outside its weekday windows never comes due, and the tick ends.</summary>
+    <Fact>
+    Public Sub TimerWithoutAnyDueRunDoesNotHangTheTick()
+        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
+        Job("Timed")
+        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
+        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""03/05/2024 10:00:00"" Every=""0"" Repeat=""1"" Parameter="""" Machine="""" /><Timeframes><Timeframe Weekday=""1"" StartTime=""01/01/2024 06:00:00"" EndTime=""01/01/2024 07:00:00"" /></Timeframes></QuateTorTimer>")
+        Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
+        Assert.True(Task.Run(Sub() timers.Tick(#3/4/2024 6:30:20 AM#)).Wait(10000))
+        Assert.Empty(Query("SELECT * FROM JOBLIST WHERE JOB_NAME = 'Timed'").Rows)
     End Sub
 
 End Class

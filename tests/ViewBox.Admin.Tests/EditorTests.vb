@@ -82,6 +82,28 @@ Public Class EditorTests
         End Try
     End Sub
 
+    ''' <summary>A user renamed to the name of another user: the message tells it and the old name comes back.</summary>
+    <Fact>
+    Public Sub UserRenamedToATakenNameKeepsItsName()
+        Dim seen As New List(Of String)
+        Dim t = Answer(seen, Function(d, text) False, DialogResult.OK)
+        ViewBoxDb.Init()
+        Dim anna = UserList.NewUser() : anna.Name = "Anna" : UserList.SaveToDb(anna)
+        Dim ben = UserList.NewUser() : ben.Name = "Ben" : UserList.SaveToDb(ben)
+        Try
+            Using form = Open()
+                Dim node = [Select](form, "Benutzer und Gruppen", "Benutzer", "Ben")
+                SetProperty(Field(Of PropertyGrid)(Field(Of Control)(form, "MembersConfiguration1"), "SolrotiaPropertyGrid1"), "Name", "Anna")
+                Assert.Single(seen)
+                Assert.Equal("Ben", CType(node.Tag, User).Name)
+                Assert.Equal("Ben", node.Text)
+            End Using
+        Finally
+            t.Stop()
+            UserList.DeleteFromDb(anna) : UserList.DeleteFromDb(ben)
+        End Try
+    End Sub
+
     ''' <summary>The structured class editor: a class added as a column through the class picker, the main
     ''' class's key field picked through the field picker; Save keeps the structure with its class.</summary>
     <Fact>

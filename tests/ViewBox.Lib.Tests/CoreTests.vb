@@ -39,6 +39,23 @@ Public Class CoreTests
         Assert.Empty(link.GetData("C").Rows)
     End Sub
 
+    ''' <summary>Back to the standard layout, an attribute column hidden by Order -1 stays hidden.</summary>
+    <Fact>
+    Public Sub StandardLayoutKeepsHiddenAttributeColumn()
+        Dim link = ViewBoxDb.Parts.ConnectedClasses.Single()
+        Dim cls = link.Class, cols = link.Columns
+        Dim hidden As New Column With {.Name = "Note", .Attribute = 9, .Order = -1}
+        cols.Standard = False
+        cols.List.Add(hidden)
+        Try
+            cols.Standard = True
+            Assert.Contains(hidden, cols.List)
+            Assert.Equal(-1, hidden.Order)
+        Finally
+            cols.List.Remove(hidden)
+        End Try
+    End Sub
+
     ''' <summary>An action runs its job through QuateTor.Interop with the area's parameters; the flags of its
     ''' ViewBoxReturn step come back. Run from a program, as the viewers do (Execute passes the program's path).</summary>
     <Fact>

@@ -28,6 +28,25 @@ Public Class GridsTests
         End Using
     End Sub
 
+    ''' <summary>Two rows selected in the class grid stay selected when the data is loaded again.</summary>
+    <Fact>
+    Public Sub FilterGridRefreshKeepsAllSelectedRows()
+        ViewBoxDb.Init()
+        Using form As New Form With {.Width = 900, .Height = 500}, grid As New Global.ViewBox.FilterGrid With {.Dock = DockStyle.Fill}
+            form.Controls.Add(grid)
+            form.Show()
+            Application.DoEvents()
+            grid.Initialize(ViewBoxDb.Parts, "")
+            Dim data = CType(grid.Controls.Find("dgvData", True)(0), DataGridView)
+            data.ClearSelection()
+            For Each r As DataGridViewRow In data.Rows
+                r.Selected = {"B", "C"}.Contains(CStr(CType(r.DataBoundItem, DataRowView)("DPSGUID")))
+            Next
+            grid.RefreshData()
+            Assert.Equal({"B", "C"}, data.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CStr(CType(r.DataBoundItem, DataRowView)("DPSGUID"))).OrderBy(Function(x) x))
+        End Using
+    End Sub
+
     ''' <summary>The link grid of A shows B, linked to A as its parent, on the parent tab, its cells
     ''' filled; a reload (as after an action) keeps B selected.</summary>
     <Fact>
@@ -51,4 +70,22 @@ Public Class GridsTests
         End Using
     End Sub
 
+    ''' <summary>Two links selected in the link grid of D stay selected over a reload.</summary>
+    <Fact>
+    Public Sub ConnectedGridReloadKeepsAllSelectedRows()
+        ViewBoxDb.Init()
+        Dim g = ViewBoxDb.Parts.Guid
+        ViewBoxDb.Sql($"INSERT INTO ViewBox_Connected (GUID, GUID_1, DPSGUID_1, GUID_2, DPSGUID_2, Equal) VALUES ('g2','{g}','B','{g}','D',0), ('g3','{g}','C','{g}','D',0)")
+        Using form As New Form With {.Width = 900, .Height = 500}, grid As New Global.ViewBox.ConnectedGrid(ViewBoxDb.Parts, ViewBoxDb.Parts.ConnectedClasses.Single(), "user") With {.Dock = DockStyle.Fill}
+            form.Controls.Add(grid)
+            form.Show()
+            Application.DoEvents()
+            grid.LoadData("D", True)
+            Dim tabs = CType(grid.Controls.Find("TabConnector", True)(0), TabControl)
+            tabs.SelectedTab = tabs.TabPages("tabParent")
+            CType(grid.Controls.Find("dgvConnected", True)(0), DataGridView).SelectAll()
+            grid.LoadData("D", True)
+            Assert.Equal({"B", "C"}, grid.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CStr(CType(r.DataBoundItem, DataRowView)("DPSGUID"))).OrderBy(Function(x) x))
+        End Using
+    End Sub
 End Class

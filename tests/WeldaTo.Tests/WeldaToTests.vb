@@ -243,4 +243,18 @@ Public Class WeldaToTests
         Assert.Equal({2L, 3L, 1L}, {t.SourceStateID, t.TargetStateID, t.WorkflowID})
     End Sub
 
+    <Fact>
+    Public Sub UnreadableStoredSettingsLeaveEmptyListsThatSave()
+        Dim dic = _vault.GetDictionary("WeldaTo", True)
+        dic.StringSetAt("WeldaTo_Settings", "<old/>")
+        dic.StringSetAt("WeldaTo_Databases", "<old/>")
+        Dim master As New clsSettingsMaster(_vault)
+        master.DatabaseAdd(JobDb)
+        master.SettingAdd(New clsSetting With {.JobName = "AddJob"})
+        master.Save()
+        Dim saved As New clsSettingsMaster(_vault)
+        Assert.Equal("JobDB", Assert.Single(saved.Databases).Name)
+        Assert.Equal("AddJob", Assert.Single(saved.Settings).JobName)
+    End Sub
+
 End Class
