@@ -111,7 +111,7 @@ Namespace JobTimer
                         ' the result is 08:30 + 15 = 08:45.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Double = ((dteDiff Mod Me.Every) + Me.Every) Mod Me.Every
+                        Dim dteDivides As Double = PositiveMod(dteDiff, Me.Every)
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every)
                     End If
@@ -124,7 +124,7 @@ Namespace JobTimer
                         ' 120 minutes = 10:30.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Long = ((dteDiff Mod (Me.Every * 60)) + Me.Every * 60) Mod (Me.Every * 60)
+                        Dim dteDivides As Long = PositiveMod(dteDiff, Me.Every * 60)
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every * 60)
                     End If
@@ -137,7 +137,7 @@ Namespace JobTimer
                         ' day 2 22:00 + 1440 minutes = day 3 22:00.
                         Dim myTime As Date = test.AddSeconds(-test.Second)
                         Dim dteDiff As Long = DateDiff(DateInterval.Minute, Me.Starttime, myTime)
-                        Dim dteDivides As Long = ((dteDiff Mod (Me.Every * 60 * 24)) + Me.Every * 60 * 24) Mod (Me.Every * 60 * 24)
+                        Dim dteDivides As Long = PositiveMod(dteDiff, Me.Every * 60 * 24)
                         '
                         Return myTime.AddMinutes(-dteDivides).AddMinutes(Me.Every * 60 * 24)
                     End If
@@ -145,6 +145,11 @@ Namespace JobTimer
             ' Reached for Repeat values outside the enum, which Enum.Parse accepts from numeric
             ' text.
             Return Date.MinValue
+        End Function
+
+        ''' <summary>value Mod divisor, from 0 to divisor - 1 also for a negative value (a time before Starttime).</summary>
+        Private Shared Function PositiveMod(value As Long, divisor As Long) As Long
+            Return ((value Mod divisor) + divisor) Mod divisor
         End Function
 
         ''' <summary>
