@@ -64,34 +64,46 @@ Public Class ShowExcelTests
         Assert.Equal("Knöpfe sind bei der Anzeige mit Excel nicht möglich", New JobRun(Xl("OpenExcelFile", "Program", "Excel"), Xl("ShowExcel")).Error)
     End Sub
 
-    ''' <summary>On a protected sheet the selection skips locked cells: it lands on the next unlocked one.</summary>
-    <Fact>
-    Public Sub ProtectedSheetSkipsLockedCells()
-        Dim file = IO.Path.Combine(TempDir(), "geschützt.xlsx")
+    ''' <summary>Writes a protected one-sheet workbook whose cells fill sets, runs ShowExcel on it, moves the dialog's
+    ''' cursor to (column, row) and answers OK; afterMove is where the cursor then stood.</summary>
+    Private Shared Function MoveInProtectedSheet(name As String, fill As Action(Of NPOI.SS.UserModel.ISheet), column As Integer, row As Integer, ByRef afterMove As Point) As JobRun
+        Dim file = IO.Path.Combine(TempDir(), name)
         Dim book As New NPOI.XSSF.UserModel.XSSFWorkbook()
         Dim sheet = book.CreateSheet("Sheet1")
-        For r = 0 To 2
-            Dim row = sheet.CreateRow(r)
-            For c = 0 To 2
-                row.CreateCell(c).SetCellValue(r * 3 + c)
-            Next
-        Next
-        Dim open = book.CreateCellStyle()
-        open.IsLocked = False
-        sheet.GetRow(1).GetCell(1).CellStyle = open
+        fill(sheet)
         sheet.ProtectSheet("x")
         Using fs = IO.File.Create(file)
             book.Write(fs)
         End Using
-        Dim afterMove As Point
+        Dim moved As Point
         Answer(Sub(f)
                    Dim g = Find(Of DataGridView)(f)
-                   g.CurrentCell = g(2, 1)
+                   g.CurrentCell = g(column, row)
                    Application.DoEvents()
-                   afterMove = g.CurrentCellAddress
+                   moved = g.CurrentCellAddress
                    CType(f.AcceptButton, Button).PerformClick()
                End Sub)
-        Dim run As New JobRun(Xl("OpenExcelFile", "FilePath", file), Xl("ShowExcel", "Result", "R"))
+        Dim run = Task.Run(Function() New JobRun(Xl("OpenExcelFile", "FilePath", file), Xl("ShowExcel", "Result", "R")))
+        Assert.True(run.Wait(60000), "the dialog hangs")
+        afterMove = moved
+        Return run.Result
+    End Function
+
+    ''' <summary>On a protected sheet the selection skips locked cells: it lands on the next unlocked one.</summary>
+    <Fact>
+    Public Sub ProtectedSheetSkipsLockedCells()
+        Dim afterMove As Point
+        Dim run = MoveInProtectedSheet("geschützt.xlsx", Sub(sheet)
+                                                             For r = 0 To 2
+                                                                 Dim row = sheet.CreateRow(r)
+                                                                 For c = 0 To 2
+                                                                     row.CreateCell(c).SetCellValue(r * 3 + c)
+                                                                 Next
+                                                             Next
+                                                             Dim open = sheet.Workbook.CreateCellStyle()
+                                                             open.IsLocked = False
+                                                             sheet.GetRow(1).GetCell(1).CellStyle = open
+                                                         End Sub, 2, 1, afterMove)
         Assert.Null(run.Error)
         Assert.Equal(New Point(1, 1), afterMove)
     End Sub
@@ -99,28 +111,14 @@ Public Class ShowExcelTests
     ''' <summary>On a protected sheet with no unlocked cell, a locked cell beside the used range is refused: the selection stays and the dialog answers.</summary>
     <Fact>
     Public Sub ProtectedSheetWithoutUnlockedCellKeepsTheSelection()
-        Dim file = IO.Path.Combine(TempDir(), "gesperrt.xlsx")
-        Dim book As New NPOI.XSSF.UserModel.XSSFWorkbook()
-        Dim sheet = book.CreateSheet("Sheet1")
-        For r = 0 To 2
-            sheet.CreateRow(r).CreateCell(0).SetCellValue(r)
-        Next
-        sheet.ProtectSheet("x")
-        Using fs = IO.File.Create(file)
-            book.Write(fs)
-        End Using
         Dim afterMove As Point
-        Answer(Sub(f)
-                   Dim g = Find(Of DataGridView)(f)
-                   g.CurrentCell = g(10, 1)
-                   Application.DoEvents()
-                   afterMove = g.CurrentCellAddress
-                   CType(f.AcceptButton, Button).PerformClick()
-               End Sub)
-        Dim run = Task.Run(Function() New JobRun(Xl("OpenExcelFile", "FilePath", file), Xl("ShowExcel", "Result", "R")))
-        Assert.True(run.Wait(60000), "the dialog hangs")
-        Assert.Null(run.Result.Error)
-        Assert.Equal("Ok", run.Result.Var("R"))
+        Dim run = MoveInProtectedSheet("gesperrt.xlsx", Sub(sheet)
+                                                            For r = 0 To 2
+                                                                sheet.CreateRow(r).CreateCell(0).SetCellValue(r)
+                                                            Next
+                                                        End Sub, 10, 1, afterMove)
+        Assert.Null(run.Error)
+        Assert.Equal("Ok", run.Var("R"))
         Assert.Equal(New Point(0, 0), afterMove)
     End Sub
 

@@ -189,6 +189,17 @@ Partial Public Class AdminTests
         Assert.Equal({saved.Guid}, JobList.Connectiontypes.Single.JobGuids)
     End Sub
 
+    ''' <summary>Selects the first job in the form's tree and types the export orders 1, 2, 3 into its first three parameters.</summary>
+    Private Function NumberFirstThreeParameters(form As AdminForm) As DataGridView
+        Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources").SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
+        Application.DoEvents()
+        Dim parameters = Field(Of DataGridView)(Field(Of JobConfiguration)(form, "JobConfiguration1"), "dgvParameters")
+        For i = 1 To 3
+            Edit(parameters, i - 1, 2, i.ToString)
+        Next
+        Return parameters
+    End Function
+
     <Fact>
     Public Sub NewConnectiontypeAndExportOrdersOneTwoThreeAreSaved()
         JobList.SaveJob(New Job With {.Name = "Weld", .dt = "Weld"})
@@ -196,17 +207,11 @@ Partial Public Class AdminTests
         Using closer = Answering(), form As New AdminForm
             form.Show()
             Application.DoEvents()
-            Dim tree = Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources")
-            tree.SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
-            Application.DoEvents()
-            Dim parameters = Field(Of DataGridView)(Field(Of JobConfiguration)(form, "JobConfiguration1"), "dgvParameters")
-            For i = 1 To 3
-                Edit(parameters, i - 1, 2, i.ToString)
-            Next
+            NumberFirstThreeParameters(form)
 
             ' Connection types on a fresh install: typed into the grid's new row, Enter, and the next typed
             ' where Enter left the current cell.
-            tree.SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeConnecttypes")
+            Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources").SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeConnecttypes")
             Application.DoEvents()
             Dim types = Field(Of DataGridView)(Field(Of ConnectiontypeConfiguration)(form, "ConnectiontypeConfiguration1"), "dgvConnectiontypes")
             types.Focus()
@@ -232,13 +237,7 @@ Partial Public Class AdminTests
         Using closer = Answering(), form As New AdminForm
             form.Show()
             Application.DoEvents()
-            Member(Of DevComponents.AdvTree.AdvTree)(form, "atSources").SelectedNode = Member(Of DevComponents.AdvTree.Node)(form, "nodeJobs").Nodes(0)
-            Application.DoEvents()
-            Dim parameters = Field(Of DataGridView)(Field(Of JobConfiguration)(form, "JobConfiguration1"), "dgvParameters")
-            For i = 1 To 3
-                Edit(parameters, i - 1, 2, i.ToString)
-            Next
-            Edit(parameters, 0, 2, "2")
+            Edit(NumberFirstThreeParameters(form), 0, 2, "2")
             Assert.Equal({2, 1, 3}, JobList.Jobs.Single.Parameters.Take(3).Select(Function(p) p.ExportOrder))
             form.Close()
         End Using

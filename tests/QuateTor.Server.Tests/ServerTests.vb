@@ -186,13 +186,19 @@ Public Class ServerTests
         Assert.Equal("", New QuateTor.QuateTorServerSettings(Instance).License)
     End Sub
 
-    ''' <summary>A daily timer queues its job at its minute, not before, and not again while that row waits.</summary>
-    <Fact>
-    Public Sub DailyTimerQueuesItsJobAtItsTime()
+    ''' <summary>The job Timed in the job folder, and the database that names that folder, as the timer tests need them.</summary>
+    Private Function TimedJobDatabase() As QuateTor.QuateTorDatabase
         Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
         Job("Timed")
         Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
         db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        Return db
+    End Function
+
+    ''' <summary>A daily timer queues its job at its minute, not before, and not again while that row waits.</summary>
+    <Fact>
+    Public Sub DailyTimerQueuesItsJobAtItsTime()
+        Dim db = TimedJobDatabase()
         db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""01/01/2020 06:30:00"" Every=""1"" Repeat=""1"" Parameter="""" Machine="""" /></QuateTorTimer>")
         Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
         Dim queued = Function() Query("SELECT JOB_GETDATE, JOB_GETTIME FROM JOBLIST WHERE JOB_NAME = 'Timed'").Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)} {r(1)}").ToArray()
@@ -217,10 +223,7 @@ Public Class ServerTests
     ''' <summary>A timer with a weekday window, saved as the timer editor saves it, queues its job inside the window.</summary>
     <Fact>
     Public Sub TimerWithAWeekdayWindowQueuesItsJob()
-        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
-        Job("Timed")
-        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
-        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        Dim db = TimedJobDatabase()
         Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
         Dim timer As New QuateTor.JobTimer.QuateTorTimer("Timed", "", True) With {.Starttime = #1/1/2020 6:30:00 AM#, .Every = 1, .Repeat = QuateTor.JobTimer.QuateTorTimer.RepeatEnum.Daily}
         timer.DayList.Add(New QuateTor.JobTimer.StartEnd(QuateTor.JobTimer.StartEnd.DayEnum.Mo, #6:00:00 AM#, #7:00:00 AM#))
@@ -232,10 +235,7 @@ Public Class ServerTests
     ''' <summary>A timer of interval 0 whose start lies outside its weekday windows never comes due, and the tick ends.</summary>
     <Fact>
     Public Sub TimerWithoutAnyDueRunDoesNotHangTheTick()
-        Directory.CreateDirectory(Path.Combine(_dir, "jobs"))
-        Job("Timed")
-        Dim db As New QuateTor.QuateTorDatabase(New QuateTor.QuateTorServerSettings(Instance))
-        db.SetConfigValue("JOBPATH", "GLOBAL", Path.Combine(_dir, "jobs"))
+        Dim db = TimedJobDatabase()
         db.SetConfigValue("TIMER", "Timed", "<QuateTorTimer><Timer Starttime=""03/05/2024 10:00:00"" Every=""0"" Repeat=""1"" Parameter="""" Machine="""" /><Timeframes><Timeframe Weekday=""1"" StartTime=""01/01/2024 06:00:00"" EndTime=""01/01/2024 07:00:00"" /></Timeframes></QuateTorTimer>")
         Dim timers As New QuateTor.JobTimer.TimerList(db, Environment.MachineName)
         Assert.True(Task.Run(Sub() timers.Tick(#3/4/2024 6:30:20 AM#)).Wait(10000))

@@ -4,7 +4,8 @@ Imports Xunit
 ''' <summary>The grids of the older viewer on a form, showing the class "Parts" of the SQL Server stand-in.</summary>
 Public Class GridsTests
 
-    ''' <summary>The filter row's syntax: text prefix with * wildcards, "=" for empty, numeric comparisons, "<>" to exclude.</summary>
+    ''' <summary>The filter row's syntax: text prefix with * wildcards, "=" for empty, numeric comparisons, "<>" to exclude;
+    ''' two rows selected stay selected when the data is loaded again.</summary>
     <Fact>
     Public Sub FilterGridFiltersTheClassRows()
         ViewBoxDb.Init()
@@ -25,18 +26,7 @@ Public Class GridsTests
             Assert.Equal({"D"}, rows("filterMaterial", "="))
             Assert.Equal({"A", "C"}, rows("filterWeight", ">=10"))
             Assert.Equal({"A", "C", "D"}, rows("filterName", "<>Nut"))
-        End Using
-    End Sub
-
-    ''' <summary>Two rows selected in the class grid stay selected when the data is loaded again.</summary>
-    <Fact>
-    Public Sub FilterGridRefreshKeepsAllSelectedRows()
-        ViewBoxDb.Init()
-        Using form As New Form With {.Width = 900, .Height = 500}, grid As New Global.ViewBox.FilterGrid With {.Dock = DockStyle.Fill}
-            form.Controls.Add(grid)
-            form.Show()
-            Application.DoEvents()
-            grid.Initialize(ViewBoxDb.Parts, "")
+            rows("filterName", "")
             Dim data = CType(grid.Controls.Find("dgvData", True)(0), DataGridView)
             data.ClearSelection()
             For Each r As DataGridViewRow In data.Rows
@@ -48,12 +38,12 @@ Public Class GridsTests
     End Sub
 
     ''' <summary>The link grid of A shows B, linked to A as its parent, on the parent tab, its cells
-    ''' filled; a reload (as after an action) keeps B selected.</summary>
+    ''' filled; a reload (as after an action) keeps B selected, and in the grid of D both links selected.</summary>
     <Fact>
     Public Sub ConnectedGridShowsTheLinksOfARecord()
         ViewBoxDb.Init()
         Dim g = ViewBoxDb.Parts.Guid
-        ViewBoxDb.Sql($"INSERT INTO ViewBox_Connected (GUID, GUID_1, DPSGUID_1, GUID_2, DPSGUID_2, Equal) VALUES ('g1','{g}','B','{g}','A',0)")
+        ViewBoxDb.Sql($"INSERT INTO ViewBox_Connected (GUID, GUID_1, DPSGUID_1, GUID_2, DPSGUID_2, Equal) VALUES ('g1','{g}','B','{g}','A',0), ('g2','{g}','B','{g}','D',0), ('g3','{g}','C','{g}','D',0)")
         Using form As New Form With {.Width = 900, .Height = 500}, grid As New Global.ViewBox.ConnectedGrid(ViewBoxDb.Parts, ViewBoxDb.Parts.ConnectedClasses.Single(), "user") With {.Dock = DockStyle.Fill}
             form.Controls.Add(grid)
             form.Show()
@@ -67,25 +57,12 @@ Public Class GridsTests
             Assert.Equal("Nut", cells("Name").FormattedValue)
             grid.LoadData("A", True)
             Assert.Equal({"B"}, grid.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, DataRowView)("DPSGUID")))
-        End Using
-    End Sub
-
-    ''' <summary>Two links selected in the link grid of D stay selected over a reload.</summary>
-    <Fact>
-    Public Sub ConnectedGridReloadKeepsAllSelectedRows()
-        ViewBoxDb.Init()
-        Dim g = ViewBoxDb.Parts.Guid
-        ViewBoxDb.Sql($"INSERT INTO ViewBox_Connected (GUID, GUID_1, DPSGUID_1, GUID_2, DPSGUID_2, Equal) VALUES ('g2','{g}','B','{g}','D',0), ('g3','{g}','C','{g}','D',0)")
-        Using form As New Form With {.Width = 900, .Height = 500}, grid As New Global.ViewBox.ConnectedGrid(ViewBoxDb.Parts, ViewBoxDb.Parts.ConnectedClasses.Single(), "user") With {.Dock = DockStyle.Fill}
-            form.Controls.Add(grid)
-            form.Show()
-            Application.DoEvents()
             grid.LoadData("D", True)
-            Dim tabs = CType(grid.Controls.Find("TabConnector", True)(0), TabControl)
             tabs.SelectedTab = tabs.TabPages("tabParent")
             CType(grid.Controls.Find("dgvConnected", True)(0), DataGridView).SelectAll()
             grid.LoadData("D", True)
             Assert.Equal({"B", "C"}, grid.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) CStr(CType(r.DataBoundItem, DataRowView)("DPSGUID"))).OrderBy(Function(x) x))
         End Using
     End Sub
+
 End Class
