@@ -36,7 +36,7 @@ Public Class XmlUtils
             Aes.Key = Md5Hash(key)
             Aes.Mode = CipherMode.ECB
 
-            Dim buffer As Byte() = Text.Encoding.ASCII.GetBytes(stringToEncrypt)
+            Dim buffer As Byte() = Text.Encoding.UTF8.GetBytes(stringToEncrypt)
             Return Convert.ToBase64String(Aes.CreateEncryptor().TransformFinalBlock(buffer, 0, buffer.Length))
         End Function
 
@@ -46,7 +46,7 @@ Public Class XmlUtils
                 Aes.Mode = CipherMode.ECB
 
                 Dim buffer As Byte() = Convert.FromBase64String(encryptedString)
-                Return Text.Encoding.ASCII.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
+                Return Text.Encoding.UTF8.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
             Catch ex As Exception
                 Return String.Empty
             End Try

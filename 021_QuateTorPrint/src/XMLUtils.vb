@@ -414,7 +414,7 @@ Friend Class XmlUtils
         Public Shared Function Encrypt(ByVal stringToEncrypt As String, ByVal key As String) As String
             Aes.Key = Md5Hash(key)
             Aes.Mode = CipherMode.ECB
-            Dim encr = Encoding.ASCII.GetBytes(stringToEncrypt)
+            Dim encr = Encoding.UTF8.GetBytes(stringToEncrypt)
             Return Convert.ToBase64String(Aes.CreateEncryptor().TransformFinalBlock(encr, 0, encr.Length))
         End Function
         Public Shared Function Decrypt(ByVal encryptedString As String, ByVal key As String) As String
@@ -422,7 +422,7 @@ Friend Class XmlUtils
                 Aes.Key = Md5Hash(key)
                 Aes.Mode = CipherMode.ECB
                 Dim encr = Convert.FromBase64String(encryptedString)
-                Return Encoding.ASCII.GetString(Aes.CreateDecryptor().TransformFinalBlock(encr, 0, encr.Length))
+                Return Encoding.UTF8.GetString(Aes.CreateDecryptor().TransformFinalBlock(encr, 0, encr.Length))
             Catch ex As Exception
                 Return String.Empty
             End Try

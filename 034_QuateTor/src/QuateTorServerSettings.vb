@@ -212,7 +212,7 @@ Public Class QuateTorServerSettings
             Aes.Key = Md5Hash(key)
             Aes.Mode = Security.Cryptography.CipherMode.ECB
             Dim DESEncrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
-            Dim Buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(stringToEncrypt)
+            Dim Buffer As Byte() = System.Text.Encoding.UTF8.GetBytes(stringToEncrypt)
             Return Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
         End Function
 
@@ -222,7 +222,7 @@ Public Class QuateTorServerSettings
                 Aes.Mode = Security.Cryptography.CipherMode.ECB
                 Dim DESDecrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
                 Dim Buffer As Byte() = Convert.FromBase64String(encryptedString)
-                Return System.Text.Encoding.ASCII.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+                Return System.Text.Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Catch
                 Return String.Empty
             End Try

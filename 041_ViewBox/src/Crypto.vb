@@ -14,7 +14,7 @@ Friend Class Crypto
         Aes.Key = Md5Hash(key)
         Aes.Mode = CipherMode.ECB
 
-        Dim buffer = Encoding.ASCII.GetBytes(stringToEncrypt)
+        Dim buffer = Encoding.UTF8.GetBytes(stringToEncrypt)
         Return Convert.ToBase64String(Aes.CreateEncryptor().TransformFinalBlock(buffer, 0, buffer.Length))
     End Function
 
@@ -25,7 +25,7 @@ Friend Class Crypto
             Aes.Mode = CipherMode.ECB
 
             Dim buffer As Byte() = Convert.FromBase64String(encryptedString)
-            ret = Encoding.ASCII.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
+            ret = Encoding.UTF8.GetString(Aes.CreateDecryptor().TransformFinalBlock(buffer, 0, buffer.Length))
 
         Catch
             'Lieber String.Empty übergeben damit keine Verbindungsdaten
