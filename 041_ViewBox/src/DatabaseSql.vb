@@ -282,6 +282,8 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
                             MsgBox(String.Format(My.Resources.Language.Msg_ErrorWritingToDatabase,
                                                                           Environment.NewLine + Environment.NewLine + ex.Message),
                                MsgBoxStyle.Critical, My.Resources.Language.Global_Title)
+                        Else
+                            Throw ex
                         End If
 
                     End Try
@@ -414,7 +416,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
 
         Dim dt = Read(sql, True)
         If dt IsNot Nothing Then
-            Return dt(0)(0)
+            Return dt.Rows(0)(0)
         Else
             Return (-1)
         End If
@@ -459,8 +461,10 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
             End Using
 
         Catch ex As System.Exception
-            MsgBox(My.Resources.Language.Msg_ErrorConnectingDatabase & vbNewLine & vbNewLine & ex.Message,
-                   MsgBoxStyle.Critical, My.Resources.Language.Global_Title)
+            If errorMsg Then
+                MsgBox(My.Resources.Language.Msg_ErrorConnectingDatabase & vbNewLine & vbNewLine & ex.Message,
+                       MsgBoxStyle.Critical, My.Resources.Language.Global_Title)
+            End If
             Return False
         End Try
 
