@@ -78,9 +78,8 @@ Public Class GroupList
 
 
     ' The group joins the list before the write, so it stays there even when Execute fails.
-    If Not Exists(grp) Then
-      List.Add(grp)
-    End If
+    Dim idx As Integer = List.FindIndex(Function(t) t.Guid.Equals(grp.Guid, StringComparison.OrdinalIgnoreCase))
+    If idx < 0 Then List.Add(grp) Else List(idx) = grp
 
     Dim sql As String
     ' A row with the same GUID decides between UPDATE and INSERT.
@@ -97,7 +96,7 @@ Public Class GroupList
   Public Shared Function DeleteFromDb(grp As Group) As Boolean
 
     If Exists(grp) Then
-      List.Remove(grp)
+      List.RemoveAll(Function(t) t.Guid.Equals(grp.Guid, StringComparison.OrdinalIgnoreCase))
     End If
 
     If ExistsInDb(grp) Then
