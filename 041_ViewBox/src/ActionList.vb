@@ -156,9 +156,8 @@ Public Class ActionList
         End If
 
         'zur Actionliste dazugeben
-        If Exists(action) = False Then
-            List.Add(action)
-        End If
+        Dim idx As Integer = List.FindIndex(Function(t) t.Guid.Equals(action.Guid, StringComparison.OrdinalIgnoreCase))
+        If idx < 0 Then List.Add(action) Else List(idx) = action
 
         'SQL Befehl erstellen
         Dim sql As String
@@ -193,7 +192,7 @@ Public Class ActionList
 
         'aus Liste entfernen
         If Exists(action) Then
-            List.Remove(action)
+            List.RemoveAll(Function(t) t.Guid.Equals(action.Guid, StringComparison.OrdinalIgnoreCase))
         End If
 
         If ExistsInDb(action) Then

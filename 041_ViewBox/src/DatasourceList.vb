@@ -137,7 +137,8 @@ Public Class DatasourceList
     End If
 
     ' Afegim a la llista
-    If Not Exists(datasource) Then List.Add(datasource)
+    Dim idx As Integer = List.FindIndex(Function(t) t.Guid.Equals(datasource.Guid, StringComparison.OrdinalIgnoreCase))
+    If idx < 0 Then List.Add(datasource) Else List(idx) = datasource
 
     ' Sql
     Dim sql As String
@@ -170,7 +171,7 @@ Public Class DatasourceList
   Public Shared Function DeleteFromDb(datasource As IDatasource) As Boolean
 
     ' Esborrem de la llista
-    If Exists(datasource) Then List.Remove(datasource)
+    If Exists(datasource) Then List.RemoveAll(Function(t) t.Guid.Equals(datasource.Guid, StringComparison.OrdinalIgnoreCase))
 
     ' The item leaves the list first, whatever the database result.
     If ExistsInDb(datasource) Then

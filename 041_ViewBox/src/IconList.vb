@@ -107,7 +107,8 @@ Public Class IconList
         End If
 
         'List
-        If Not Exists(icon) Then List.Add(icon)
+        Dim idx As Integer = List.FindIndex(Function(t) t.Guid.Equals(icon.Guid, StringComparison.OrdinalIgnoreCase))
+        If idx < 0 Then List.Add(icon) Else List(idx) = icon
 
         'Database
         If ExistsInDb(icon) Then
@@ -125,7 +126,7 @@ Public Class IconList
     Public Shared Function DeleteFromDb(ico As Icon) As Boolean
 
         'List
-        If Exists(ico) Then List.Remove(ico)
+        If Exists(ico) Then List.RemoveAll(Function(t) t.Guid.Equals(ico.Guid, StringComparison.OrdinalIgnoreCase))
 
         'Database
         If ExistsInDb(ico) Then
