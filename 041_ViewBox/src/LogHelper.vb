@@ -58,9 +58,8 @@ Public Class LogHelper
         Logger.Log(LogLevelToNlogLogLevel(level), message)
     End Sub
     Public Shared Sub Log(ByVal level As LogLevel, ByVal caller As String, ByVal ts As TimeSpan)
-        ' Days are dropped and milliseconds are not padded. Example: 1h 2m 3.045s becomes "caller:
-        ' 01:02:03.45".
-        Logger.Log(LogLevelToNlogLogLevel(level), $"{caller}: {ts.Hours.ToString("00")}:{ts.Minutes.ToString("00")}:{ts.Seconds.ToString("00")}.{ts.Milliseconds.ToString}")
+        ' Example: 1h 2m 3.045s becomes "caller: 01:02:03.045".
+        Logger.Log(LogLevelToNlogLogLevel(level), $"{caller}: {(ts.Days * 24 + ts.Hours).ToString("00")}:{ts.Minutes.ToString("00")}:{ts.Seconds.ToString("00")}.{ts.Milliseconds.ToString("000")}")
     End Sub
     Public Shared Sub Log(ByVal level As LogLevel, ByVal message As String, ByVal exception As Exception)
         ' From 4.3.11 on, and also when the version is unknown, the overload that takes the
