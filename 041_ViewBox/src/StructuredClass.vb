@@ -124,7 +124,9 @@ Public Class StructuredClass
                     Return 1
                 End If
 
-                If x.IsMainClass Then
+                If x.IsMainClass AndAlso y.IsMainClass Then
+                    Return 0
+                ElseIf x.IsMainClass Then
                     Return -1
                 ElseIf y.IsMainClass Then
                     Return 1
@@ -140,7 +142,9 @@ Public Class StructuredClass
 
         _new = Me.Clone
 
-        ' A new Guid keeps the copy distinct from the source, though Classes is still shared.
+        ' A new Guid keeps the copy distinct from the source.
+        _new._Classes = Classes.Select(Function(c) c.Copy()).ToList
+        _new._mainClass = Nothing
         _new.Guid = System.Guid.NewGuid.ToString
         _new.Name = name
 
@@ -181,6 +185,10 @@ Public Class StructuredClassColumn
     Function ShortGuid() As String
         ' Guid must not be Nothing here. Example: "ab-cd" gives "abcd".
         Return Guid.Replace("-", "")
+    End Function
+
+    Friend Function Copy() As StructuredClassColumn
+        Return DirectCast(MemberwiseClone(), StructuredClassColumn)
     End Function
 
 End Class

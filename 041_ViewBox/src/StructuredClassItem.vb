@@ -84,4 +84,10 @@ Public Class StructuredClassItem
     _class = Nothing ' invalid cached class
   End Sub
 
+  Friend Function Copy() As StructuredClassItem
+    Dim item = DirectCast(MemberwiseClone(), StructuredClassItem)
+    item.Columns = Columns.Select(Function(c) c.Copy()).ToList
+    Return item
+  End Function
+
 End Class
