@@ -112,9 +112,8 @@ Public Class UserList
 
 
     ' The user joins the list before the write and remains there if Execute fails.
-    If Not Exists(usr) Then
-      List.Add(usr)
-    End If
+    Dim idx As Integer = List.FindIndex(Function(t) t.Guid.Equals(usr.Guid, StringComparison.OrdinalIgnoreCase))
+    If idx < 0 Then List.Add(usr) Else List(idx) = usr
 
     Dim sql As String
     ' An existing row with this GUID turns the save into an UPDATE, otherwise an INSERT.
@@ -130,7 +129,7 @@ Public Class UserList
   Public Shared Function DeleteFromDb(usr As User) As Boolean
 
     If Exists(usr) Then
-      List.Remove(usr)
+      List.RemoveAll(Function(t) t.Guid.Equals(usr.Guid, StringComparison.OrdinalIgnoreCase))
     End If
 
     ' When no row exists, only the list removal happens and the result is True.
