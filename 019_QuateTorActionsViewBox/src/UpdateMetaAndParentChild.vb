@@ -124,7 +124,7 @@ Public Class UpdateMetaAndParentChild
         For Each rowSource As DataRow In dtSource.Rows
             ' The index column is compared as nvarchar(max) text against DPSKeyID, whatever
             ' the index column's own type is.
-            sSql = String.Format("SELECT * FROM {0} WHERE CONVERT(nvarchar(max),{1})='{2}'", sMetaDataTableDestination, cls.Datasource.Index, SqlText(rowSource("DPSKeyID")))
+            sSql = String.Format("SELECT * FROM {0} WHERE CONVERT(nvarchar(max),[{1}])='{2}'", sMetaDataTableDestination, cls.Datasource.Index, SqlText(rowSource("DPSKeyID")))
             Dim dtDestination = cls.Datasource.Read(sSql, False)
             ' No match adds a row. Otherwise only the first matching row is updated.
             If dtDestination.Rows.Count = 0 Then

@@ -374,8 +374,8 @@ Public Class ConnectedClass
                 ' Single quotes are doubled for the SQL literal. Example: a'b becomes 'a''b'.
                 filter &= String.Format("'{0}'", Replace(item.LinkAreaSolrotiaGuid, "'", "''"))
             Next
-            ' Example: with the Index column ID this gives "ID IN ('g1', 'g2')".
-            filter = String.Format("{0} IN ({1})", Me.Class.Datasource.Index, filter)
+            ' Example: with the Index column ID this gives "[ID] IN ('g1', 'g2')".
+            filter = String.Format("[{0}] IN ({1})", Me.Class.Datasource.Index, filter)
         End If
         ' "1=0" gives an empty table with the full schema instead of an unfiltered read.
         If filter.Length = 0 Then filter = "1=0"
@@ -405,7 +405,7 @@ Public Class ConnectedClass
             ' is otherwise left unchanged.
             returnLinkAreaSolrotiaGuid = list(0).LinkAreaSolrotiaGuid
             filter &= String.Format("'{0}'", Replace(list(0).LinkAreaSolrotiaGuid, "'", "''"))
-            filter = String.Format("{0} IN ({1})", Me.Class.Datasource.Index, filter)
+            filter = String.Format("[{0}] IN ({1})", Me.Class.Datasource.Index, filter)
         End If
         If filter.Length = 0 Then filter = "1=0"
 
@@ -460,7 +460,7 @@ Public Class ConnectedClass
                 If filter.Length > 0 Then filter &= ", "
                 filter &= String.Format("'{0}'", Replace(item.LinkAreaSolrotiaGuid, "'", "''"))
             Next
-            filter = String.Format("{0} IN ({1})", Me.Class.Datasource.Index, filter)
+            filter = String.Format("[{0}] IN ({1})", Me.Class.Datasource.Index, filter)
         End If
         If filter.Length = 0 Then filter = "1=0"
 

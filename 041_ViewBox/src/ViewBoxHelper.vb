@@ -38,10 +38,9 @@ Public Class ViewBoxList
                 ' CreateDatabaseByTypename adds to its argument.
                 If HasInterfaceIDatasource = p.GetInterfaces().Contains(GetType(IDatasource)) Then key = "Database."
                 key = key & p.FullName
-                ' A full name already present, compared case-insensitively, makes Add throw; the
-                ' Catch below then skips the remaining types of this assembly, while ListTypes
-                ' already holds the repeated type.
-                List.Add(key, p)
+                ' A full name already present, compared case-insensitively, keeps its first
+                ' registration, while ListTypes already holds the repeated type.
+                If Not List.ContainsKey(key) Then List.Add(key, p)
             Next p
         Catch ex As Exception
         End Try
@@ -374,7 +373,7 @@ Public Class [Class]
         ' A string index is compared directly; other index types are cast to VarChar(max) so they
         ' can be compared with the quoted text.
         If Datasource.IndexType = GetType(String) Then
-            dtClass = Datasource.Read(0, $"WHERE {Datasource.Index}='{guidEscaped}'", "")
+            dtClass = Datasource.Read(0, $"WHERE [{Datasource.Index}]='{guidEscaped}'", "")
         Else
             dtClass = Datasource.Read(0, $"WHERE CAST([{Datasource.Index}] As VarChar(max))='{guidEscaped}'", "")
         End If
@@ -531,7 +530,8 @@ Public Class ClassList
 
         ' The class joins the in-memory list before the write, so it stays there even if the write
         ' fails.
-        If Not Exists(cls) Then ClassList.List.Add(cls)
+        Dim idx As Integer = ClassList.List.FindIndex(Function(t) t.Guid.Equals(cls.Guid, StringComparison.OrdinalIgnoreCase))
+        If idx < 0 Then ClassList.List.Add(cls) Else ClassList.List(idx) = cls
 
         Dim sql As String
         ' UPDATE or INSERT is chosen by whether the GUID already has a row in the table.
@@ -547,7 +547,7 @@ Public Class ClassList
 
     Public Shared Function DeleteFromDb(ByVal cls As [Class]) As Boolean
         ' Removed from memory first; a class that was never saved counts as deleted.
-        If Exists(cls) Then ClassList.List.Remove(cls)
+        If Exists(cls) Then ClassList.List.RemoveAll(Function(t) t.Guid.Equals(cls.Guid, StringComparison.OrdinalIgnoreCase))
 
         If ExistsInDb(cls) Then
             Dim sql = "DELETE FROM ViewBox_Classes WHERE GUID='" & Replace(cls.Guid, "'", "''") & "'"
