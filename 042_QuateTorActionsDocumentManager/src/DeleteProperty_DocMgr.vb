@@ -138,12 +138,12 @@ Public Class DeleteProperty_DocMgr
                                     docMgr.DeleteProperty(New CustomProperty(file, prop, configName))
                                 End If
                             Else
-                                ' Like uses the property name as the pattern and the exclusion
-                                ' entry as the text tested. Any match leaves the property in
+                                ' Like uses each exclusion entry as the pattern and the property
+                                ' name as the text tested. Any match leaves the property in
                                 ' place.
                                 If TypeOf exclusionValue Is List(Of Object) Then
                                     For i As Integer = 0 To exclusionValue.Count - 1
-                                        If exclusionValue(i) Like prop Then
+                                        If prop Like exclusionValue(i) Then
                                             isExcluded = True
                                         End If
                                     Next
@@ -157,7 +157,7 @@ Public Class DeleteProperty_DocMgr
                                 ElseIf TypeOf exclusionValue Is String Then
                                     ' Any exclusion value that is neither a list nor a string,
                                     ' including Nothing, deletes nothing.
-                                    If Not exclusionValue Like prop Then
+                                    If Not prop Like exclusionValue Then
                                         docMgr.Clear()
                                         docMgr.DeleteProperty(New CustomProperty(file, prop, configName))
                                     End If
@@ -174,7 +174,7 @@ Public Class DeleteProperty_DocMgr
                 For Each prop As String In properties
                     If TypeOf exclusionValue Is List(Of Object) Then
                         For i As Integer = 0 To exclusionValue.Count - 1
-                            If exclusionValue(i) Like prop Then
+                            If prop Like exclusionValue(i) Then
                                 isExcluded = True
                             End If
                         Next
@@ -184,7 +184,7 @@ Public Class DeleteProperty_DocMgr
                         End If
                         isExcluded = False
                     ElseIf TypeOf exclusionValue Is String Then
-                        If Not exclusionValue Like prop Then
+                        If Not prop Like exclusionValue Then
                             docMgr.Clear()
                             docMgr.DeleteProperty(New CustomProperty(file, prop, configTemp))
                         End If

@@ -127,10 +127,9 @@ Public Class DeleteProperty
               Else
                 If TypeOf newvalue Is List(Of Object) Then
                   For index As Integer = 0 To CType(newvalue, List(Of Object)).Count - 1
-                    ' The property name is the Like pattern and the exclusion entry is the text
-                    ' being tested; with no wildcard characters in the name this is an equality
-                    ' test, and Option Compare decides case.
-                    If CStr(newvalue(index)) Like propertyName Then
+                    ' Each exclusion entry is the Like pattern and the property name the text
+                    ' tested; Option Compare decides case.
+                    If propertyName Like CStr(newvalue(index)) Then
                       IsExclude = True
                     End If
                   Next
@@ -142,7 +141,7 @@ Public Class DeleteProperty
                 ElseIf TypeOf newvalue Is String Then
                   ' If newvalue is neither a list nor a string, such as Nothing from Get, no
                   ' property is deleted here.
-                  If Not newvalue Like propertyName Then
+                  If Not propertyName Like newvalue Then
                     swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, propertyName, configName))
                   End If
                 End If
@@ -160,7 +159,7 @@ Public Class DeleteProperty
         For Each propertyName As String In propertyNames
           If TypeOf newvalue Is List(Of Object) Then
             For index As Integer = 0 To CType(newvalue, List(Of Object)).Count - 1
-              If CStr(newvalue(index)) Like propertyName Then
+              If propertyName Like CStr(newvalue(index)) Then
                 IsExclude = True
               End If
             Next
@@ -169,7 +168,7 @@ Public Class DeleteProperty
             End If
             IsExclude = False
           ElseIf TypeOf newvalue Is String Then
-            If Not newvalue Like propertyName Then
+            If Not propertyName Like newvalue Then
               swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, propertyName, ActualConfiguration))
             End If
           End If
