@@ -141,9 +141,13 @@ Public NotInheritable Class DocManPropertyEditor
         End If
       End If
 
-    Finally
       _swDoc.Save()
-      _swDoc.CloseDoc()
+    Finally
+      Try
+        _swDoc.CloseDoc()
+      Catch
+        ' nop
+      End Try
     End Try
   End Sub
 
