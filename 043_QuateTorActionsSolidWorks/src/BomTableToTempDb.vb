@@ -657,12 +657,8 @@ Public Class BomTableToTempDb
     Dim colnrPosition As Integer = -1
     ' Only the first table annotation is read.
     Dim swTableAnnotation As TableAnnotation = swTableAnnotations.First
+    Dim keptCols As New List(Of Integer)
     For c As Integer = 0 To CType(swTableAnnotation, ITableAnnotation).ColumnCount - 1
-      ' The last column of type 202 becomes the bom position column that the parent and child
-      ' links are derived from.
-      If swTableAnnotation.GetColumnType(c) = 202 Then
-        colnrBomPos = c
-      End If
       ' The title is cut after its last ">": "abc>PartNo" gives "PartNo", and a title without
       ' ">" is kept whole.
       Dim colName As String = Right(swTableAnnotation.GetColumnTitle(c),
@@ -671,6 +667,12 @@ Public Class BomTableToTempDb
       If Not lstIgnore.Contains(colName, StringComparer.OrdinalIgnoreCase) Then
         Dim dc As New DataColumn(colName)
         dtTable.Columns.Add(dc)
+        keptCols.Add(c)
+        ' The last kept column of type 202 becomes the bom position column that the parent and
+        ' child links are derived from.
+        If swTableAnnotation.GetColumnType(c) = 202 Then
+          colnrBomPos = dtTable.Columns.Count - 1
+        End If
         ' Column indexes here count only the columns kept in dtTable, since ignored titles are
         ' skipped.
         If Not String.IsNullOrEmpty(colFilename) AndAlso colName.Equals(colFilename, StringComparison.OrdinalIgnoreCase) Then
@@ -684,8 +686,8 @@ Public Class BomTableToTempDb
     ' Row 0 is skipped, since column names come from GetColumnTitle.
     For r As Integer = 1 To swTableAnnotation.RowCount - 1
       Dim dtr As DataRow = dtTable.NewRow
-      For c As Integer = 0 To CType(swTableAnnotation, ITableAnnotation).ColumnCount - 1
-        dtr(c) = swTableAnnotation.Text(r, c)
+      For c As Integer = 0 To keptCols.Count - 1
+        dtr(c) = swTableAnnotation.Text(r, keptCols(c))
       Next
 
       ' Empty filename cells are filled with the part's own name in a part document, and
