@@ -46,7 +46,13 @@ Public Class ComparePicture
         ' Both bitmaps are locked as 32bpp ARGB, so their raw buffers share one layout whatever
         ' the file format.
         Dim firstBitmap As Bitmap = Image.FromFile(pic1)
-        Dim secondBitmap As Bitmap = Image.FromFile(pic2)
+        Dim secondBitmap As Bitmap
+        Try
+            secondBitmap = Image.FromFile(pic2)
+        Catch
+            firstBitmap.Dispose()
+            Throw
+        End Try
 
         ' Get the bitmap data.
         Dim bitmapData1 As BitmapData = firstBitmap.LockBits(New Rectangle(New Point(0, 0), firstBitmap.Size), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
@@ -105,6 +111,9 @@ Public Class ComparePicture
                     ' On cancellation this returns at once, without saving the picture or setting
                     ' the pixel count.
                     If Runner.CancellationPending Then
+                        diffBmp.Dispose()
+                        firstBitmap.Dispose()
+                        secondBitmap.Dispose()
                         Return result
                     End If
                     ImageSizeDiffCount += 1
