@@ -178,7 +178,7 @@ Public Class CreateTiff
 		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintPaperSize, 12) Then Msg = If(Msg, "")
 		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintScaleFactor, 100) Then Msg = If(Msg, "")
     If Not swApp.SetUserPreferenceDoubleValue(swUserPreferenceDoubleValue_e.swTiffPrintDrawingPaperWidth, PaperWidth) Then Msg = If(Msg, "")
-    If Not swApp.SetUserPreferenceDoubleValue(swUserPreferenceDoubleValue_e.swTiffPrintDrawingPaperHeight, PaperHeight) Then Msg = ""
+    If Not swApp.SetUserPreferenceDoubleValue(swUserPreferenceDoubleValue_e.swTiffPrintDrawingPaperHeight, PaperHeight) Then Msg = If(Msg, "")
 
     Return Msg
 	End Function
