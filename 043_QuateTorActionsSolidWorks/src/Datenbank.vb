@@ -294,66 +294,52 @@ Friend Class Datenbank
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [Konfiguration] [varchar](255) NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("JobLaufGUID") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [JobLaufGUID] [varchar](50) NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("JobLaufStart") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [JobLaufStart] [datetime] NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("Ladezeit") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [Ladezeit] [Decimal](38,4) NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("Dateigroesse") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [Dateigroesse] [bigint] NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("Zeichnungsfehler") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [Zeichnungsfehler] [float] NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
                 If Tabelle.Columns.Contains("WhatsWrongText") = False Then
                     sSQL = "ALTER TABLE [" & sTab & "] ADD [WhatsWrongText] [varchar](MAX) NULL "
                     If DatenSQL(cn, sSQL) = -2 Then
                         Return False
-                    Else
-                        Return True
                     End If
                 End If
             End If
         Catch ex As Exception
-
+            Return False
         End Try
 
         Try
-            ' Exceptions from the checks above are swallowed, so Tabelle is Nothing here unless
-            ' the read succeeded.
+            ' A failure in the checks above returns False, so Tabelle is Nothing here unless the
+            ' read succeeded.
             If Tabelle Is Nothing Then
                 'doch, die Tabelle muss angelegt werden
                 sSQL = "CREATE TABLE [" & sTab & "] ( "
