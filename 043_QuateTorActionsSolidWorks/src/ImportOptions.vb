@@ -244,9 +244,9 @@ Public Class ImportOptions
 
             Dim toleranceValue As Double
 
-            ' Double.TryParse uses the current culture's decimal and group separators, so the
-            ' meaning of "0.001" depends on the machine's locale.
-            If Not Double.TryParse(toleranceValueString, toleranceValue) Then Throw New ApplicationException(My.Resources.Language.ImportOptions_Msg_CustomToleranceValueConversionFailed)
+            ' The invariant culture is tried first, so "0.001" means the same on every machine.
+            ' The current culture is used only when that fails.
+            If Not Double.TryParse(toleranceValueString, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, toleranceValue) AndAlso Not Double.TryParse(toleranceValueString, toleranceValue) Then Throw New ApplicationException(My.Resources.Language.ImportOptions_Msg_CustomToleranceValueConversionFailed)
 
             ' For example, a value of 0.001 is stored as 0.000001.
             objSolidworks.SetUserPreferenceDoubleValue(58, toleranceValue / 1000)
