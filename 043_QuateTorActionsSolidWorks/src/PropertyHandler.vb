@@ -112,13 +112,11 @@ Public NotInheritable Class SwxPropertyEditor
     End Sub
 
     Private Sub GetConfigurationManager(propertyData As CustomProperty)
-        ' Silent suppresses dialogs during the open. The manager is then taken from ActiveDoc,
-        ' not from the return value of OpenDoc7.
+        ' Silent suppresses dialogs during the open. A document not saved yet has no path to
+        ' open and is taken from ActiveDoc.
         Dim docSpec As DocumentSpecification = _solidWorks.GetOpenDocSpec(propertyData.FilePath)
         docSpec.[Silent] = True
-        _solidWorks.OpenDoc7(docSpec)
-
-        Dim swDoc As ModelDoc2 = _solidWorks.ActiveDoc
+        Dim swDoc As ModelDoc2 = If(String.IsNullOrEmpty(propertyData.FilePath), _solidWorks.ActiveDoc, _solidWorks.OpenDoc7(docSpec))
 
         If swDoc IsNot Nothing Then
             Dim documentType As swDocumentTypes_e = swDoc.GetType
