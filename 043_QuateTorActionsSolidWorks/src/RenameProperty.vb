@@ -119,7 +119,7 @@ Public Sub Run(context As Interfaces.IRunContext, options As Interfaces.IRunOpti
         Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoRunningSolidWorksInVariable, Me.SolidWorks))
     End If
 
-    If String.IsNullOrEmpty(Original_Name) Then
+    If String.IsNullOrEmpty(Original_Name) OrElse String.IsNullOrEmpty(New_Name) Then
         Throw New ApplicationException(My.Resources.Language.Global_Msg_NameEmptyException)
     End If
 
@@ -131,6 +131,10 @@ Public Sub Run(context As Interfaces.IRunContext, options As Interfaces.IRunOpti
     Catch ex As Exception
         Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoSolidWorksInVariable, Me.SolidWorks))
     End Try
+
+    If SwApp Is Nothing Then
+        Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoRunningSolidWorksInVariable, Me.SolidWorks))
+    End If
 
     Dim SwDoc As ModelDoc2
     ' Only the document active at run time is edited, whichever one that is.
