@@ -335,10 +335,10 @@ Public Class Snapshot
                 If (version IsNot Nothing) Then
                     ' RevisionNumber has the form major.sp.minor, and major plus 1992 gives the
                     ' release year, e.g. "30.1.0" yields 2022. SW_SP joins the next two parts with
-                    ' a comma and converts with CDbl, which reads the decimal separator from the
+                    ' a point and parses them with the invariant culture, independent of the
                     ' current culture.
                     zeile("SW_Version") = CInt(version(0)) + 1992
-                    zeile("SW_SP") = CDbl($"{version(1)},{version(2)}")
+                    zeile("SW_SP") = Double.Parse($"{version(1)}.{version(2)}", System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 zeile("SW_CurrentVersion") = buildsw
                 zeile("SW_HotFixes") = buildhf
@@ -348,12 +348,14 @@ Public Class Snapshot
                 context.Log(IRunContext.LogLevel.Info, "Snapshot: Write DB")
                 If db.DatenSchreiben(cn, dsMP) = False Then
                     cn.Close()
+                    Throw New ApplicationException($"Fehler beim Schreiben in Tabelle '{tabellenName}'.")
                 End If
 
             Catch ex As Exception
                 ' Any failure while filling or writing the row is logged and ends the whole run,
                 ' so later configurations are not measured.
                 context.Log(IRunContext.LogLevel.Error, String.Empty, ex)
+                cn.Close()
                 Throw ex
             End Try
 
