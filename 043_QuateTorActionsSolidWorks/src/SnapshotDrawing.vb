@@ -178,11 +178,10 @@ Public Class SnapshotDrawing
 
                     End Try
                     If parts IsNot Nothing Then
-                        ' For example, "30.1.0" gives SW_Version 2022. SW_SP is built as "1,0" and
-                        ' converted with the current culture, which gives 1.0 where a comma is the
-                        ' decimal separator.
+                        ' For example, "30.1.0" gives SW_Version 2022. SW_SP is built as "1.0" and
+                        ' converted with the invariant culture, which gives 1.0 on every system.
                         row("SW_Version") = CInt(parts(0)) + 1992
-                        row("SW_SP") = CDbl($"{parts(1)},{parts(2)}")
+                        row("SW_SP") = Double.Parse($"{parts(1)}.{parts(2)}", Globalization.CultureInfo.InvariantCulture)
                     End If
                     row("SW_CurrentVersion") = SwMajorRev
                     row("SW_HotFixes") = SwMinorRev
@@ -191,9 +190,12 @@ Public Class SnapshotDrawing
 
                     If DB.DatenSchreiben(Connection, _dt) = False Then
                         Connection.Close()
+                        Throw New ApplicationException($"Fehler beim Schreiben in Tabelle '{_table}'.")
                     End If
 
                 Catch ex As Exception
+                    Connection.Close()
+                    If Sheet IsNot Nothing Then DocD.ActivateSheet(Sheet.GetName())
                     context.Log(IRunContext.LogLevel.Error, String.Empty, ex)
                     Throw ex
                 End Try
