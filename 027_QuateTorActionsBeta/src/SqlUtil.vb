@@ -160,6 +160,15 @@ Public Class SqlUtil
         Return String.Empty
     End Function
 
+    Private Shared Function SqlTypeName(dataTypeName As String) As String
+        ' Schema type names whose SqlDbType member is spelled differently.
+        Select Case If(dataTypeName, String.Empty).ToLowerInvariant()
+            Case "numeric" : Return "Decimal"
+            Case "sql_variant" : Return "Variant"
+        End Select
+        Return dataTypeName
+    End Function
+
     Public Function Read(command As String, Optional errorMsg As Boolean = False) As DataTable
         Dim dt = New DataTable
         ' Insert rebuilds its adapter from this stored query, so only tables returned by Read can
@@ -311,7 +320,7 @@ Public Class SqlUtil
                 ' EnumConverter parses the type name without regard to case, so "nvarchar" becomes
                 ' SqlDbType.NVarChar. The source column is f.Name, so DataTable columns must carry
                 ' the database column names.
-                cmdUpdate.Parameters.Add("@v" + paramIndex.ToString, typeConverter.ConvertFrom(f.DataTypeName), f.Size, f.Name)
+                cmdUpdate.Parameters.Add("@v" + paramIndex.ToString, typeConverter.ConvertFrom(SqlTypeName(f.DataTypeName)), f.Size, f.Name)
             End If
         Next
         If sqlUpdate.Last() = "," Then sqlUpdate = sqlUpdate.Substring(0, sqlUpdate.Length - 1)
@@ -319,11 +328,11 @@ Public Class SqlUtil
         For Each f In keyFields
             ' Key parameters read the row's current values, so editing a key value in the table
             ' makes the update look for the new value.
-            cmdUpdate.Parameters.Add("@primary" + f.index.ToString, typeConverter.ConvertFrom(f.field.DataTypeName), f.field.Size, f.key)
+            cmdUpdate.Parameters.Add("@primary" + f.index.ToString, typeConverter.ConvertFrom(SqlTypeName(f.field.DataTypeName)), f.field.Size, f.key)
         Next
         cmdDelete.CommandText = sqlDelete + sqlCondition
         For Each f In keyFields
-            cmdDelete.Parameters.Add("@primary" + f.index.ToString, typeConverter.ConvertFrom(f.field.DataTypeName), f.field.Size, f.key)
+            cmdDelete.Parameters.Add("@primary" + f.index.ToString, typeConverter.ConvertFrom(SqlTypeName(f.field.DataTypeName)), f.field.Size, f.key)
         Next
         da.UpdateCommand = cmdUpdate
         da.DeleteCommand = cmdDelete

@@ -108,6 +108,15 @@ Public Class SqlUtil
     Return "[" & If(name, String.Empty).Replace("]", "]]") & "]"
   End Function
 
+  Private Shared Function SqlTypeName(dataTypeName As String) As String
+    ' Schema type names whose SqlDbType member is spelled differently.
+    Select Case If(dataTypeName, String.Empty).ToLowerInvariant()
+      Case "numeric" : Return "Decimal"
+      Case "sql_variant" : Return "Variant"
+    End Select
+    Return dataTypeName
+  End Function
+
   Public Function Read(command As String, Optional errorMsg As Boolean = False) As DataTable
     Dim table = New DataTable
     ' The stored SELECT lets Insert rebuild its select command later. Tables not built by Read
@@ -254,7 +263,7 @@ Public Class SqlUtil
               f.Name.ToLower() Select key, index = primary.IndexOf(key) + 1, field = f).ToList()
 
     For Each n In primaryFields
-      If n.index > 1 Then
+      If where <> " WHERE " Then
         where &= " AND "
       End If
       where &= QuoteName(n.key) & "=@primary" & n.index.ToString()
@@ -272,7 +281,7 @@ Public Class SqlUtil
         update &= " " & QuoteName(fld.Name) & "=@v" & i.ToString() & ","
         ' The schema type name is converted to the SqlDbType member of that name, e.g.
         ' "nvarchar" becomes SqlDbType.NVarChar.
-        updateCmd.Parameters.Add("@v" & i.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(fld.DataTypeName)), SqlDbType), CInt(fld.Size), fld.Name)
+        updateCmd.Parameters.Add("@v" & i.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(SqlTypeName(fld.DataTypeName))), SqlDbType), CInt(fld.Size), fld.Name)
       End If
     Next
 
@@ -288,7 +297,7 @@ Public Class SqlUtil
     For Each n In primaryFields
       ' Parameters bind by name, so adding the key parameters after the value parameters does
       ' not matter.
-      updateCmd.Parameters.Add("@primary" & n.index.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(n.field.DataTypeName)), SqlDbType), CInt(n.field.Size), n.key)
+      updateCmd.Parameters.Add("@primary" & n.index.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(SqlTypeName(n.field.DataTypeName))), SqlDbType), CInt(n.field.Size), n.key)
     Next
 
     deleteCmd.CommandText = delete & where
@@ -296,7 +305,7 @@ Public Class SqlUtil
     For Each n In primaryFields
       ' Delete gets its own parameter objects because a SqlParameter can belong to only one
       ' command's collection.
-      deleteCmd.Parameters.Add("@primary" & n.index.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(n.field.DataTypeName)), SqlDbType), CInt(n.field.Size), n.key)
+      deleteCmd.Parameters.Add("@primary" & n.index.ToString(), CType(CInt(sqlDbTypeConverter.ConvertFrom(SqlTypeName(n.field.DataTypeName))), SqlDbType), CInt(n.field.Size), n.key)
     Next
 
     da.UpdateCommand = updateCmd
@@ -360,7 +369,8 @@ Public Class SqlUtil
     Dim strSQL = "select * from master.dbo.sysdatabases where name=@name"
     Dim ret = False
     Try
-      Using conn = Me.Connection()
+      Dim conn = Me.Connection()
+      Try
         conn.Open()
         Using cmd = New SqlCommand(strSQL, conn)
           cmd.Parameters.AddWithValue("@name", If(SqlDatabase, String.Empty))
@@ -368,7 +378,9 @@ Public Class SqlUtil
             ret = msdr.HasRows()
           End Using
         End Using
-      End Using
+      Finally
+        conn.Close()
+      End Try
 
 
     Catch ex As SqlException
