@@ -788,9 +788,9 @@ Class CustomPropertyGrid
             Catch ex As Exception
                 If _enumType.GetFields.Length > 0 Then
                     Try
-                        Return _enumType.GetField([Enum].GetName(_enumType, 0))
+                        Return _enumType.GetField([Enum].GetName(_enumType, 0)).GetValue(Nothing)
                     Catch ex3 As Exception
-                        Return _enumType.GetFields()(1)
+                        Return _enumType.GetFields()(1).GetValue(Nothing)
                     End Try
                 End If
                 Return Nothing

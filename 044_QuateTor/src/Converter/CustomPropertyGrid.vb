@@ -172,9 +172,9 @@ Friend Class EnumTypeConverter
         Catch e As Exception
             If _enumType.GetFields().Length > 0 Then
                 Try
-                    Return _enumType.GetField([Enum].GetName(_enumType, 0))
+                    Return _enumType.GetField([Enum].GetName(_enumType, 0)).GetValue(Nothing)
                 Catch ex As Exception
-                    Return _enumType.GetFields().ElementAt(1)
+                    Return _enumType.GetFields().ElementAt(1).GetValue(Nothing)
                 End Try
             Else
                 Return Nothing
@@ -620,12 +620,12 @@ Friend Class SyntaxEditorConverter
                             Try
                                 IO.File.WriteAllText(s_filename, sw.EditedText)
 
-                                ' Files inside the job directory are stored as a bare file name,
+                                ' Files directly in the job directory are stored as a bare file name,
                                 ' which PathCompletion resolves against the job directory again.
                                 ' Example: job directory "C:\Jobs", chosen "C:\Jobs\a.vb" gives
                                 ' "a.vb".
                                 If String.IsNullOrEmpty(s_path) = False AndAlso
-                                        s_filename.StartsWith(s_path, StringComparison.OrdinalIgnoreCase) Then
+                                        String.Equals(IO.Path.GetDirectoryName(s_filename), s_path, StringComparison.OrdinalIgnoreCase) Then
 
                                     value = IO.Path.GetFileName(s_filename)
 
@@ -650,7 +650,7 @@ Friend Class SyntaxEditorConverter
                             s_filename = sw.File
 
                             If String.IsNullOrEmpty(s_path) = False AndAlso
-                                       s_filename.StartsWith(s_path, StringComparison.OrdinalIgnoreCase) Then
+                                       String.Equals(IO.Path.GetDirectoryName(s_filename), s_path, StringComparison.OrdinalIgnoreCase) Then
                                 value = IO.Path.GetFileName(s_filename)
 
                             Else
@@ -669,6 +669,8 @@ Friend Class SyntaxEditorConverter
                 End If
 
             End If
+
+            sw.Dispose()
 
         End If
 
@@ -730,7 +732,7 @@ Friend Class SyntaxEditorConverter
 
                 ' Example: job "C:\Jobs\j.job" and path "a.vb" give "C:\Jobs\a.vb".
                 If IO.Path.GetPathRoot(path).Length <= 1 Then
-                    result = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(JobFile), path))
+                    result = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(JobFile), path.TrimStart("\"c)))
 
                 ElseIf IO.Directory.Exists(IO.Path.GetDirectoryName(path)) = False Then
 
