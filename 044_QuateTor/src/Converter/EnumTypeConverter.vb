@@ -26,8 +26,10 @@ Class VariableListTypeConverter
 
     Public Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
         If context IsNot Nothing AndAlso context.Instance IsNot Nothing AndAlso provider IsNot Nothing Then
+            Dim oldList As ListBox = LstConditions
             LstConditions = New ListBox With {.Height = 480, .MultiColumn = False, .SelectionMode = SelectionMode.One,
                                               .BackColor = Color.White}
+            If oldList IsNot Nothing Then oldList.Dispose()
             Dim list As List(Of String)
             Try
                 ' Any failure here, such as an instance that is not a CustomClass, leaves an empty
