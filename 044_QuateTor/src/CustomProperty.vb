@@ -175,7 +175,7 @@ Public Class CustomProperty
 
     Public ReadOnly Property DisplayValue() As String
         Get
-            Dim CustomAttributes() As System.Attribute = New System.Attribute() {}
+            Dim CustomAttributes() As System.Attribute = Attributes
             Dim TypeConverter As System.ComponentModel.TypeConverter = Nothing
             ' Booleans and enums always get fixed converters, and the collected attributes are not
             ' consulted for them.
@@ -186,7 +186,16 @@ Public Class CustomProperty
                 TypeConverter = New Converter.EnumTypeConverter(Type)
             ElseIf Value IsNot Nothing Then
                 'lookup the converter via attributes and type
-                TypeConverter = ComponentModel.TypeDescriptor.AddAttributes(Me, CustomAttributes).GetTypeDescriptor(Value).GetConverter
+                Dim ConverterAttribute As TypeConverterAttribute = TryCast((New AttributeCollection(CustomAttributes))(GetType(TypeConverterAttribute)), TypeConverterAttribute)
+                Dim ConverterType As System.Type = Nothing
+                If ConverterAttribute IsNot Nothing AndAlso Not String.IsNullOrEmpty(ConverterAttribute.ConverterTypeName) Then
+                    ConverterType = System.Type.GetType(ConverterAttribute.ConverterTypeName)
+                End If
+                If ConverterType IsNot Nothing Then
+                    TypeConverter = CType(Activator.CreateInstance(ConverterType), System.ComponentModel.TypeConverter)
+                Else
+                    TypeConverter = ComponentModel.TypeDescriptor.GetConverter(Value)
+                End If
             End If
 
             If TypeConverter IsNot Nothing Then
