@@ -95,7 +95,9 @@ Public Class EditorWindow
             syntaxEditor.TaggersRegistry.RegisterTagger(Of ClassificationTag)(New JavaScriptTagger(syntaxEditor.SyntaxEditorElement))
         End If
 
-        CheckTaggerForVbCs(file)
+        Me.Syntax = syntax
+        Me.Io = io
+        If Not [String].IsNullOrEmpty(file) Then CheckTaggerForVbCs(file)
 
         syntaxEditor.Document = New TextDocument("Test")
 
@@ -274,6 +276,9 @@ Public Class EditorWindow
         If (Me.Syntax And Not SyntaxType.None) = SyntaxType.None Then
             Return
         End If
+        If _vbTagger Is Nothing OrElse _csTagger Is Nothing Then
+            Return
+        End If
 
         ' Switches between the VB and C# taggers by file extension. The registration checks keep a
         ' tagger from being registered twice. Other extensions leave the taggers as they are.
@@ -401,7 +406,7 @@ Public Class EditorWindow
                 End If
                 iLast += 1
             End While
-            If iEndLast < value.Length - 1 Then
+            If iEndLast < value.Length Then
                 result.Add(value.Substring(iEndLast, value.Length - iEndLast))
             End If
             Return result
