@@ -42,7 +42,7 @@ Friend Class FilterForm
             ' Empty parts are skipped and duplicates are dropped regardless of case, so
             ' "*.PDF;;*.pdf;*.txt" gives two items.
             For Each part As String In Split(value, ";")
-                If part.Length > 0 Then
+                If part.Trim.Length > 0 Then
                     If InList(Me.lstFilter, part) = False Then
                         Me.lstFilter.Items.Add(part.ToLower.Trim)
                     End If
