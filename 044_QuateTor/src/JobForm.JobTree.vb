@@ -271,8 +271,8 @@ Partial Public Class JobForm
     End Sub
 
     Private Sub AtJob_AfterCellEdit(sender As Object, e As CellEditEventArgs) Handles atJob.AfterCellEdit
-        ' True only when the new text differs from the cell's text.
-        JobSaveEnabled = (e.NewText <> e.Cell.Text)
+        ' Marks the job dirty only when the new text differs from the cell's text.
+        If e.NewText <> e.Cell.Text Then JobSaveEnabled = True
     End Sub
 
     Private Sub AtJob_SelectionChanged(sender As Object, e As EventArgs) Handles atJob.SelectionChanged
