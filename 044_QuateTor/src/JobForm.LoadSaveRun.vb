@@ -254,7 +254,11 @@ Partial Public Class JobForm
 				jobActionList.Add(CType(treeNode.DataKey, ActionItem))
 			End If
 			If treeNode.Nodes.Count > 0 Then
-				jobActionList.AddRange(NodesToList(treeNode.Nodes, True))
+				For Each subItem As ActionItem In NodesToList(treeNode.Nodes, True)
+					If Not jobActionList.Contains(subItem) Then
+						jobActionList.Add(subItem)
+					End If
+				Next
 			End If
 		Next
 
@@ -441,7 +445,7 @@ Partial Public Class JobForm
 				RaiseEvent JobLoaded(Me, New JobFileEventArgs(ActiveJob.JobFile))
 			End If
 		End If
-		Return True
+		Return newJob IsNot Nothing
 	End Function
 
 	Public Function JobLoadLog(file As String) As Boolean
@@ -579,6 +583,12 @@ Partial Public Class JobForm
 			Return False
 		End If
 
+		Dim newJob As Job = JobFile.LoadXml(xml, True, True)
+		' If parsing fails, the current job stays in place.
+		If newJob Is Nothing Then
+			Return False
+		End If
+
 		ParameterTree1.DataSource = Nothing
 		atJob.DataSource = Nothing
 
@@ -587,10 +597,7 @@ Partial Public Class JobForm
 			ActiveJob = Nothing
 		End If
 		JobOrigin = JobOriginEnum.Xml
-		Dim newJob As Job = JobFile.LoadXml(xml, True, True)
 
-		' If parsing fails, ActiveJob stays Nothing, so the busy check above tests for Nothing
-		' first.
 		If Not newJob Is Nothing Then
 			ActiveJob = newJob
 			Text = "Job"
