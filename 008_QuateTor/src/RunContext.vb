@@ -120,7 +120,7 @@ Public Class RunContext
         If String.IsNullOrEmpty(startPath) = False Then
             ' If no drive name is in the path use the basic directory
             If IO.Path.GetPathRoot(path).Length <= 1 Then
-                result = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(startPath), path))
+                result = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(startPath), path.TrimStart("\"c)))
             Else
                 ' not File or Directory -> Check just the file in the basic directory
                 If IO.File.Exists(path) = False AndAlso IO.Directory.Exists(path) = False Then

@@ -87,7 +87,7 @@ Public Class ViewBoxSql : Implements IAction
             Dim filePath = sqlQuery
             ' Create absolute path
             If Path.GetPathRoot(filePath).Length <= 1 Then
-                filePath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(context.RunInfo(IRunContext.RunInfoType.JobPath)), sqlQuery))
+                filePath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(context.RunInfo(IRunContext.RunInfoType.JobPath)), sqlQuery.TrimStart("\"c)))
             End If
             ' Check if the file exists
             If Not File.Exists(filePath) Then Throw New ApplicationException(String.Format(My.Resources.Language.ViewBoxSql_Run_SqlFileNotFound, sqlQuery))

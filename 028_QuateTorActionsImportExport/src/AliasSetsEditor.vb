@@ -262,7 +262,7 @@ Public Class AliasSetsEditor
         ' resolved against _jobPath.
         If Path.GetPathRoot(filePath).Length <= 1 Then
             If Not String.IsNullOrEmpty(_jobPath) Then
-                fullPath = Path.GetFullPath(Path.Combine(_jobPath, filePath))
+                fullPath = Path.GetFullPath(Path.Combine(_jobPath, filePath.TrimStart("\"c)))
             End If
         ElseIf Not File.Exists(filePath) AndAlso Not Directory.Exists(filePath) Then
             ' A rooted path that does not exist falls back to the same file name in the folder

@@ -552,7 +552,7 @@ Partial Public Class JobForm
                     ' A path with no root, or only "\" as root, is resolved against the folder of
                     ' the current job file.
                     If Path.GetPathRoot(jobPath).Length <= 1 Then
-                        jobPath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(ActiveJob.JobFile), action.GetFilePathResolved))
+                        jobPath = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(ActiveJob.JobFile), jobPath.TrimStart("\"c)))
                     End If
                     ' The job file is opened with its associated program. A failure to start it is
                     ' ignored.
