@@ -42,7 +42,7 @@ Partial Public Class JobForm
 
                     If found_Item Then
                         ' Action Title
-                        If _found Is Nothing OrElse (Not _found.ActionTitle AndAlso _found.ActionProperty Is Nothing) Then
+                        If _found Is Nothing OrElse (Not _found.ActionTitle AndAlso Not _found.ActionDescription AndAlso _found.ActionProperty Is Nothing) Then
                             ' IIf evaluates both branches, so Title and _text must not be Nothing
                             ' even in case-sensitive mode. The same holds for Description and
                             ' DisplayName below.
