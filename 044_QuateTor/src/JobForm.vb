@@ -311,11 +311,12 @@ Partial Public Class JobForm
                     Next
                     ' Once a read-only node is met, cellEnabled is passed as False into its
                     ' subtree, so its descendants get disabled cells and cannot be dragged.
+                    Dim childCellEnabled = cellEnabled
                     If dataOfNode.ReadOnlyForUser Then
-                        cellEnabled = False
+                        childCellEnabled = False
                     End If
                     ' check for subnodes
-                    CheckNodesJob(nd, cellEnabled, actionEnabled And dataOfNode.Enabled)
+                    CheckNodesJob(nd, childCellEnabled, actionEnabled And dataOfNode.Enabled)
                 End If
             Next
         End If
