@@ -190,13 +190,16 @@ Friend Class OrdnerForm
                 RaiseEvent Complete(_cancel, _listOfFiles)
             Catch ex As ThreadAbortException
                 _cancel = True
+            Catch ex As Exception
+                RaiseEvent Complete(True, _listOfFiles)
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             End Try
         End Sub
 
         Private Sub GetFilesRecursive(ByVal oDir As DirectoryInfo, ByVal listPattern As List(Of String), ByVal bSubDirectory As Boolean, ByVal bHidden As Boolean, ByVal listOfFiles As List(Of String))
 
-            ' An error reading this folder's files skips only them. Its subfolders are still
-            ' searched below.
+            ' An error reading the start folder ends the search. For a subfolder it skips only its
+            ' files, and its subfolders are still searched below.
             Try
                 RaiseEvent Progress(oDir.FullName)
                 For Each sPattern As String In listPattern
@@ -224,6 +227,7 @@ Friend Class OrdnerForm
                     End If
                 Next
             Catch ex As Exception
+                If oDir Is _dir AndAlso (TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException) Then Throw
             End Try
 
             If bSubDirectory Then
