@@ -32,7 +32,7 @@ Friend Class ParameterForm
             Return _parameter
         End Get
         Set(value As Generic.List(Of Object))
-            ' A Nothing list, like a failed clone, leaves the tree without data.
+            ' A Nothing list leaves the tree without data.
             If value Is Nothing Then
                 Me._parameter = Nothing
             Else
@@ -43,7 +43,7 @@ Friend Class ParameterForm
     ''' <summary>
     ''' Round-trips the list through BinaryFormatter to get a deep copy, so edits in the tree never
     ''' reach the caller's objects. Any failure, such as an element type not marked serializable,
-    ''' returns Nothing instead of throwing.
+    ''' is thrown on to the caller.
     ''' </summary>
     Private Function CloneParameter(para As Generic.List(Of Object)) As Generic.List(Of Object)
         Dim ret As New Generic.List(Of Object)
@@ -57,7 +57,7 @@ Friend Class ParameterForm
                 ret = DirectCast(bformatter.Deserialize(ms), Generic.List(Of Object))
                 ms.Close()
             Catch ex As Exception
-                Return Nothing
+                Throw
             End Try
         End Using
         Return ret
