@@ -101,6 +101,7 @@ Public Class ParameterTree
                     Me.atParameter.Columns("colPreview").SortingEnabled = False
                     Me.atParameter.Columns("colPreview").Visible = False
                     Me.atParameter.Columns("colValue").SortingEnabled = False
+                    Me.atParameter.Columns("colValue").Editable = True
                     Me.atParameter.Columns("colType").Visible = True
                     Me.atParameter.Columns("colType").SortingEnabled = False
                     Me.atParameter.ContextMenuStrip = Me.cmsParameter
@@ -191,7 +192,7 @@ Public Class ParameterTree
     End Property
 
     Public Sub EndEdit()
-        Me.atParameter.EndInit()
+        Me.atParameter.EndCellEditing(eTreeAction.Code)
     End Sub
 
     Private Sub atParameter_BeforeExpand(sender As Object, e As DevComponents.AdvTree.AdvTreeNodeCancelEventArgs) Handles atParameter.BeforeExpand
@@ -353,6 +354,7 @@ Public Class ParameterTree
                     Else
                         Dim cbo As New Windows.Forms.ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .FlatStyle = FlatStyle.Flat}
                         cbo.Items.AddRange(ParameterTypes)
+                        cbo.Tag = Nd
                         Dim pt = GetParameterType(item)
                         cbo.SelectedItem = pt
                         [cType].HostedControl = cbo
@@ -435,6 +437,7 @@ Public Class ParameterTree
                     End If
                 Next
                 frm.ShowDialog(ownerForm)
+                frm.Dispose()
             End If
         End If
 
@@ -525,11 +528,11 @@ Public Class ParameterTree
     End Sub
     ''' <summary>
     ''' Does not change the stored element. It only checks that the current value text converts to
-    ''' the newly chosen type and clears the text if it does not. It acts on the selected node, not
-    ''' on the row that hosts the combo.
+    ''' the newly chosen type and clears the text if it does not. It acts on the row that hosts the
+    ''' combo, which is kept in the combo's Tag.
     ''' </summary>
     Private Sub cbo_SelectedIndexChanged(sender As Object, e As EventArgs)
-        Dim Node As Node = atParameter.SelectedNode
+        Dim Node As Node = DirectCast(DirectCast(sender, ComboBox).Tag, Node)
         Dim valueText As String = Node.Cells(ColValueIndex).Text
         If String.IsNullOrEmpty(valueText) Then Return
         Try
@@ -572,6 +575,8 @@ Public Class ParameterTree
     ''' </summary>
     Private Sub tsmNewValue_Click(sender As Object, e As EventArgs) Handles tsmNewValue.Click
         Dim Node = Me.atParameter.SelectedNode
+        If HasPlaceholder(Node) Then Node.Expand()
+        If HasPlaceholder(Node) Then Return
         Dim id = Node.Tag
         Dim elem As Object = Nothing
         id.add(elem)
@@ -584,6 +589,7 @@ Public Class ParameterTree
         Dim cbo As New Windows.Forms.ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .FlatStyle = FlatStyle.Flat}
         cbo.Items.AddRange(ParameterTypes)
         cbo.SelectedItem = ParameterTypeEnum.String
+        cbo.Tag = subNode
         AddHandler cbo.SelectedIndexChanged, AddressOf cbo_SelectedIndexChanged
         [cType].HostedControl = cbo
         subNode.Cells.Add([cType])
@@ -597,6 +603,8 @@ Public Class ParameterTree
     ''' </summary>
     Private Sub tsmNewList_Click(sender As Object, e As EventArgs) Handles tsmNewList.Click
         Dim Node = Me.atParameter.SelectedNode
+        If HasPlaceholder(Node) Then Node.Expand()
+        If HasPlaceholder(Node) Then Return
         Dim id = Node.Tag
         Dim elem As New List(Of Object)
         id.add(elem)
@@ -623,20 +631,34 @@ Public Class ParameterTree
     End Sub
 
     ''' <summary>
-    ''' Removes the element at the row's 1-based number, then renumbers every sibling 1..n so row
-    ''' texts keep matching list positions after the shift.
+    ''' Removes the element at each selected row's 1-based number, then renumbers every sibling 1..n
+    ''' so row texts keep matching list positions after the shift.
     ''' </summary>
     Private Sub tsmDelete_Click(sender As Object, e As EventArgs) Handles tsmDelete.Click
-        Dim Node = Me.atParameter.SelectedNode
-        Dim parentNode = Node.Parent
-        Dim id As Object = Node.Parent.Tag
-        Dim index As Double = Val(Node.Text) - 1
-        id.RemoveAt(index)
-        Node.Remove()
-        index = 0
-        For Each n As Node In parentNode.Nodes
-            index += 1
-            n.Text = index.ToString
+        Dim targets As New List(Of Node)
+        For Each sel As Node In Me.atParameter.SelectedNodes
+            If sel.Parent IsNot Nothing Then targets.Add(sel)
+        Next
+        targets.Sort(Function(a, b) Val(b.Text).CompareTo(Val(a.Text)))
+        Dim parents As New List(Of Node)
+        For Each nd As Node In targets
+            Dim parentNode = nd.Parent
+            Dim id As Object = parentNode.Tag
+            Dim index As Double = Val(nd.Text) - 1
+            id.RemoveAt(index)
+            nd.Remove()
+            If Not parents.Contains(parentNode) Then parents.Add(parentNode)
+        Next
+        For Each parentNode As Node In parents
+            Dim index As Integer = 0
+            For Each n As Node In parentNode.Nodes
+                index += 1
+                n.Text = index.ToString
+            Next
         Next
     End Sub
+
+    Private Function HasPlaceholder(nd As Node) As Boolean
+        Return nd.HasChildNodes AndAlso TypeOf nd.Nodes(0).Tag Is ToExpand
+    End Function
 End Class
