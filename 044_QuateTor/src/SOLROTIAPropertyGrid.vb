@@ -6,6 +6,7 @@ Public Class SolrotiaPropertyGrid
 		' Reads a private field by name; if it is absent, GetField returns Nothing and this line
 		' throws.
 		Dim xAllGridEntries = TryCast(xControl.[GetType]().GetField("allGridEntries", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(xControl), IEnumerable)
+		If xAllGridEntries Is Nothing Then Return MyBase.ProcessTabKey(forward)
 		Dim xList As List(Of GridItem) = xAllGridEntries.Cast(Of GridItem)().ToList()
 		Dim xIndex As Integer = xList.IndexOf(SelectedGridItem)
 
