@@ -162,7 +162,7 @@ Public Class clsLogoCAD
                     If oDocument.Save() = 1 Then
                         Me.DeleteBackUpFiles(oDocument.Fullname)
                     End If
-                    Exit For
+                    Return True
                 End If
             Next
             Return False
@@ -237,6 +237,7 @@ Public Class clsLogoCAD
             moLogoCAD.EvalText("DRWMGR(""PARAMSET"";""" & moLogoCAD.ActiveDocument.LOGOCADName & """;""" & sBlock & ".." & sAttribute & """;""" & sValue & """)")
             moLogoCAD.EvalText("DRWMGR(""PARAMAPPLY"";""" & moLogoCAD.ActiveDocument.LOGOCADName & """)")
             moLogoCAD.ActiveDocument.Save()
+            Return True
         Catch ex As Exception
             Throw New Exception("clsLogoCAD.WriteProperty: " & ex.Message)
         End Try
@@ -268,6 +269,7 @@ Public Class clsLogoCAD
                 moLogoCAD.EvalText("DRWMGR(""PARAMSET"";""" & oTarget.LOGOCADName & """;""" & sBlock & ".." & sAttribute & """;""" & sValue & """)")
                 moLogoCAD.EvalText("DRWMGR(""PARAMAPPLY"";""" & oTarget.LOGOCADName & """)")
                 oTarget.Save()
+                Return True
             End If
         Catch ex As Exception
             Throw New Exception("clsLogoCAD.WriteProperty: " & ex.Message)
@@ -293,7 +295,7 @@ Public Class clsLogoCAD
             ' This branch only drops the reference and never closes the program. It is taken when
             ' there is no object, or when the program was already running and fForcequit is False.
             If moLogoCAD Is Nothing OrElse (mfLogoCAD_wasOpen And fForcequit = False) Then
-                Runtime.InteropServices.Marshal.ReleaseComObject(moLogoCAD)
+                If moLogoCAD IsNot Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(moLogoCAD)
                 moLogoCAD = Nothing
             Else
                 For i = moLogoCAD.Documents.Count - 1 To 0 Step -1
@@ -413,12 +415,14 @@ Public Class clsLogoCAD
                     Case eOutPutFormat.JPG
                     Case eOutPutFormat.PIC
                     Case eOutPutFormat.DXF
+                        oCADDoc.Activate()
                         DXFOutFile = sTemp & ".DXF"
                         moLogoCAD.VarSet("EXPORT.FILENAME", "#" & DXFOutFile)
                         moLogoCAD.VarSet("DXFOUT.FILETYP", 1)
                         moLogoCAD.EvalText("DxfOut (""#" & DXFOutFile & """; ""U:DXFOUT"")")
                         moLogoCAD.EvalText("LCEXEC(""FWAIT 187 1 0"")")
                     Case eOutPutFormat.DWG
+                        oCADDoc.Activate()
                         DXFOutFile = sTemp & ".DWG"
                         moLogoCAD.VarSet("EXPORT.FILENAME", "#" & DXFOutFile)
                         moLogoCAD.VarSet("DXFOUT.FILETYP", 0)
@@ -461,6 +465,7 @@ Public Class clsLogoCAD
             Next
             If Not caDoc Is Nothing Then caDoc.Activate()
         Catch ex As Exception
+            Throw New Exception("clsLogoCAD.Rebuild: " & ex.Message)
         End Try
     End Sub
 #End Region
