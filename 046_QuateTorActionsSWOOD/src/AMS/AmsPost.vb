@@ -281,7 +281,7 @@ Public Class AmsPost
             ' Empty values are not written to non-string properties, so those keep their defaults;
             ' string properties are always overwritten.
             If Not String.IsNullOrEmpty(value) OrElse pi.PropertyType Is GetType(String) Then
-              pi.SetValue(element, ConvertToPropType(value, pi.PropertyType), Nothing)
+              pi.SetValue(element, If(value Is Nothing, Nothing, ConvertToPropType(value, pi.PropertyType)), Nothing)
             End If
           End If
         End If
