@@ -164,8 +164,7 @@ Namespace AMS.PDM
                 ' therefore throws before any existing file is touched.
                 Dim xmlString As String = Serialize(encoding)
                 ' Passing False replaces an existing file instead of appending to it.
-                ' Encoding.UTF8 makes the file start with a UTF-8 byte order mark.
-                writer = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New System.IO.StreamWriter(fileName, False, encoding)
                 ' WriteLine adds a line break after the closing root tag.
                 writer.WriteLine(xmlString)
                 writer.Close
@@ -367,7 +366,7 @@ Namespace AMS.PDM
                 Dim xmlString As String = Serialize(encoding)
                 ' Passing False replaces an existing file. The text is built before the file is
                 ' opened, so a serialization error leaves the file untouched.
-                writer = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New System.IO.StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close
             Finally
@@ -603,7 +602,7 @@ Namespace AMS.PDM
                 Dim xmlString As String = Serialize(encoding)
                 ' Passing False replaces an existing file. The text is built before the file is
                 ' opened, so a serialization error leaves the file untouched.
-                writer = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New System.IO.StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close
             Finally
@@ -816,7 +815,7 @@ Namespace AMS.PDM
                 Dim xmlString As String = Serialize(encoding)
                 ' Passing False replaces an existing file. The text is built before the file is
                 ' opened, so a serialization error leaves the file untouched.
-                writer = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New System.IO.StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close
             Finally
@@ -1036,7 +1035,7 @@ Namespace AMS.PDM
                 Dim xmlString As String = Serialize(encoding)
                 ' Passing False replaces an existing file. The text is built before the file is
                 ' opened, so a serialization error leaves the file untouched.
-                writer = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New System.IO.StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close
             Finally

@@ -154,7 +154,7 @@ Namespace AMS.PDM
             Try
                 Dim xmlString As String = Serialize(encoding)
                 ' The False argument overwrites an existing file rather than appending to it.
-                writer = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close()
             Finally
