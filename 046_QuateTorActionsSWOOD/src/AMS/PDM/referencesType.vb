@@ -61,7 +61,7 @@ Namespace AMS.PDM
                 Serializer.Serialize(writer, Me)
                 ' Rewind before reading back what the serializer wrote.
                 stream.Seek(0, SeekOrigin.Begin)
-                reader = New StreamReader(stream)
+                reader = New StreamReader(stream, encoding)
                 Return reader.ReadToEnd()
             Finally
                 If (reader IsNot Nothing) Then
@@ -138,7 +138,7 @@ Namespace AMS.PDM
             Try
                 Dim xmlString As String = Serialize(encoding)
                 ' False overwrites any existing file.
-                writer = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                writer = New StreamWriter(fileName, False, encoding)
                 writer.WriteLine(xmlString)
                 writer.Close()
             Finally
