@@ -315,7 +315,7 @@ Public Class AliasSetsUtil
             Dim setRow As String = Split(aliasNamesOrSetName, vbNewLine).First
             If Not (setTable.Columns.Contains(setRow)) Then Return AliasSetsUtil.Result.AliasSetNotFound
             For Each row In setTable.Rows
-                lstAlias.Add(row(setRow))
+                lstAlias.Add(If(IsDBNull(row(setRow)), String.Empty, row(setRow)))
             Next
         Else
             lstAlias.AddRange(Split(aliasNamesOrSetName, vbNewLine))

@@ -118,7 +118,7 @@ Public Class AliasSetsUtil
 
             ' Each row adds one alias in row order, so row n maps to slot n.
             For Each row In dtAliasSets.Rows
-                lstAliasNames.Add(row(aliasSetName))
+                lstAliasNames.Add(If(IsDBNull(row(aliasSetName)), String.Empty, row(aliasSetName)))
             Next
         Else
             lstAliasNames.AddRange(Split(aliasNamesOrSetName, vbCrLf))
