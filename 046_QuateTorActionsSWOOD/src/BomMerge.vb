@@ -192,7 +192,7 @@ Public Class BomMerge
         ' ISNULL on the merged side and ToString of DBNull both give "", so a missing key on
         ' either side matches an empty one. Single quotes are doubled for the DataView
         ' expression syntax.
-        Filter &= String.Format("ISNULL(Attribute{0},'')='{1}'", aliasKey.Parameter.ToString("00"), rowMetaData("Attribute" & aliasKey.Parameter2.ToString("00")).ToString.Replace("'", "''"))
+        Filter &= String.Format("ISNULL(Attribute{0},'')='{1}'", aliasKey.Parameter.ToString("00"), If(aliasKey.Parameter2 > 0, rowMetaData("Attribute" & aliasKey.Parameter2.ToString("00")).ToString, "").Replace("'", "''"))
 
       Next
       ' If no alias name is a key column, the filter stays empty and the view shows every row,
@@ -220,7 +220,7 @@ Public Class BomMerge
             ' row's DateitypSWX value is the string "2", or otherwise when the matched row is
             ' already a child in list 1's structure. Top-level rows of list 1 get no list 2
             ' children unless the first condition holds.
-            If Not Alias4 Is Nothing AndAlso rowMetaData("Attribute" & Alias4.Parameter2.ToString("00")).Equals("2") OrElse
+            If Not Alias4 Is Nothing AndAlso Alias4.Parameter2 > 0 AndAlso rowMetaData("Attribute" & Alias4.Parameter2.ToString("00")).Equals("2") OrElse
               Not IsRootRow(dtParentChild1, rowadd("DPSGUID")) Then
 
               Dim rowparentnew = dtParentChildMerged.NewRow
