@@ -118,7 +118,6 @@ Public Class CreateReport
             Dim _intResult As Integer
             _intResult = CInt(_result)
 
-            'Task: 65267: FALSE aus der Reportingfunktion der CAM-Version wird als Erfolgreich ausgegeben. ist jedoch nicht erfolgreich.
             Dim _reportingResult As Integer = 1
 
             '---Falls nur die Zeichnung ausgegeben wird, wird anstatt true -1 als Rückgabe ausgegeben. 
@@ -129,7 +128,7 @@ Public Class CreateReport
             End If
 
             '--- Rückgabe des Feedback Rückgabewertes an Quatetor.
-            If Not (String.IsNullOrEmpty(Me.Feedback)) Then
+            If Not (String.IsNullOrEmpty(Me.Feedback)) AndAlso _intResult <> 0 Then
                 ' Feedback is only set on success. Failures keep the 0 written at the start.
                 context.Variable.Set(Me.Feedback, _reportingResult)
             End If
