@@ -76,7 +76,7 @@ Namespace ERP
                 Dim pTable = ReadNodeAttribute(node, "TABELLE")
                 Dim pField = ReadNodeAttribute(node, "FELD")
 
-                If Not String.IsNullOrEmpty(pName) AndAlso Not String.IsNullOrEmpty(pName) AndAlso Not String.IsNullOrEmpty(pName) Then
+                If Not String.IsNullOrEmpty(pName) AndAlso Not String.IsNullOrEmpty(pTable) AndAlso Not String.IsNullOrEmpty(pField) Then
 
                     ' The table name is matched case-insensitively. ReadNodeAttribute returns an
                     ' empty string for a missing attribute, so ToLower does not meet Nothing here.
