@@ -123,7 +123,7 @@ Public Class ErpPreprocessor
     Dim bMenge = drMetaData(erp.MetaData.BMenge).ToString
     ' An empty or zero reference quantity becomes 1, because it is later used as a multiplier.
     If String.IsNullOrEmpty(bMenge) OrElse bMenge = "0" Then bMenge = "1"
-    Dim stk As StuecklistentypEnum = GetStucklistenTyp(drMetaData(erp.MetaData.Stuecklistentyp), StuecklistentypEnum.Projekt)
+    Dim stk As StuecklistentypEnum = GetStucklistenTyp(drMetaData(erp.MetaData.Stuecklistentyp).ToString, StuecklistentypEnum.Projekt)
     If stk = StuecklistentypEnum.Komponente Then
       bMenge = "1"
     End If
@@ -416,8 +416,8 @@ Public Class ErpPreprocessor
 
       'Positionen ermitteln
       Dim pNr As String
-      ' Position-type assemblies already received their output positions in the loop at 356.
-      If (dateiTyp = ModelType.Part) OrElse ((dateiTyp = ModelType.Assembly) AndAlso (stk <> StuecklistentypEnum.Position)) Then
+      ' Position-type documents already received their output positions in the loop at 356.
+      If ((dateiTyp = ModelType.Part) OrElse (dateiTyp = ModelType.Assembly)) AndAlso (stk <> StuecklistentypEnum.Position) Then
         Dim posNr As String = dr.Item(col.PosNrTmp).ToString
         Dim posNrDat As String = dr.Item(col.PosNrDatTmp).ToString
         ' A dotted position is a sub-line. Parents are climbed until a row without a dot is
