@@ -317,9 +317,9 @@ Friend Class ErpXml
             .Zeilentyp = ReadNodeAttribute(xmlDocumentNode, "ZEILENTYP")
         End With
 
-        _Projektdaten = ReadNode(xmlDoc.CreateElement("Projekt"), "PJ")
-        _Positionsdaten = ReadNode(xmlDoc.CreateElement("Position"), "P")
-        _Teiledaten = ReadNode(xmlDoc.CreateElement("Teil"), "T")
+        _Projektdaten = ReadNode(If(CType(xmlDocumentNode.SelectSingleNode("Projekt"), XmlElement), xmlDoc.CreateElement("Projekt")), "PJ")
+        _Positionsdaten = ReadNode(If(CType(xmlDocumentNode.SelectSingleNode("Position"), XmlElement), xmlDoc.CreateElement("Position")), "P")
+        _Teiledaten = ReadNode(If(CType(xmlDocumentNode.SelectSingleNode("Teil"), XmlElement), xmlDoc.CreateElement("Teil")), "T")
     End Sub
 
 End Class
