@@ -182,7 +182,7 @@ Namespace Homag.ProductionManager
             Dim sw As StreamWriter = Nothing
             Try
                 Dim xmlDoc As String = Me.Serialize(encoding)
-                sw = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New StreamWriter(fileName, False, encoding)
                 ' WriteLine leaves a line break after the closing root tag.
                 sw.WriteLine(xmlDoc)
                 sw.Close()
@@ -398,7 +398,7 @@ Namespace Homag.ProductionManager
             Dim sw As StreamWriter = Nothing
             Try
                 Dim xmlDoc As String = Me.Serialize(encoding)
-                sw = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xmlDoc)
                 sw.Close()
 
@@ -603,7 +603,7 @@ Namespace Homag.ProductionManager
             Dim sw As Global.System.IO.StreamWriter = Nothing
                 Try
                     Dim xmlDoc As String = Me.Serialize(encoding)
-                    sw = New Global.System.IO.StreamWriter(fileName, false, Global.System.Text.Encoding.UTF8)
+                    sw = New Global.System.IO.StreamWriter(fileName, false, encoding)
                     sw.WriteLine(xmlDoc)
                     sw.Close()
                     
@@ -814,7 +814,7 @@ Namespace Homag.ProductionManager
             Dim sw As StreamWriter = Nothing
             Try
                 Dim xmlDoc As String = Me.Serialize(encoding)
-                sw = New StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xmlDoc)
                 sw.Close()
 

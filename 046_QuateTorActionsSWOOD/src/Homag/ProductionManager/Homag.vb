@@ -167,9 +167,7 @@ Public Class project
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            ' The file is always written as UTF-8, whatever encoding was passed. The encoding
-            ' argument only affects the declaration inside the XML text.
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             ' WriteLine adds a line break after the closing tag. XML parsers accept this as
             ' trailing whitespace.
             sw.WriteLine(xml)
@@ -392,7 +390,7 @@ Public Class order
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
@@ -587,7 +585,7 @@ Public Class param
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
@@ -797,7 +795,7 @@ Public Class entity
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
@@ -976,7 +974,7 @@ Public Class image
         Dim sw As System.IO.StreamWriter = Nothing
         Try
             Dim xml As String = Serialize(encoding)
-            sw = New System.IO.StreamWriter(fileName, false, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(fileName, false, encoding)
             sw.WriteLine(xml)
             sw.Close
         Finally
