@@ -526,7 +526,8 @@ Namespace Homag.ProductionManager
                 Not String.IsNullOrEmpty(xpParentChildTyp.Field) Then
 
                 For Each item As MetaDataParentChild In (From mdpcPrjDt As MetaDataParentChild In mdpcList
-                    Where mdpcPrjDt.pc(erp.ParentChild.Zeilentyp.Field).Equals(erp.ZeilentypPositionsdaten))
+                    Where mdpcPrjDt.pc(erp.ParentChild.Zeilentyp.Field).ToString.Equals(erp.ZeilentypPositionsdaten,
+                     StringComparison.OrdinalIgnoreCase))
                     ' Every position row is typed "OrderItem".
                     item(xpParentChildTyp, "") = "OrderItem"
 
@@ -536,7 +537,8 @@ Namespace Homag.ProductionManager
                 Next
 
                 For Each item As MetaDataParentChild In (From mdpcPrjD As MetaDataParentChild In mdpcList
-                    Where mdpcPrjD.pc(erp.ParentChild.Zeilentyp.Field).Equals(erp.ZeilentypTeiledaten))
+                    Where mdpcPrjD.pc(erp.ParentChild.Zeilentyp.Field).ToString.Equals(erp.ZeilentypTeiledaten,
+                     StringComparison.OrdinalIgnoreCase))
                     ' Part rows default to "Component". They become "ProductionOrder" when they
                     ' have child rows of the carrier row type.
                     item(xpParentChildTyp, "") = "Component"
