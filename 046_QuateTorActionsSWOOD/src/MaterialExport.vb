@@ -257,8 +257,9 @@ Public Class MaterialExport
         materialFields.Remove("MaterialType")
 
         ' The same path carries the library read in Update mode and the file written for import.
-        Dim fileName = System.IO.Path.GetTempFileName + ".xml"
+        Dim fileName = System.IO.Path.Combine(System.IO.Path.GetTempPath, System.Guid.NewGuid.ToString + ".xml")
         Dim ImportHelperPath = GetImportHelperPath()
+        Try
 
         Dim OutputXml As MaterialExportXml.MaterialsXML = Nothing
 
@@ -471,6 +472,9 @@ Public Class MaterialExport
             ' The temp file is removed before aborting, so nothing is left behind.
             Throw New ApplicationException(My.Resources.Language.MaterialExport_MsgImportHelperNotFound)
         End If
+        Finally
+            File.Delete(fileName)
+        End Try
 
         sqlHelper = Nothing
 
@@ -530,11 +534,15 @@ Public Class MaterialExport
         p.StartInfo = pi
 
         p.Start()
-        ' Waits at most 60 s. If the helper is still running then, reading ExitCode throws and the
-        ' action fails.
-        p.WaitForExit(60000)
-        ' The exit code is only logged and does not decide success.
+        ' Waits at most 60 s. If the helper is still running then, it is ended and the action
+        ' fails.
+        If Not p.WaitForExit(60000) Then
+            p.Kill()
+            p.Dispose()
+            Throw New ApplicationException($"{CImportHelperName}: timeout (60 s)")
+        End If
         _context.Log(IRunContext.LogLevel.Debug, $"Exit code: {p.ExitCode}")
+        If p.ExitCode <> 0 Then Throw New ApplicationException($"{CImportHelperName} exited with code {p.ExitCode}")
 
         If writeDataToSwood Then
             _context.Log(IRunContext.LogLevel.Notice, My.Resources.Language.MaterialExport_SuccessMessage)
