@@ -67,7 +67,9 @@ Public Class MaterialExportV2
 
         ' GetTempFileName returns a rooted path, so Combine yields it with ".xml" appended, e.g.
         ' "...\Temp\tmp1A2B.tmp.xml".
-        Dim xmlFile = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetTempFileName() & ".xml")
+        Dim tempFile = IO.Path.GetTempFileName()
+        Dim xmlFile = IO.Path.Combine(IO.Path.GetTempPath(), tempFile & ".xml")
+        Try
 
         context.Log(IRunContext.LogLevel.Info, "Write data from tempDB to XML")
         Dim xmlHelper = New XmlUtils
@@ -80,7 +82,7 @@ Public Class MaterialExportV2
         If IO.File.Exists(ExportHelperName) Then
             context.Log(IRunContext.LogLevel.Info, $"Write XML data into SWOOD with {CImportHelperName}")
 
-            Dim swoodHelper = New Process
+            Using swoodHelper As New Process
             Dim swoodHelperInfo = New ProcessStartInfo(ExportHelperName, """" & xmlFile & """ " & "0")
             With swoodHelperInfo
                 .WindowStyle = ProcessWindowStyle.Hidden
@@ -93,18 +95,29 @@ Public Class MaterialExportV2
             swoodHelper.StartInfo = swoodHelperInfo
 
             swoodHelper.Start()
-            ' Waits at most 60 000 ms and the result is not checked; ReadToEnd then blocks until
-            ' the importer closes its output.
-            swoodHelper.WaitForExit(60000)
+            ' Output is read in the background while waiting at most 60 000 ms; the importer is
+            ' stopped when the wait runs out.
+            Dim outputTask = swoodHelper.StandardOutput.ReadToEndAsync()
+            If Not swoodHelper.WaitForExit(60000) Then
+                swoodHelper.Kill()
+                swoodHelper.WaitForExit()
+                Throw New ApplicationException($"{CImportHelperName} did not finish within 60 seconds")
+            End If
 
-            Dim output As String = swoodHelper.StandardOutput.ReadToEnd()
-            ' Any output is logged as an error, yet success is still logged.
+            Dim output As String = outputTask.Result
+            ' Any output is logged as an error; success is logged only for exit code 0.
             If Not String.IsNullOrEmpty(output) Then context.Log(IRunContext.LogLevel.Error, output)
+            If swoodHelper.ExitCode <> 0 Then Throw New ApplicationException($"{CImportHelperName} exited with code {swoodHelper.ExitCode}")
 
             context.Log(IRunContext.LogLevel.Success, My.Resources.Language.MaterialExport_SuccessMessage)
+            End Using
         Else
             Throw New ApplicationException(String.Format(My.Resources.Language.MaterialExport_Msg_ExeNotFound, ExportHelperName))
         End If
+        Finally
+            IO.File.Delete(xmlFile)
+            IO.File.Delete(tempFile)
+        End Try
 
     End Sub
 
