@@ -92,14 +92,15 @@ Required()>
         ' GetTempFileName returns a full path and creates an empty file there, so Combine
         ' keeps that path and .xml is appended. For example, C:\Temp\tmp3F2A.tmp becomes
         ' C:\Temp\tmp3F2A.tmp.xml.
-        Dim xmlFile As String = IO.Path.Combine(System.IO.Path.GetTempPath(), Path.GetTempFileName() + ".xml")
+        Dim tmpFile As String = Path.GetTempFileName()
+        Dim xmlFile As String = IO.Path.Combine(System.IO.Path.GetTempPath(), tmpFile + ".xml")
+        Try
 
         Dim binaryFolderPath As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         Dim materialHelperPath As String
         materialHelperPath = String.Empty
         materialHelperPath = Path.Combine(binaryFolderPath, "Swood", ImportHelperName)
-        ' When the helper is absent no XML is written, and the import below still runs with
-        ' this path.
+        ' When the helper is absent no XML is written, so the action stops before the import.
         If File.Exists(materialHelperPath) Then
             context.Log(IRunContext.LogLevel.Debug, String.Format("Write material data into exe with SWOOD with {0}", ImportHelperName))
 
@@ -111,12 +112,24 @@ Required()>
             processInfo = New ProcessStartInfo(materialHelperPath, """" & xmlFile & """ " & 1)
             processInfo.WindowStyle = ProcessWindowStyle.Hidden
             proc.StartInfo = processInfo
-            proc.Start()
-            ' Waits at most 60000 ms (60 s). Neither the wait result nor the exit code is
-            ' inspected, so the info message is logged after a timeout too.
-            proc.WaitForExit(60000)
+            Try
+                proc.Start()
+                ' Waits at most 60000 ms (60 s). A timeout or a nonzero exit code stops the
+                ' action before the info message.
+                If Not proc.WaitForExit(60000) Then
+                    proc.Kill()
+                    Throw New ApplicationException(String.Format("{0} did not finish within 60 s", ImportHelperName))
+                End If
+                If proc.ExitCode <> 0 Then
+                    Throw New ApplicationException(String.Format("{0} failed with exit code {1}", ImportHelperName, proc.ExitCode))
+                End If
+            Finally
+                proc.Dispose()
+            End Try
 
             context.Log(IRunContext.LogLevel.Info, My.Resources.Language.MaterialExport_SuccessMessage)
+        Else
+            Throw New ApplicationException(String.Format(My.Resources.Language.MaterialExport_Msg_ExeNotFound, materialHelperPath))
         End If
 
         context.Log(IRunContext.LogLevel.Debug, "Write XML data to tempDB")
@@ -124,6 +137,10 @@ Required()>
         utils = New XmlUtils()
         ' swoodMetaDataSets is Nothing when no alias names were given.
         XmlUtils.Import(datasource2, DpsTaskId2, context, xmlFile, swoodMetaDataSets)
+        Finally
+            File.Delete(xmlFile)
+            File.Delete(tmpFile)
+        End Try
 
     End Sub
 
