@@ -123,6 +123,7 @@ Public Class OsdPost
 
         ' öffnet die Führungsdatei
         Dim fileStk = New StreamWriter(stkFile, False, Encoding.Default) With {.NewLine = Nothing}
+        Try
 
         'Version schreiben
         fileStk.WriteLine("//Version//")
@@ -208,7 +209,9 @@ Public Class OsdPost
         Next
 
         fileStk.Flush()
+        Finally
         fileStk.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Depth first: each part is followed at once by its own sub-parts. Only rows of the part
@@ -388,7 +391,7 @@ Public Class OsdPost
 
                 'Setzt die Bearbeitungsreihenfolge passend
                 Dim para = typ.GetParameterByName("#bearbeitungsreihenfolge")
-                Dim rowItem = GetRowByParameter(mdpcTeil, para)
+                Dim rowItem = If(para Is Nothing, Nothing, GetRowByParameter(mdpcTeil, para))
                 If rowItem IsNot Nothing Then rowItem(para.Field) = be
 
                 'Gehrung zu Vorgänger und Nachfolger setzen
