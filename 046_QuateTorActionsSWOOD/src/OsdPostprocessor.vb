@@ -166,6 +166,7 @@ Public Class OsdPostprocessor
 
 		' Setting NewLine to Nothing restores the default line terminator.
 		Dim sw As New StreamWriter(exportFile, False, Encoding.Default) With {.NewLine = Nothing}
+		Try
 		sw.WriteLine("//Version//")
 		sw.WriteLine("#version")
 		' A Version outside the enum writes no edition line after #version.
@@ -224,7 +225,9 @@ Public Class OsdPostprocessor
 		Next
 
 		sw.Flush()
-		sw.Close()
+		Finally
+			sw.Close()
+		End Try
 	End Sub
 
 	''' <summary>
