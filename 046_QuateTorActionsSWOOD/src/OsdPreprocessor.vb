@@ -44,9 +44,9 @@ Public Class OsdPreprocessor
             ' column itself.
             If String.IsNullOrEmpty(MengeAusgabe) Then MengeAusgabe = osd.ParentChild.Menge
             Zeilentyp = osd.ParentChild.Zeilentyp
-            _OsdPosition = osd.Positionsdaten.GetParameterByName("#position").Field
-            _OsdLfdnr = osd.Teiledaten.GetParameterByName("#lfdnr").Field
-            _OsdMenge = osd.Positionsdaten.GetParameterByName("#menge").Field
+            _OsdPosition = osd.Positionsdaten.GetParameterByName("#position")?.Field
+            _OsdLfdnr = osd.Teiledaten.GetParameterByName("#lfdnr")?.Field
+            _OsdMenge = osd.Positionsdaten.GetParameterByName("#menge")?.Field
             _OsdKanteMatLinks = osd.Teiledaten.GetParameterByName("#tkantematlinks").Field
             _OsdKanteLinksBearbeitungsreihenfolge = osd.KantenskizzeKantelinks.GetParameterByName("#bearbeitungsreihenfolge").Field
             _OsdKanteLinksVorgaenger = osd.KantenskizzeKantelinks.GetParameterByName("#gehrung_vorgaenger").Field
@@ -298,7 +298,7 @@ Public Class OsdPreprocessor
         ' never produce 0.
         If String.IsNullOrEmpty(mengeChild) OrElse mengeChild = "0" Then mengeChild = "1"
 
-        Dim stuecklistentypMetaData As StuecklistentypEnum = GetStucklistenTyp(rowMetadata.Item(osd.MetaData.Stuecklistentyp), StuecklistentypEnum.Projekt)
+        Dim stuecklistentypMetaData As StuecklistentypEnum = GetStucklistenTyp(rowMetadata.Item(osd.MetaData.Stuecklistentyp).ToString, StuecklistentypEnum.Projekt)
         ' A Komponente document always counts once.
         If stuecklistentypMetaData = StuecklistentypEnum.Komponente Then mengeChild = "1"
 
@@ -614,7 +614,7 @@ Public Class OsdPreprocessor
                 row(colDef.MengeEbeneTmp) = DBNull.Value
             End If
 
-            If swxModelType = ModelType.Part OrElse (swxModelType = ModelType.Assembly AndAlso stuecklistentypMetaData <> StuecklistentypEnum.Position) Then
+            If (swxModelType = ModelType.Part OrElse swxModelType = ModelType.Assembly) AndAlso stuecklistentypMetaData <> StuecklistentypEnum.Position Then
                 Dim posTmp As String = row(colDef.PosNrTmp).ToString
                 Dim posDatTmp As String = row(colDef.PosNrDatTmp).ToString
 
