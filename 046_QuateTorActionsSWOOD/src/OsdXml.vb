@@ -362,10 +362,10 @@ Class OsdXml
             End If
         Next
 
-        If String.IsNullOrEmpty(Positionsdaten.GetParameterByName("#position").Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Positionsdaten.Description} bei ist bei {"#position"} kein Feld angegeben. Dies muss angegeben werden.")
-        If String.IsNullOrEmpty(Positionsdaten.GetParameterByName("#menge").Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Positionsdaten.Description} bei ist bei {"#menge"} kein Feld angegeben. Dies muss angegeben werden.")
+        If String.IsNullOrEmpty(Positionsdaten.GetParameterByName("#position")?.Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Positionsdaten.Description} bei ist bei {"#position"} kein Feld angegeben. Dies muss angegeben werden.")
+        If String.IsNullOrEmpty(Positionsdaten.GetParameterByName("#menge")?.Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Positionsdaten.Description} bei ist bei {"#menge"} kein Feld angegeben. Dies muss angegeben werden.")
 
-        If String.IsNullOrEmpty(Teiledaten.GetParameterByName("#lfdnr").Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Teiledaten.Description} bei ist bei {"#lfdnr"} kein Feld angegeben. Dies muss angegeben werden.")
+        If String.IsNullOrEmpty(Teiledaten.GetParameterByName("#lfdnr")?.Field) Then Throw New System.ApplicationException($"Fehler in der OSD XML Konfiguration: In {Teiledaten.Description} bei ist bei {"#lfdnr"} kein Feld angegeben. Dies muss angegeben werden.")
     End Sub
 
     Private _Projektdaten As OsdXmlType
