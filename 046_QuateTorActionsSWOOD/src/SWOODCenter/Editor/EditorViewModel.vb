@@ -420,7 +420,7 @@ Namespace SWOODCenter.Editor
                             cmbbox.IsEditable = True
                             cmbbox.SetBinding(System.Windows.Controls.ComboBox.TextProperty, b1)
                         Else
-                            cmbbox.SetBinding(Primitives.Selector.SelectedValueProperty, b1)
+                            cmbbox.SetBinding(Primitives.Selector.SelectedValueProperty, New Binding("Value") With {.Source = data, .Mode = BindingMode.TwoWay, .UpdateSourceTrigger = UpdateSourceTrigger.LostFocus})
                         End If
 
                         Dim b2 As New Binding("Items") With {.Source = data, .Mode = BindingMode.OneWay}
@@ -872,6 +872,9 @@ Namespace SWOODCenter.Editor
                 End Function
 
                 Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.ConvertBack
+                    If Not True.Equals(value) Then
+                        Return Binding.DoNothing
+                    End If
                     Return parameter
                 End Function
             End Class
