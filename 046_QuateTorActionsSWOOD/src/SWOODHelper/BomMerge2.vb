@@ -181,9 +181,9 @@ Namespace SWOODHelper
                 dtMeta2.Rows.Add(newrow)
                 newrow(MetaData.DPSGUID) = rowx(MetaData.DPSGUID)
 
-                ' Only the key attributes are copied. Other attribute columns stay DBNull until
+                ' All listed attributes are copied. Empty ones are filled from the swood head in
                 ' the fill step at the end of the head loop.
-                For Each alias1 As AliasElement In lstAttributes.Where(Function(itm) itm.Index).ToList
+                For Each alias1 As AliasElement In lstAttributes
                     newrow(alias1.Attribute) = rowx(alias1.Attribute)
                 Next
 
