@@ -129,10 +129,11 @@ Namespace SWOODHelper
             }
 
             'XmlWriter erzeugen
-            Dim writer As Xml.XmlWriter = Xml.XmlWriter.Create(xmlSchnittlisteFileNameWithPath, xmlWriterSettings)
-            xmlDoc.Save(writer)
-            ' Close flushes the writer. The file on disk is only complete after this call.
-            writer.Close()
+            Using writer As Xml.XmlWriter = Xml.XmlWriter.Create(xmlSchnittlisteFileNameWithPath, xmlWriterSettings)
+                xmlDoc.Save(writer)
+                ' Close flushes the writer. The file on disk is only complete after this call.
+                writer.Close()
+            End Using
 
         End Sub
 
