@@ -622,13 +622,13 @@ Public Class StdPre
 
             End If
 
-            ' For Part, and for Assembly not of Position type, the output number is rebuilt from
+            ' For Part or Assembly, unless of Position type, the output number is rebuilt from
             ' the top-level row's PosNrDat. A dotted position climbs through dotted ancestors to
             ' the first undotted one and keeps its own suffix from the first dot on. Example:
             ' PosNr "3.1.2" under a top row with PosNrDat "P7" gives "P7.1.2". An undotted row
             ' takes PosNrDat as it is; with no PosNrDat the PosNr is used unchanged.
-            If docType = ModelType.Part OrElse
-                    (docType = ModelType.Assembly AndAlso mainLstType <> StuecklistentypEnum.Position) Then
+            If (docType = ModelType.Part OrElse docType = ModelType.Assembly) AndAlso
+                    mainLstType <> StuecklistentypEnum.Position Then
 
                 Dim pos = row(col.Tmp.PosNr).ToString()
                 Dim posDat = row(col.Tmp.PosNrDat).ToString()

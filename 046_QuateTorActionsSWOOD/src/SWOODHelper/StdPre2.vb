@@ -357,7 +357,7 @@ Namespace SWOODHelper
 
 					' Teilzeile aufsplitten
 					For Each row1 As DataRow In rowList
-						dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND {"Attribute01"}<>'{"<SWOOD-XML>"}'"
+						dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
 						' A part row with no non-add-on child gets a split child. PosNr 3 becomes
 						' 3.1 with Menge and BMenge 1, it gets a copy of the part's metadata under
 						' a new id, and the part's add-on rows move under it.
@@ -528,10 +528,9 @@ Namespace SWOODHelper
 			Dim stuecklistentypTmp As String
 
 			For Each row As DataRow In dtParentChild.Rows.Cast(Of DataRow)().Where(Function(r) Not r("Attribute01").ToString.Equals("<SWOOD-XML>"))
-				' AndAlso binds tighter than OrElse, so this means Part, or Assembly whose list
-				' type is not Position. An assembly with Position list type keeps the output
-				' numbers already set above.
-				If modelTypeSwx = ModelType.[Part] OrElse modelTypeSwx = ModelType.Assembly AndAlso Not stuecklistentyp = StuecklistentypEnum.Position Then
+				' This covers a part or an assembly whose list type is not Position. A document
+				' with Position list type keeps the output numbers already set above.
+				If (modelTypeSwx = ModelType.[Part] OrElse modelTypeSwx = ModelType.Assembly) AndAlso Not stuecklistentyp = StuecklistentypEnum.Position Then
 					Dim posNrTmp As String = row(paramCol.PosNr).ToString
 					Dim posNrDatTmp As String = row(paramCol.PosNrDat).ToString
 					' For a dotted PosNr the walk skips ancestors whose PosNr also holds a dot,
