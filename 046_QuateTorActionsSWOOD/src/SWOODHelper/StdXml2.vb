@@ -699,7 +699,7 @@ Partial Friend MustInherit Class StdXml2
                                             ' The scan resumes past the inserted text, so a %
                                             ' inside a resolved field value is never taken as a
                                             ' placeholder.
-                                            t = ft + para.Length
+                                            t = ft + para.Length - 1
                                             ft = -1
                                         Else
                                             ' An unknown name is left in the text together with
@@ -768,7 +768,8 @@ Partial Friend MustInherit Class StdXml2
                             If wertrow.Group = RowType.GroupEnum.Document Then startRow = Me
                             If wertrow.Group = RowType.GroupEnum.AdditionalLine Then startRow = GetParentRow(mdpcList)
 
-                            Dim childList As List(Of MetaDataParentChild2) = startRow.GetChildRows(mdpcList, linkrow.Zeilentyp)
+                            Dim childList As List(Of MetaDataParentChild2) = Nothing
+                            If startRow IsNot Nothing Then childList = startRow.GetChildRows(mdpcList, linkrow.Zeilentyp)
                             If Not childList Is Nothing AndAlso childList.Count > 0 Then
                                 Select Case link.Table
                                     Case TableEnum.MetaData
@@ -866,7 +867,7 @@ Partial Friend MustInherit Class StdXml2
             Dim guid As String = DpsGuid
             ' Zeilentyp is read from the ParentChild row and ZeilentypID from the MetaData row,
             ' both case-insensitively. A Nothing zeilentypId matches any ID.
-            Return mdpcList.Where(Function(item) item.pc(Erp.Preprocessor.Zeilentyp.Field).ToString.Equals(zeilentyp, StringComparison.OrdinalIgnoreCase) AndAlso
+            Return mdpcList.Where(Function(item) item.pc IsNot Nothing AndAlso item.pc(Erp.Preprocessor.Zeilentyp.Field).ToString.Equals(zeilentyp, StringComparison.OrdinalIgnoreCase) AndAlso
             (zeilentypId Is Nothing OrElse item.md(Erp.AdditionalLines.ZeilentypID.Field).ToString.Equals(zeilentypId, StringComparison.OrdinalIgnoreCase)) AndAlso
             item.DpsGuidParent.Equals(guid)).Select(Function(item) item).ToList
         End Function
@@ -960,7 +961,7 @@ Partial Friend MustInherit Class StdXml2
                 Dim parentRow As MetaDataParentChild2 = GetParentRow(mdpcList)
                 ' Only one level is climbed. If the parent is not a document row either, its type
                 ' is returned unchanged.
-                typ = parentRow.GetRowType
+                If parentRow IsNot Nothing Then typ = parentRow.GetRowType
             End If
             Return typ
         End Function
