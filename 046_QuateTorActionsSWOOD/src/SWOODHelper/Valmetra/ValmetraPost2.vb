@@ -332,7 +332,7 @@ Namespace SWOODHelper.Valmetra
 
 
         ''' Paramter aus der Steuerdatei in CSV( csv ) ausgeben   
-        outRow &= $"""{value}"""
+        outRow &= $"""{Replace(value, """", """""")}"""
 
         ' Runs after the value is final, so layer rows inherit exactly what was written for the
         ' part row.
@@ -362,7 +362,7 @@ Namespace SWOODHelper.Valmetra
           If Not String.IsNullOrEmpty(value) Then
             ''' Paramter aus der Steuerdatei in CSV( csv ) ausgeben 
             If Not String.IsNullOrEmpty(outRow) Then outRow &= CDelimiter
-            If Not String.IsNullOrEmpty(value) Then outRow &= $"""{xmlpara.Name}={value}"""
+            If Not String.IsNullOrEmpty(value) Then outRow &= $"""{xmlpara.Name}={Replace(value, """", """""")}"""
           End If
         Next
       End If
