@@ -184,10 +184,11 @@ Friend Class StdPost
             Dim dateValue As Date
             Dim decValue As Decimal
 
-            ' The order of the checks matters. A date is tried first with the current culture,
-            ' then de-DE, then en-US, and only then a number. A string that reads as both a date
-            ' and a number is therefore formatted as a date.
+            ' The order of the checks matters. A plain decimal with a dot is tried first, then a
+            ' date with the current culture, then de-DE, then en-US, and only then a number.
             Select Case True
+                Case Decimal.TryParse(strValue, NumberStyles.AllowLeadingSign Or NumberStyles.AllowDecimalPoint, CultureInfo.InvariantCulture, decValue)
+                    objValue = decValue
                 Case IsDate(strValue)
                     objValue = CDate(strValue)
                 Case Date.TryParse(strValue, New CultureInfo("de-DE"), DateTimeStyles.None, dateValue)
