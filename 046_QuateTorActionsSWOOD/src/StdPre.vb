@@ -383,7 +383,7 @@ Public Class StdPre
                         ' A top-level position with no ordinary child gets a part line "PosNr.1"
                         ' with quantity 1, so "3" gets "3.1", carrying a copy of the position's
                         ' metadata.
-                        parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND {"Attribute01"}<>'{"<SWOOD-XML>"}'"
+                        parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
 
                         If parentView.Count = 0 Then
 
@@ -1079,18 +1079,17 @@ Public Class StdPre
 
             If parentRow IsNot Nothing Then
                 Dim colname = String.Empty
-                ' Only TotalQuantity reads and stores the level column GesamtMengeEbene. The other
-                ' types read and store the output columns MengeSwx, Menge2teEbene and
-                ' Menge3teEbene, which Run resets for the current row before filling them.
+                ' Each type reads and stores its level column: MengeSwxEbene, GesamtMengeEbene,
+                ' Menge2teEbeneEbene or Menge3teEbeneEbene.
                 Select Case qt
                     Case QuantityTypeEnum.SwxQuantity
-                        colname = col.Tmp.MengeSwx
+                        colname = col.Tmp.MengeSwxEbene
                     Case QuantityTypeEnum.TotalQuantity
                         colname = col.Tmp.GesamtMengeEbene
                     Case QuantityTypeEnum.StructuralQuantitySecondLevel
-                        colname = col.Tmp.Menge2teEbene
+                        colname = col.Tmp.Menge2teEbeneEbene
                     Case QuantityTypeEnum.StructuralQuantityThirdLevel
-                        colname = col.Tmp.Menge3teEbene
+                        colname = col.Tmp.Menge3teEbeneEbene
                 End Select
 
                 If Not String.IsNullOrEmpty(colname) AndAlso IsDBNull(parentRow(colname)) Then
