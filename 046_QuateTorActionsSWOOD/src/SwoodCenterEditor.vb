@@ -147,6 +147,9 @@ Public Class SwoodCenterEditor
         ' Matching on class GUIDs is case-insensitive. FirstOrDefault yields Nothing when no
         ' class matches.
         Dim cProject As IViewBoxInfoClass = viewBoxInfo.Classes.Where(Function(c) c.Guid.Equals(prjClassGuid, StringComparison.OrdinalIgnoreCase)).FirstOrDefault
+        If cProject Is Nothing Then
+            Throw New ApplicationException($"Projekt Klasse '{prjClassGuid}' in der ViewBox {ViewBox} nicht gefunden.")
+        End If
         Dim cPosition As IViewBoxInfoClass = viewBoxInfo.Classes.Where(Function(c) c.Guid.Equals(posClassGuid, StringComparison.OrdinalIgnoreCase)).FirstOrDefault
         ' The position class is looked up among the connected classes of the project class.
         ' This link table holds one row per project/position pair.
@@ -228,7 +231,13 @@ Public Class SwoodCenterEditor
         Dim articleName As String = String.Empty
 
         '''Tabellen lesen
+        If ccProjectPosition Is Nothing Then
+            Throw New ApplicationException($"Connected Klasse '{posClassGuid}' für die Verbindung Projekt zu Position nicht gefunden.")
+        End If
         If Editor = EditorEnum.New Then
+            If clsPosition Is Nothing Then
+                Throw New ApplicationException($"Position Klasse '{posClassGuid}' in der ViewBox nicht gefunden.")
+            End If
             ' WHERE 1=0 returns no rows but does return the column schema. The empty tables
             ' receive the new rows in SaveToDb.
             dtPosition = clsPosition.Datasource.Read($"SELECT * FROM {clsPosition.ViewRead} WHERE 1=0", True)
