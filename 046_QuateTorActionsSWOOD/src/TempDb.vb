@@ -233,16 +233,15 @@ Public Class TempDb
         ' Only the highest number after the "Attribute" prefix (9 characters) counts. For
         ' example, Attribute1 to Attribute40 with 45 alias names throws, while a name that Val
         ' cannot read, such as "AttributeX", counts as 0. Gaps are not checked. With no
-        ' Attribute column at all, Max on the empty sequence throws InvalidOperationException
-        ' instead.
+        ' Attribute column at all, the highest number counts as 0.
         If requiredAttributeFieldsCount > (From c As DataColumn In dataTable.Columns
                                            Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase)
-                                           Select Val(c.ColumnName.Substring(9))).Max Then
+                                           Select Val(c.ColumnName.Substring(9))).DefaultIfEmpty(0.0).Max Then
             ' The message gets the highest number found, the table name and the required
             ' count, in that order.
             Throw New MissingRequiredColumnException(String.Format(My.Resources.Language.SwoodXmlImportOld_Msg_TableDoesNotContainRequiredCountOfAttributeColumns, (From c As DataColumn In dataTable.Columns
                                                                                                                                                                          Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase)
-                                                                                                                                                                         Select Val(c.ColumnName.Substring(9))).Max.ToString, dataTable.TableName, requiredAttributeFieldsCount.ToString))
+                                                                                                                                                                         Select Val(c.ColumnName.Substring(9))).DefaultIfEmpty(0.0).Max.ToString, dataTable.TableName, requiredAttributeFieldsCount.ToString))
         End If
     End Sub
 
@@ -264,10 +263,10 @@ Public Class TempDb
         ' number of alias names.
         If requiredAttributeFieldsCount > (From c As DataColumn In dataTable.Columns
                                            Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase)
-                                           Select Val(c.ColumnName.Substring(9))).Max Then
+                                           Select Val(c.ColumnName.Substring(9))).DefaultIfEmpty(0.0).Max Then
             Throw New MissingRequiredColumnException(String.Format(My.Resources.Language.SwoodXmlImportOld_Msg_TableDoesNotContainRequiredCountOfAttributeColumns, (From c As DataColumn In dataTable.Columns
                                                                                                                                                                          Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase)
-                                                                                                                                                                         Select Val(c.ColumnName.Substring(9))).Max.ToString, dataTable.TableName, requiredAttributeFieldsCount.ToString))
+                                                                                                                                                                         Select Val(c.ColumnName.Substring(9))).DefaultIfEmpty(0.0).Max.ToString, dataTable.TableName, requiredAttributeFieldsCount.ToString))
         End If
     End Sub
 
