@@ -133,7 +133,7 @@ Partial Public Class ValmetraPost
       End If
       If untenoben = Ansicht.Unten Then
         Dim eckeEnde = Me.GetKanteEcke(mdpc, zielKante.Ende, erp)
-        If eckeEnde = "5" Then
+        If eckeEnde Like "*G1*" Then
           info.KantenauspraegungEnde = String.Format(":{0}G", info.Kantentyp)
           If Not eckbearbeitung Is Nothing AndAlso eckbearbeitung.ContainsKey("Gehrung") Then info.EckbearbeitungEnde = eckbearbeitung("Gehrung")
         Else
@@ -167,7 +167,7 @@ Partial Public Class ValmetraPost
         End If
       Else
         Dim eckeEnde = Me.GetKanteEcke(mdpc, zielKante.Ende, erp)
-        If eckeEnde = "5" Then
+        If eckeEnde Like "*G1*" Then
           info.KantenauspraegungEnde = String.Format(":{0}G", info.Kantentyp)
           If Not eckbearbeitung Is Nothing AndAlso eckbearbeitung.ContainsKey("Gehrung") Then info.EckbearbeitungEnde = eckbearbeitung("Gehrung")
         Else
