@@ -350,7 +350,7 @@ Partial Public Class ValmetraPost
       ' A case above that leaves value as Nothing falls back to the generic parameter value. An
       ' empty string does not fall back.
       If value Is Nothing Then value = StdPost.GetValueByParameter(mdpcList, mdpc, para, erp, mdpcMain, True)
-      row &= String.Format("""{0}""", value)
+      row &= String.Format("""{0}""", If(value, String.Empty).Replace("""", """"""))
       ' Runs after the value is final, so layer rows repeat exactly what the part row wrote.
       Select Case para.Name
         Case "TeileNr."
@@ -377,7 +377,7 @@ Partial Public Class ValmetraPost
         ' columns varies per row.
         If Not String.IsNullOrEmpty(value) Then
           If Not String.IsNullOrEmpty(row) Then row &= CDelimiter
-          If Not String.IsNullOrEmpty(value) Then row &= String.Format("""{0}={1}""", para.Name, value)
+          If Not String.IsNullOrEmpty(value) Then row &= String.Format("""{0}={1}""", para.Name, value.Replace("""", """"""))
         End If
       Next
     End If
