@@ -137,8 +137,8 @@ Public Class XmlUtils
                     row(aliasSet.Attribute(aliasName)) = position.ToString("000000")
 
                 Case CNodeInnerText.ToLower
-                    ' InnerText joins the text of all descendants, not only the direct text.
-                    row(aliasSet.Attribute(aliasName)) = xmlElement.InnerText
+                    ' Only the direct text of the element is joined, not the text of its descendants.
+                    row(aliasSet.Attribute(aliasName)) = String.Concat(xmlElement.ChildNodes.Cast(Of XmlNode)().Where(Function(n) n.NodeType = XmlNodeType.Text OrElse n.NodeType = XmlNodeType.CDATA OrElse n.NodeType = XmlNodeType.SignificantWhitespace).Select(Function(n) n.Value))
 
                 Case Else
                     ' The attribute name is matched without regard to case. If the attribute is
@@ -271,7 +271,7 @@ Public Class XmlUtils
         Dim rootAliasSet As AliasSetsUtil.AliasSet = FindAliasSet(aliasSets, nodeName)
         Dim xmlns As String = ""
         ' The namespace comes from the root row, and every descendant element is created in it.
-        If rootAliasSet.Contains("xmlns") Then
+        If rootAliasSet IsNot Nothing AndAlso rootAliasSet.Contains("xmlns") Then
             xmlns = row.Item(rootAliasSet.Attribute("xmlns")).ToString()
         End If
         Dim xmlRoot As XmlElement = xmlDoc.CreateElement(nodeName, xmlns)
@@ -340,7 +340,7 @@ Public Class XmlUtils
 
             ' Sorting uses the numeric value, so "000010" comes after "000002". Non-numeric text
             ' counts as 0, and rows with equal values keep their stored order.
-            If aliasSet.Contains(CNodePosition) Then
+            If aliasSet IsNot Nothing AndAlso aliasSet.Contains(CNodePosition) Then
                 Dim attributeName As String = aliasSet.Attribute(CNodePosition)
                 rows = (From r As DataRow In rows Order By Val(r(attributeName).ToString)).ToList()
             End If
