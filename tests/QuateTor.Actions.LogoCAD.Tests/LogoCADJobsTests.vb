@@ -51,4 +51,29 @@ Public Class LogoCADJobsTests
         Assert.StartsWith("Die Datei wurde nicht gefunden.", run.Error)
     End Sub
 
+    <Fact>
+    Public Sub SaveAsExportsTheNamedDrawing()
+        Dim dir = TempDir(), a = Path.Combine(dir, "a.zei"), b = Path.Combine(dir, "b.zei")
+        File.WriteAllText(a, "") : File.WriteAllText(b, "")
+        Dim lc As New GaldaBex.clsLogoCAD()
+        lc.OpenDoc(a, 0) : lc.OpenDoc(b, 0)
+        lc.SaveAs(a, Path.Combine(dir, "a.x"), GaldaBex.clsLogoCAD.eOutPutFormat.DXF)
+        Assert.Equal("DXF export of " & a, File.ReadAllText(Path.Combine(dir, "a.DXF")))
+    End Sub
+
+    <Fact>
+    Public Sub SecondQuitLeavesOtherLogoCADRunning()
+        Dim lc As New GaldaBex.clsLogoCAD()
+        lc.Quit(True)
+        ' Instances of other tests started their LogoCAD: collected, they quit it and end every lcwine.
+        GC.Collect() : GC.WaitForPendingFinalizers()
+        Dim other = Path.Combine(TempDir(), "lcwine")
+        File.Copy("/bin/sleep", other)
+        Using p = Process.Start(other, "30")
+            lc.Quit(False)
+            Assert.False(p.WaitForExit(500))
+            p.Kill()
+        End Using
+    End Sub
+
 End Class

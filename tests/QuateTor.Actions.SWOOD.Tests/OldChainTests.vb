@@ -11,7 +11,7 @@ Public Class OldChain
     Friend ReadOnly Run As SwoodJob
 
     ''' <summary>The MetaData names of the SWOOD report, Attribute01.. in this order (as OW.xml maps them).</summary>
-    Private Shared ReadOnly SwoodAlias As String = String.Join(vbCrLf, {"Dateiname", "Konfigurationsname", "Zuschnittselement", "DateitypSWX",
+    Friend Shared ReadOnly SwoodAlias As String = String.Join(vbCrLf, {"Dateiname", "Konfigurationsname", "Zuschnittselement", "DateitypSWX",
         "Stuecklistentyp", "Stuecklistenexplorer", "PANummer", "PNummer", "BMenge", "BMengeVon", "Beschreibung", "Artikelnummer", "Laenge", "Breite",
         "Dicke", "Tiefe", "Hoehe", "BreiteLaenge", "TiefeBreite", "HoeheDicke", "KantenVorBelag", "KantenEckeVL", "KantenEckeVR", "KantenEckeHL",
         "KantenEckeHR", "Zeilentyp", "ZeilentypId", "Artikel", "FertigLaenge", "FertigBreite", "FertigDicke", "Reihenfolge", "PJNummer"})
@@ -70,6 +70,39 @@ Public Class OldChainTests
         Assert.All(seite, Sub(r) Assert.Equal({"Seitenwand", "720", "720", "560", "19"}, {r("Attribute11"), r("Attribute13"), r("Attribute18"), r("Attribute19"), r("Attribute20")}))
         Dim pc = Rows("ParentChild", "O").Rows.Cast(Of DataRow).Select(Function(r) $"{r("Attribute07")}:{r("Attribute08")}:{r("Attribute11")}:{r("Attribute13")}")
         Assert.Equal({"P:1:2:2", "P:2:1:1", "PA:::", "T:1.1:1:2", "T:2.1:1:1"}, pc.OrderBy(Function(x) x).ToArray)
+    End Sub
+
+    ''' <summary>Second-level quantity of a part two levels below a position: its Menge times all levels above (4 × 3 × 2),
+    ''' whatever the order in which the rows are worked through.</summary>
+    <Fact>
+    Public Sub StdPreSecondLevelQuantityOfNestedPart()
+        Out("")
+        Using cn As New SqlClient.SqlConnection($"Data Source={Server};User ID=sa;Password=x;Initial Catalog={SwoodJob.Database}")
+            cn.Open()
+            For Each r In {"-:m:Schrank:2::", "m:a:Korpus:2:1:2", "a:b:Seitenteil:2:1.1:3", "b:c:Platte:1:1.1.1:4"}.Select(Function(x) x.Split(":"c))
+                Using cmd As New SqlClient.SqlCommand("INSERT INTO MetaData (GUID, DPSGUID, Attribute01, Attribute04) VALUES ('Q', @p1, @p2, @p3);" & If(r(0) = "-", "",
+                        "INSERT INTO ParentChild (GUID, DPSGUIDParent, DPSGUIDChild, Attribute01, Attribute05, Attribute06) VALUES ('Q', @p0, @p1, @p2, @p4, @p5)"), cn)
+                    For i = 0 To 5 : cmd.Parameters.AddWithValue("@p" & i, r(i)) : Next
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+        Dim run As New SwoodJob(TempDir(), DatasourceStep(), Sw("StdPre", "SolrotiaTaskId", "Q", "XmlFile", Path.Combine(C.Dir, "OW.xml"), "Datasource", "%DS%",
+                                                            "QuantityType", "StructuralQuantitySecondLevel", "PartLines", False))
+        Assert.Null(run.Error)
+        Assert.Equal("1.1.1:24", Rows("ParentChild", "Q").Select("Attribute01='Platte'").Select(Function(r) $"{r("Attribute08")}:{r("Attribute11")}").Single)
+    End Sub
+
+    ''' <summary>A key that alias set 2 lacks (Zuschnittselement, there named Zuschnitt) counts as empty on the SWOOD side:
+    ''' the merge runs and the assembly row, whose key is empty, gets its SWOOD Beschreibung (one column later in the merge).</summary>
+    <Fact>
+    Public Sub MergeWithKeyOnlyInSet1()
+        Out("")
+        Dim run As New SwoodJob(TempDir(), DatasourceStep(),
+            Sw("BomMerge", "UseAliasSets", False, "SolrotiaTaskId1", "O-SWX", "MetaDataAlias1", "Dateiname" & vbCrLf & "Konfigurationsname" & vbCrLf & "Zuschnittselement",
+               "SolrotiaTaskId2", C.Run.Var("SWOOD"), "MetaDataAlias2", OldChain.SwoodAlias.Replace("Zuschnittselement", "Zuschnitt"), "SolrotiaTaskId", "O-K", "Datasource", "%DS%"))
+        Assert.Null(run.Error)
+        Assert.Equal("Unterschrank", Rows("MetaData", "O-K").Select("Attribute01='Schrank'").Single()("Attribute12"))
     End Sub
 
     <Fact>

@@ -24,10 +24,10 @@ Public Class SwoodHostTests
         Dim dir = TempDir()
         Dim asm = Path.Combine(dir, "Schrank.SLDASM")
         File.WriteAllText(asm, $"<Document Type=""2""><Configuration Name=""Standard""/><Component Name=""Seite-1"" Path=""{Path.Combine(dir, "Seite.SLDPRT")}"" Configuration=""Standard""/></Document>")
-        Dim report = Function(loadAddin As Boolean)
+        Dim report = Function(loadAddin As Boolean, openDoc As Boolean)
                          Dim host As New SldWorksClass
                          If loadAddin Then host.LoadAddIn(AddinFile)
-                         host.OpenDoc6(asm, 2, 0, "", 0, 0)
+                         If openDoc Then host.OpenDoc6(asm, 2, 0, "", 0, 0)
                          Try
                              Return New SwoodJob(dir, [Step]("QuateTor.Actions.SolidWorks", "GetOpenSwx", "SolidWorks", "%SW%"),
                                                  Sw("CreateReport", "SolidWorks", "SW", "UserInteraction", False, "ExportPath", Path.Combine(dir, "report"), "Feedback", "%FB%"))
@@ -35,12 +35,14 @@ Public Class SwoodHostTests
                              host.ExitApp()
                          End Try
                      End Function
-        Dim run = report(True)
+        Dim run = report(True, True)
         Assert.Null(run.Error)
         Assert.Equal(1, run.Var("FB"))
         Dim xml = XElement.Load(Path.Combine(dir, "report", "Docs", "Schrank.xml"))
         Assert.Equal({"Schrank:Standard", "Seite:Standard"}, xml.Descendants("Dateiname").Select(Function(e) $"{e.Value}:{e.ElementsAfterSelf.First.Value}").ToArray)
-        Assert.NotNull(report(False).Error)
+        Assert.NotNull(report(False, True).Error)
+        ' With no document open the report fails: Feedback stays 0.
+        Assert.Equal(0, report(True, False).Var("FB"))
     End Sub
 
     ''' <summary>BomImport: the report of the open assembly (its message box answered OK), the SWOOD import and the BOM table
@@ -104,6 +106,18 @@ Public Class SwoodHostTests
         Dim root = XElement.Load(library)
         Assert.Equal({"Spanplatte 19:MainPanel:19", "HPL 0.8:Laminate:0.8"}, root.Element(ns + "Materials").Elements(ns + "Material").Select(Function(m) $"{m.@Name}:{m.@MaterialType}:{m.@Thickness}").ToArray)
         Assert.Empty(root.Elements(ns + "EdgeBands"))
+    End Sub
+
+    ''' <summary>When the helper cannot write the library (its folder is a file), both exports fail instead of reporting success.</summary>
+    <Fact>
+    Public Sub MaterialExportFailsWhenTheHelperFails()
+        Dim aliasSets = [Step]("QuateTor.Actions.Import_Export", "AliasSets", "AliasSetFile", Path.Combine(DataDir, "material-aliases.csv"))
+        Environment.SetEnvironmentVariable("SWOOD_MATERIAL_LIBRARY", Path.Combine(DataDir, "swood-materials.xml"))
+        Assert.Null(New SwoodJob(TempDir(), DatasourceStep(), aliasSets, Sw("MaterialImport", "DpsTaskId", "MAT3", "Datasource", "%DS%")).Error)
+        Environment.SetEnvironmentVariable("SWOOD_MATERIAL_LIBRARY", Path.Combine(DataDir, "swood-materials.xml", "Materials.xml"))
+        For Each export In {"MaterialExport", "MaterialExportV2"}
+            Assert.NotNull(New SwoodJob(TempDir(), DatasourceStep(), aliasSets, Sw(export, "DpsTaskId", "MAT3", "Datasource", "%DS%")).Error)
+        Next
     End Sub
 
 End Class

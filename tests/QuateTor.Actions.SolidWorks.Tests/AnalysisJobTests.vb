@@ -66,10 +66,24 @@ Public Class AnalysisJobTests
         Assert.Equal({0.0, 1.0}, {CDbl(rows(0)("Zeichnungsfehler")), CDbl(rows(1)("Zeichnungsfehler"))})
         Assert.Equal(2.5, CDbl(rows(3)("Masse")))
         Assert.Equal(3.0, CDbl(rows(3)("Massenmittelpunkt_Z")))
+        Assert.Equal({1.0, 1.0}, {CDbl(rows(0)("SW_SP")), CDbl(rows(3)("SW_SP"))})
         Assert.Equal(1, CInt(rows(2)("WhatsWrong")))
         Assert.Contains("(ERROR)", CStr(rows(2)("WhatsWrongText")))
         ' All configurations were measured; the active one is shown again afterwards.
         Assert.Equal("A", XElement.Load(part).@ActiveConfiguration)
+    End Sub
+
+    <Fact>
+    Public Sub SnapshotAddsEveryMissingColumnToAnOlderTable()
+        Dim part = Path.Combine(Folder(), "Old.SLDPRT")
+        Call <Document Type="1"><Configuration Name="A"/></Document>.Save(part)
+        Dim snap = Function() New JobRun(JobRun.Sw("OpenSWX", "AddIns", "False"), JobRun.Sw("OpenDoc", "FilePath", part),
+                                         Db("Snapshot", "Tabelle", "SnapshotOld"), JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
+        Assert.Null(snap().Completed?.Error)
+        Query("ALTER TABLE SnapshotOld DROP COLUMN Konfiguration")
+        Query("ALTER TABLE SnapshotOld DROP COLUMN JobLaufGUID")
+        Assert.Null(snap().Completed?.Error)
+        Assert.Equal(1, Query("SELECT * FROM SnapshotOld WHERE Konfiguration = 'A' AND JobLaufGUID IS NOT NULL").Rows.Count)
     End Sub
 
     <Fact>
@@ -169,6 +183,17 @@ Public Class AnalysisJobTests
                               JobRun.Sw("ImportOptions", "CustomizedImportTolerance", "True", "CustomToleranceValue", "fine"))
         Assert.NotNull(bad.Completed?.Error)
         CType(bad.Var("SOLIDWORKS"), Sw.SldWorks).ExitApp()
+        ' The default tolerance on a machine whose culture groups digits with ".".
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Dim de As JobRun
+        Try
+            de = New JobRun(JobRun.Sw("OpenSWX", "AddIns", "False"), JobRun.Sw("ImportOptions", "CustomizedImportTolerance", "True"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(0.000001, CType(de.Var("SOLIDWORKS"), Sw.SldWorks).GetUserPreferenceDoubleValue(58), 10)
+        CType(de.Var("SOLIDWORKS"), Sw.SldWorks).ExitApp()
     End Sub
 
 End Class

@@ -45,6 +45,11 @@ Public Class MoreJobTests
         Assert.Null(run.Completed?.Error)
         Dim names = XElement.Load(part).Elements("Property").Select(Function(p) p.@Name).ToArray()
         Assert.Equal({"New"}, names)
+        ' An exclusion is a Like pattern that the property names are matched against.
+        part = Temp("W.SLDPRT", <Document Type="1"><Property Name="TmpA" Type="30" Value="1"/><Property Name="Keep" Type="30" Value="3"/><Configuration Name="Default"/></Document>)
+        run = New JobRun(JobRun.Sw("OpenSWX", "AddIns", "False"), JobRun.Sw("OpenDoc", "FilePath", part),
+                         JobRun.Sw("DeleteProperty", "Name", "*", "Exclusion", "Ke*"), JobRun.Sw("SaveDoc"), JobRun.Sw("CloseSWX", "StopAllSolidWorks", "True"))
+        Assert.Equal({"Keep"}, XElement.Load(part).Elements("Property").Select(Function(p) p.@Name).ToArray())
     End Sub
 
     <Fact>

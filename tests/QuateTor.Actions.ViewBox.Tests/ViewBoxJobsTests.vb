@@ -83,6 +83,16 @@ Public Class ViewBoxJobsTests
         Assert.Equal({"G"}, ViewBoxDb.Rows($"SELECT DPSGUID_2 FROM ViewBox_Connected WHERE GUID_1='{g}' AND DPSGUID_1='O''Ring'").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
     End Sub
 
+    ''' <summary>A staged part without a key id can't be written into Parts: the job ends with the write's error.</summary>
+    <Fact>
+    Public Sub UpdateMetaWriteErrorReported()
+        ViewBoxDb.Sql("CREATE TABLE MetaN (GUID nvarchar(50), DPSGUID nvarchar(50), DPSKeyID nvarchar(50), Name nvarchar(100))")
+        ViewBoxDb.Sql("CREATE TABLE PcN (GUID nvarchar(50), DPSGUIDParent nvarchar(50), DPSGUIDChild nvarchar(50))")
+        ViewBoxDb.Sql("INSERT INTO MetaN VALUES ('T5','n1',NULL,'Nameless')")
+        Assert.NotNull(New JobRun(Act("UpdateMetaAndParentChild", "MetaDataTableSource", "MetaN", "ParentChildTableSource", "PcN", "ClassGuid", ViewBoxDb.Parts.Guid, "DpsTaskId", "T5")).Error)
+        Assert.Empty(ViewBoxDb.Rows("SELECT * FROM Parts WHERE Name='Nameless'").Rows)
+    End Sub
+
     ''' <summary>The editor dialog changes the record of the class area: its Name is written through the class's write view.</summary>
     <Fact>
     Public Sub EditorJob()

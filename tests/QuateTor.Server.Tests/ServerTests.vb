@@ -157,6 +157,8 @@ Public Class ServerTests
         db.GetConfigValue("TIMERINTERVALL", "GLOBAL", interval, "")
         db.GetConfigValue("JOBPATH", "GLOBAL", jobPath, "")
         Assert.Equal({"2000", Path.Combine(_dir, "jobs")}, {interval, jobPath})
+        settings.Password = "Pässwört" : settings.Save()
+        Assert.Equal("Pässwört", New QuateTor.QuateTorServerSettings(Instance).Password)
     End Sub
 
     ''' <summary>Window mode: the start offers the trial, which has run out, then the register dialog; the

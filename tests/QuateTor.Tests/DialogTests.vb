@@ -24,6 +24,34 @@ Public Class DialogTests
         dir.Delete(True)
     End Sub
 
+    ''' <summary>A folder that does not exist ends the search with a message; the dialog stays open.</summary>
+    <Fact>
+    Public Sub FolderRunReportsMissingFolder()
+        Dim dialogs As New List(Of String)
+        Using t = AnswerDialogs(dialogs), dlg As New OrdnerForm
+            dlg.txtPath.Text = Path.Combine(Path.GetTempPath(), "qt-missing-" & Guid.NewGuid().ToString("N"))
+            dlg.Show()
+            Invoke(dlg, "cmdRun_Click", dlg, EventArgs.Empty)
+            Assert.True(WaitFor(Function() dialogs.Count > 0, 20))
+            Assert.NotEqual(DialogResult.OK, dlg.DialogResult)
+        End Using
+    End Sub
+
+    ''' <summary>Delete in the parameter tree removes every selected row from the list and numbers
+    ''' the rest again; the root row among them stays.</summary>
+    <Fact>
+    Public Sub ParameterTreeDeletesSelectedRows()
+        Dim list As New List(Of Object) From {"a", "b", "c"}
+        Using ptree As New ParameterTree With {.ParameterStyle = ParameterTree.ParameterStyleEnum.Parameter}
+            ptree.DataSource = list
+            Dim root = Field(Of DevComponents.AdvTree.AdvTree)(ptree, "atParameter").Nodes(0)
+            Field(Of DevComponents.AdvTree.AdvTree)(ptree, "atParameter").SelectedNodes.AddRange({root, root.Nodes(0), root.Nodes(2)})
+            Invoke(ptree, "tsmDelete_Click", ptree, EventArgs.Empty)
+            Assert.Equal({"b"}, list.ToArray())
+            Assert.Equal("1", root.Nodes(0).Text)
+        End Using
+    End Sub
+
     ''' <summary>The description editor hands back the edited text with CRLF line ends on OK.</summary>
     <Fact>
     Public Sub DescriptionEditorReturnsEditedText()

@@ -98,6 +98,38 @@ Public Class JobWindowTests
         End Using
     End Sub
 
+    ''' <summary>A child selected before its parent is copied once, so paste inserts each step once.</summary>
+    <Fact>
+    Public Sub CopyOfChildSelectedBeforeParentPastesEachStepOnce()
+        Using AnswerDialogs(New List(Of String), DialogResult.Yes)
+            Dim f = NewJobForm()
+            Dim ifStep = AddStep(f, IfThenElse)
+            Dim tree = Field(Of AdvTree)(f, "atJob")
+            tree.SelectedNodes.Clear()
+            tree.SelectedNodes.Add(AllNodes(tree.Nodes).First(Function(n) n.DataKey Is f.Job.ActionItems(1)))
+            tree.SelectedNodes.Add(AllNodes(tree.Nodes).First(Function(n) n.DataKey Is ifStep))
+            f.EditCopy()
+            tree.SelectedNodes.Clear()
+            f.EditPaste()
+            Assert.Equal(6, f.Job.ActionItems.Count)
+            f.JobSaveEnabled = False
+            f.Close()
+        End Using
+    End Sub
+
+    ''' <summary>A job file that does not parse is not reported as loaded.</summary>
+    <Fact>
+    Public Sub UnreadableJobFileIsNotLoaded()
+        Dim file = Path.Combine(Path.GetTempPath(), "qt-broken-" & Guid.NewGuid().ToString("N") & ".dpsjob")
+        IO.File.WriteAllText(file, "no job")
+        Using AnswerDialogs(New List(Of String))
+            Dim f = NewJobForm()
+            Assert.False(f.JobLoad(file))
+            f.Close()
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
     ''' <summary>Search selects the next step whose title matches, ignoring case unless asked.</summary>
     <Fact>
     Public Sub SearchSelectsMatchingStep()
@@ -113,6 +145,13 @@ Public Class JobWindowTests
             Assert.Null(tree.SelectedNode)
             f.JobSearch("greet", False)
             Assert.Same(greeting, tree.SelectedNode.DataKey)
+            ' A step matching by title and description is left for the next match after both.
+            greeting.Description = "Greeting"
+            Dim later = AddStep(f, SetVariable)
+            later.Title = "Greetings later"
+            f.JobSearch()
+            f.JobSearch()
+            Assert.Same(later, tree.SelectedNode.DataKey)
             f.JobSaveEnabled = False
             f.Close()
         End Using
@@ -172,6 +211,10 @@ Public Class JobWindowTests
         Assert.Same(b, items(0))
         Assert.Same(a, items(1))
         Assert.True(f.JobSaveEnabled)
+        ' A read-only step leaves the cells of the steps after it enabled.
+        check(a, "colJobReadOnlyForUser")
+        f.RefreshJob()
+        Assert.True(node(pasted).Cells(0).Enabled)
         f.JobSaveEnabled = False
         f.Close()
         IO.File.Delete(file)

@@ -82,6 +82,39 @@ Public Class CoreTests
         ViewBoxDb.Parts = ClassList.GetClassByName("Parts")
     End Sub
 
+    ''' <summary>A datasource's password with an umlaut is the same password after a reload.</summary>
+    <Fact>
+    Public Sub DatasourcePasswordWithUmlautKept()
+        Dim ds = CType(DatasourceList.NewDatasource(), DatabaseSql)
+        ds.Name = "Umlaut" : ds.Password = "Schlüssel"
+        DatasourceList.SaveToDb(ds)
+        Try
+            Assert.True(ViewBoxSettings.Initialize())
+            Assert.Equal("Schlüssel", CType(DatasourceList.List.Single(Function(d) d.Name = "Umlaut"), DatabaseSql).Password)
+        Finally
+            DatasourceList.DeleteFromDb(ds)
+            ViewBoxDb.Parts = ClassList.GetClassByName("Parts")
+        End Try
+    End Sub
+
+    ''' <summary>An icon deleted through a copy of it leaves the icon list too.</summary>
+    <Fact>
+    Public Sub IconDeletedThroughCopyLeavesList()
+        Dim ico = IconList.NewIcon() : ico.Name = "Kopie" : ico.Icon = New Drawing.Bitmap(16, 16)
+        IconList.SaveToDb(ico)
+        IconList.DeleteFromDb(CType(ico.Clone(), Icon))
+        Assert.DoesNotContain(ico, IconList.List)
+    End Sub
+
+    ''' <summary>A structure's key column set on its copy leaves the structure itself as it was.</summary>
+    <Fact>
+    Public Sub StructureCopyEditedAlone()
+        Dim stc As New StructuredClass(Guid.NewGuid().ToString(), "Baugruppe", ViewBoxDb.Parts.Guid)
+        Dim main = stc.MainClass, copy = stc.Copy("Kopie")
+        copy.MainClass.KeyColumn = "Name"
+        Assert.Equal("", main.KeyColumn)
+    End Sub
+
 End Class
 
 ''' <summary>A program that runs an action as a viewer does: Run is the Main of a small exe made and started here.</summary>
