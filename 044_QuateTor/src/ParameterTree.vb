@@ -200,7 +200,7 @@ Public Class ParameterTree
         ' the deferred collection until the first expand. If the user answers No for more than 100
         ' elements, the expand is cancelled and the placeholder stays, so the question comes back
         ' on the next expand.
-        If e.Node.HasChildNodes AndAlso e.Node.Nodes(0).Tag IsNot Nothing AndAlso TypeOf e.Node.Nodes(0).Tag Is ToExpand Then
+        If HasPlaceholder(e.Node) Then
             Dim tex As ToExpand = e.Node.Nodes(0).Tag
             Dim c As Integer = 0
             ' Arrays report their size through Length and other collections through Count. Both
