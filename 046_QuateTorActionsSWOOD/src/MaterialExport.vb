@@ -534,13 +534,7 @@ Public Class MaterialExport
         p.StartInfo = pi
 
         p.Start()
-        ' Waits at most 60 s. If the helper is still running then, it is ended and the action
-        ' fails.
-        If Not p.WaitForExit(60000) Then
-            p.Kill()
-            p.Dispose()
-            Throw New ApplicationException($"{CImportHelperName}: timeout (60 s)")
-        End If
+        WaitForImportHelper(p)
         _context.Log(IRunContext.LogLevel.Debug, $"Exit code: {p.ExitCode}")
         If p.ExitCode <> 0 Then Throw New ApplicationException($"{CImportHelperName} exited with code {p.ExitCode}")
 
@@ -548,6 +542,18 @@ Public Class MaterialExport
             _context.Log(IRunContext.LogLevel.Notice, My.Resources.Language.MaterialExport_SuccessMessage)
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Waits at most 60 s for the started importer. If it is still running then, it is ended and
+    ''' the action fails.
+    ''' </summary>
+    Friend Shared Sub WaitForImportHelper(p As Process)
+        If Not p.WaitForExit(60000) Then
+            p.Kill()
+            p.WaitForExit()
+            Throw New ApplicationException($"{CImportHelperName} did not finish within 60 s")
+        End If
     End Sub
 
     ''' <summary>

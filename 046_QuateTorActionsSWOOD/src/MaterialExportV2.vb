@@ -98,11 +98,7 @@ Public Class MaterialExportV2
             ' Output is read in the background while waiting at most 60 000 ms; the importer is
             ' stopped when the wait runs out.
             Dim outputTask = swoodHelper.StandardOutput.ReadToEndAsync()
-            If Not swoodHelper.WaitForExit(60000) Then
-                swoodHelper.Kill()
-                swoodHelper.WaitForExit()
-                Throw New ApplicationException($"{CImportHelperName} did not finish within 60 seconds")
-            End If
+            MaterialExport.WaitForImportHelper(swoodHelper)
 
             Dim output As String = outputTask.Result
             ' Any output is logged as an error; success is logged only for exit code 0.

@@ -116,12 +116,9 @@ Required()>
                 proc.Start()
                 ' Waits at most 60000 ms (60 s). A timeout or a nonzero exit code stops the
                 ' action before the info message.
-                If Not proc.WaitForExit(60000) Then
-                    proc.Kill()
-                    Throw New ApplicationException(String.Format("{0} did not finish within 60 s", ImportHelperName))
-                End If
+                MaterialExport.WaitForImportHelper(proc)
                 If proc.ExitCode <> 0 Then
-                    Throw New ApplicationException(String.Format("{0} failed with exit code {1}", ImportHelperName, proc.ExitCode))
+                    Throw New ApplicationException(String.Format("{0} exited with code {1}", ImportHelperName, proc.ExitCode))
                 End If
             Finally
                 proc.Dispose()
