@@ -20,7 +20,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(1)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        double SetELVENOModeleGeomTOL(double epsilon);
+        double SetEFIModeleGeomTOL(double epsilon);
         
         [DispId(2)]
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -28,7 +28,7 @@ namespace TelvaBex
         
         [DispId(3)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        double GetELVENOModeleGeomTOL();
+        double GetEFIModeleGeomTOL();
         
         [DispId(4)]
         [MethodImpl(MethodImplOptions.InternalCall)]

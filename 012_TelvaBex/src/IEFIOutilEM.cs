@@ -15,25 +15,25 @@ namespace TelvaBex
     {
         [DispId(1)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        bool InitOutil([MarshalAs(UnmanagedType.IDispatch)] [In()] object ELVENOOutil);
+        bool InitOutil([MarshalAs(UnmanagedType.IDispatch)] [In()] object EFIOutil);
         
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(2)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        EFIPLine TraceTournage([MarshalAs(UnmanagedType.Interface)] [In()] ELVENOArrete ArrDeplacement);
+        EFIPLine TraceTournage([MarshalAs(UnmanagedType.Interface)] [In()] EFIArrete ArrDeplacement);
 
         /// <summary>
         /// VD and VF are vectors passed alongside the edge. The swept volume comes back as a
-        /// ELVENOMesh interface.
+        /// EFIMesh interface.
         /// </summary>
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(3)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        ELVENOMesh VolumeDeplaceFraisage([MarshalAs(UnmanagedType.Interface)] [In()] ELVENOArrete ArrDeplacement, [MarshalAs(UnmanagedType.Interface)] [In()] ELVENOVecteur VD, [MarshalAs(UnmanagedType.Interface)] [In()] ELVENOVecteur VF);
+        EFIMesh VolumeDeplaceFraisage([MarshalAs(UnmanagedType.Interface)] [In()] EFIArrete ArrDeplacement, [MarshalAs(UnmanagedType.Interface)] [In()] EFIVecteur VD, [MarshalAs(UnmanagedType.Interface)] [In()] EFIVecteur VF);
         
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(4)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        ELVENOMesh VolumeDeplaceTournage([MarshalAs(UnmanagedType.Interface)] [In()] ELVENOArrete ArrDeplacement);
+        EFIMesh VolumeDeplaceTournage([MarshalAs(UnmanagedType.Interface)] [In()] EFIArrete ArrDeplacement);
     }
 }

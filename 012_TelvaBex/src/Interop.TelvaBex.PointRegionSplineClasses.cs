@@ -3,7 +3,7 @@
 namespace TelvaBex
 {
     /// <summary>
-    /// The ComImport attribute and this CLSID make "new ELVENOPointClass()" call CoCreateInstance
+    /// The ComImport attribute and this CLSID make "new EFIPointClass()" call CoCreateInstance
     /// with this GUID. The native server must be registered for it, or construction throws
     /// COMException. Every member is an extern InternalCall routed through the listed COM
     /// interfaces, so no managed body exists to change. The runtime callable wrapper holds a native
@@ -13,7 +13,7 @@ namespace TelvaBex
     [System.Runtime.InteropServices.GuidAttribute("80C89623-F287-4BD8-8B61-930C2030A031")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
-    public class ELVENOPointClass : TelvaBex.IEFIPoint, TelvaBex.ELVENOPoint, TelvaBex.IEFIAttributList
+    public class EFIPointClass : TelvaBex.IEFIPoint, TelvaBex.EFIPoint, TelvaBex.IEFIAttributList
     {
         
         /// <summary>
@@ -31,7 +31,7 @@ namespace TelvaBex
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(5)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern TelvaBex.ELVENOPoint Copie();
+        public virtual extern TelvaBex.EFIPoint Copie();
         
         /// <summary>
         /// The objet argument is marshaled as an IDispatch pointer, so it must be a COM object or a
@@ -51,7 +51,7 @@ namespace TelvaBex
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(7)]
-        public virtual extern double AngleAuSommet([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint PD, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint PF, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object Normale);
+        public virtual extern double AngleAuSommet([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint PD, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint PF, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object Normale);
         
         /// <summary>
         /// As in AngleAuSommet, omitting PAxe sends integer zero inside a VARIANT, not a missing
@@ -59,7 +59,7 @@ namespace TelvaBex
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(8)]
-        public virtual extern void Rotate([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur Axe, double alpha, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object PAxe);
+        public virtual extern void Rotate([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur Axe, double alpha, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object PAxe);
         
         /// <summary>
         /// The object is marshaled as a VARIANT. A managed double[] arrives as a SAFEARRAY of
@@ -83,15 +83,15 @@ namespace TelvaBex
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(12)]
-        public virtual extern void Polar([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint PC, double angle, double rayon);
+        public virtual extern void Polar([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint PC, double angle, double rayon);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(13)]
-        public virtual extern double AngleOX([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint P2);
+        public virtual extern double AngleOX([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint P2);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(14)]
-        public virtual extern double Distance2D([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint P);
+        public virtual extern double Distance2D([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint P);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(15)]
@@ -107,11 +107,11 @@ namespace TelvaBex
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(17)]
-        public virtual extern void AddVecteur([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur V);
+        public virtual extern void AddVecteur([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur V);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(18)]
-        public virtual extern void AddAlphaVecteur(double alpha, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur V);
+        public virtual extern void AddAlphaVecteur(double alpha, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur V);
         
         /// <summary>
         /// The VARIANT result is converted to object. A SAFEARRAY becomes a managed array and
@@ -167,17 +167,17 @@ namespace TelvaBex
     [System.Runtime.InteropServices.GuidAttribute("68C8654C-3B03-4322-A386-E47B50429E7C")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
-    public class ELVENORectClass : TelvaBex.IEFIRect, TelvaBex.ELVENORect
+    public class EFIRectClass : TelvaBex.IEFIRect, TelvaBex.EFIRect
     {
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1)]
-        public virtual extern void Add([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENORect rect);
+        public virtual extern void Add([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIRect rect);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern TelvaBex.ELVENORect Copie();
+        public virtual extern TelvaBex.EFIRect Copie();
         
         /// <summary>
         /// The arguments go as the x pair and then the y pair: xmin, xmax, ymin, ymax. This is not
@@ -193,7 +193,7 @@ namespace TelvaBex
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(10)]
-        public virtual extern bool IsIn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint P);
+        public virtual extern bool IsIn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint P);
         
         /// <summary>
         /// The returned polyline is a new runtime callable wrapper owned by the caller.
@@ -220,7 +220,7 @@ namespace TelvaBex
     [System.Runtime.InteropServices.GuidAttribute("3D853AF2-6F56-4E01-A81D-5CCD7CC6A668")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate)]
-    public class ELVENORegionClass : TelvaBex.IEFIRegion, TelvaBex.ELVENORegion
+    public class EFIRegionClass : TelvaBex.IEFIRegion, TelvaBex.EFIRegion
     {
         
         /// <summary>
@@ -239,7 +239,7 @@ namespace TelvaBex
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(2)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern TelvaBex.ELVENORegion Boolean(int Operation, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENORegion region2, out int retour);
+        public virtual extern TelvaBex.EFIRegion Boolean(int Operation, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIRegion region2, out int retour);
         
         /// <summary>
         /// The col argument is passed as an IDispatch pointer, so a managed collection reaches the
@@ -251,7 +251,7 @@ namespace TelvaBex
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(4)]
-        public virtual extern bool IsIn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOPoint P);
+        public virtual extern bool IsIn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPoint P);
         
         /// <summary>
         /// The method returns nothing. Collection is passed by reference as IDispatch, so the
@@ -264,11 +264,11 @@ namespace TelvaBex
         
         /// <summary>
         /// The Normale argument is marshaled as an interface pointer, not a VARIANT, so it must
-        /// implement ELVENOVecteur. A null argument passes a null pointer.
+        /// implement EFIVecteur. A null argument passes a null pointer.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(6)]
-        public virtual extern int InitUsine([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPLine pline, double rayonoutil, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur Normale);
+        public virtual extern int InitUsine([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPLine pline, double rayonoutil, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur Normale);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(7)]
@@ -370,7 +370,7 @@ namespace TelvaBex
     [System.Runtime.InteropServices.GuidAttribute("FF2DF202-9F43-4987-AA4B-C23FAA1F3E81")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate | System.Runtime.InteropServices.TypeLibTypeFlags.FHidden)]
-    public class ELVENOSpline3Class : TelvaBex.IEFISpline3, TelvaBex.ELVENOSpline3
+    public class EFISpline3Class : TelvaBex.IEFISpline3, TelvaBex.EFISpline3
     {
         
         /// <summary>
@@ -420,7 +420,7 @@ namespace TelvaBex
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(7)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern TelvaBex.ELVENOPoint getControlPoint(int ind);
+        public virtual extern TelvaBex.EFIPoint getControlPoint(int ind);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(8)]
@@ -432,7 +432,7 @@ namespace TelvaBex
         /// </summary>
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(9)]
-        public virtual extern void InitInterpolationTangente([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPLine PLI, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur VTDebut, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.ELVENOVecteur VTFin, bool Uniforme);
+        public virtual extern void InitInterpolationTangente([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIPLine PLI, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur VTDebut, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] TelvaBex.EFIVecteur VTFin, bool Uniforme);
         
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(10)]

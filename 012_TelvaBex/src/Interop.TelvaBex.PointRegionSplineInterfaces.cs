@@ -24,7 +24,7 @@ namespace TelvaBex
         
         [DispId(5)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOPoint Copie();
+        EFIPoint Copie();
         
         /// <summary>
         /// The argument is typed only as IDispatch, so any automation object passes the managed
@@ -39,8 +39,8 @@ namespace TelvaBex
         /// </summary>
         [DispId(7)]
         double AngleAuSommet(
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint PD,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint PF,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIPoint PD,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIPoint PF,
                     [Optional, In(), MarshalAs(UnmanagedType.Struct), DefaultParameterValue(0)] object Normale);
         
         /// <summary>
@@ -48,7 +48,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(8)]
         void Rotate(
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur Axe,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur Axe,
                     double alpha,
                     [Optional, In(), MarshalAs(UnmanagedType.Struct), DefaultParameterValue(0)] object PAxe);
         
@@ -63,15 +63,15 @@ namespace TelvaBex
         
         [DispId(12)]
         void Polar(
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint PC,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIPoint PC,
                     double angle,
                     double rayon);
         
         [DispId(13)]
-        double AngleOX([MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint P2);
+        double AngleOX([MarshalAs(UnmanagedType.Interface), In()] EFIPoint P2);
         
         [DispId(14)]
-        double Distance2D([MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint P);
+        double Distance2D([MarshalAs(UnmanagedType.Interface), In()] EFIPoint P);
         
         [DispId(15)]
         void Transform([MarshalAs(UnmanagedType.Struct), In()] object XForm);
@@ -86,12 +86,12 @@ namespace TelvaBex
                     int startindex);
         
         [DispId(17)]
-        void AddVecteur([MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur V);
+        void AddVecteur([MarshalAs(UnmanagedType.Interface), In()] EFIVecteur V);
         
         [DispId(18)]
         void AddAlphaVecteur(
                     double alpha,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur V);
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur V);
         
         /// <summary>
         /// The values come back packed in a single VARIANT. InitFromVariant reads the same kind of
@@ -135,11 +135,11 @@ namespace TelvaBex
     {
         
         [DispId(1)]
-        void Add([MarshalAs(UnmanagedType.Interface), In()] ELVENORect rect);
+        void Add([MarshalAs(UnmanagedType.Interface), In()] EFIRect rect);
         
         [DispId(2)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENORect Copie();
+        EFIRect Copie();
         
         /// <summary>
         /// Bounds are passed in the order xmin, xmax, ymin, ymax, which is not the order x, y, x,
@@ -149,7 +149,7 @@ namespace TelvaBex
         void Create(double xmin, double xmax, double ymin, double ymax);
         
         [DispId(10)]
-        bool IsIn([MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint P);
+        bool IsIn([MarshalAs(UnmanagedType.Interface), In()] EFIPoint P);
         
         /// <summary>
         /// sens is a plain 32-bit integer; its meaning is defined by the native side.
@@ -186,9 +186,9 @@ namespace TelvaBex
         /// </summary>
         [DispId(2)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENORegion Boolean(
+        EFIRegion Boolean(
                     [MarshalAs(UnmanagedType.I4), In()] int Operation,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENORegion region2,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIRegion region2,
                     [MarshalAs(UnmanagedType.I4)] out int retour);
         
         /// <summary>
@@ -200,7 +200,7 @@ namespace TelvaBex
         int InitCol([MarshalAs(UnmanagedType.IDispatch), In()] object col);
         
         [DispId(4)]
-        bool IsIn([MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint P);
+        bool IsIn([MarshalAs(UnmanagedType.Interface), In()] EFIPoint P);
         
         /// <summary>
         /// Results are delivered by filling the supplied collection, since the method returns
@@ -221,7 +221,7 @@ namespace TelvaBex
         int InitUsine(
                     [MarshalAs(UnmanagedType.Interface), In()] EFIPLine pline,
                     double rayonoutil,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur Normale);
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur Normale);
         
         /// <summary>
         /// This method fills the collection that is passed in, just like In and Out.
@@ -361,7 +361,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(7)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOPoint getControlPoint([MarshalAs(UnmanagedType.I4), In()] int ind);
+        EFIPoint getControlPoint([MarshalAs(UnmanagedType.I4), In()] int ind);
         
         /// <summary>
         /// This takes a polyline of points and a VARIANT_BOOL flag, sent as -1 or 0.
@@ -377,8 +377,8 @@ namespace TelvaBex
         [DispId(9)]
         void InitInterpolationTangente(
                     [MarshalAs(UnmanagedType.Interface), In()] EFIPLine PLI,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur VTDebut,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur VTFin,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur VTDebut,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur VTFin,
                     [MarshalAs(UnmanagedType.VariantBool), In()] bool Uniforme);
         
         [DispId(10)]
@@ -412,14 +412,14 @@ namespace TelvaBex
         
         [DispId(5)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOVecteur Copie();
+        EFIVecteur Copie();
         
         [DispId(6)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOVecteur Vect([MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur V2);
+        EFIVecteur Vect([MarshalAs(UnmanagedType.Interface), In()] EFIVecteur V2);
         
         [DispId(7)]
-        double Scal([MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur V2);
+        double Scal([MarshalAs(UnmanagedType.Interface), In()] EFIVecteur V2);
         
         /// <summary>
         /// C and A are passed by reference so the native side can write both results back into the
@@ -430,7 +430,7 @@ namespace TelvaBex
         
         [DispId(9)]
         void Rotate(
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOVecteur Axe,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIVecteur Axe,
                     double alpha);
         
         [DispId(10)]
@@ -441,8 +441,8 @@ namespace TelvaBex
         /// </summary>
         [DispId(11)]
         void Init(
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint PD,
-                    [MarshalAs(UnmanagedType.Interface), In()] ELVENOPoint PF);
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIPoint PD,
+                    [MarshalAs(UnmanagedType.Interface), In()] EFIPoint PF);
         
         [DispId(12)]
         double Norme();
@@ -455,11 +455,11 @@ namespace TelvaBex
         
         [DispId(15)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOVecteur InBase(double C, double A);
+        EFIVecteur InBase(double C, double A);
         
         [DispId(16)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOVecteur RetourBase(double C, double A);
+        EFIVecteur RetourBase(double C, double A);
         
         [DispId(17)]
         double AngleOX();
@@ -512,11 +512,11 @@ namespace TelvaBex
         
         [DispId(3)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENORect getRect();
+        EFIRect getRect();
         
         [DispId(4)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOBox getBox();
+        EFIBox getBox();
         
         /// <summary>
         /// Droite is a VARIANT input. DistanceProjetee and Elevation are by-reference slots that

@@ -15,7 +15,7 @@ namespace TelvaBex
     [ClassInterface(ClassInterfaceType.None)]
     [Guid("B74CCEE8-DC14-4865-B43F-911698CFA4C4")]
     [ComImport]
-    public class ELVENOVecteurClass : IEFIVecteur, ELVENOVecteur, IEFIAttributList
+    public class EFIVecteurClass : IEFIVecteur, EFIVecteur, IEFIAttributList
     {
         /// <summary>
         /// The extern members carry no body. MethodCodeType.Runtime with InternalCall makes the
@@ -33,7 +33,7 @@ namespace TelvaBex
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(5)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern ELVENOVecteur Copie();
+        public virtual extern EFIVecteur Copie();
 
         /// <summary>
         /// Takes a second vector as an interface and returns a new vector object rather than a
@@ -42,7 +42,7 @@ namespace TelvaBex
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(6)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern ELVENOVecteur Vect([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur V2);
+        public virtual extern EFIVecteur Vect([MarshalAs(UnmanagedType.Interface)] EFIVecteur V2);
 
         /// <summary>
         /// Returns a double computed from this vector and V2. Unlike Vect, no new COM object is
@@ -50,7 +50,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(7)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern double Scal([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur V2);
+        public virtual extern double Scal([MarshalAs(UnmanagedType.Interface)] EFIVecteur V2);
 
         /// <summary>
         /// Both arguments are ref, so the component writes its results into the caller's variables.
@@ -66,7 +66,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(9)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern void Rotate([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Axe, double alpha);
+        public virtual extern void Rotate([MarshalAs(UnmanagedType.Interface)] EFIVecteur Axe, double alpha);
 
         /// <summary>
         /// Acts in place and returns nothing. What happens for a zero-length vector is decided
@@ -82,7 +82,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(11)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] ELVENOPoint PD, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PF);
+        public virtual extern void Init([MarshalAs(UnmanagedType.Interface)] EFIPoint PD, [MarshalAs(UnmanagedType.Interface)] EFIPoint PF);
 
         [DispId(12)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -107,12 +107,12 @@ namespace TelvaBex
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(15)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern ELVENOVecteur InBase(double C, double A);
+        public virtual extern EFIVecteur InBase(double C, double A);
 
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(16)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        public virtual extern ELVENOVecteur RetourBase(double C, double A);
+        public virtual extern EFIVecteur RetourBase(double C, double A);
 
         [DispId(17)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -211,7 +211,7 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(6)]
-        int Init3Points([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P1, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint P2, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint P3);
+        int Init3Points([MarshalAs(UnmanagedType.Interface)] EFIPoint P1, [MarshalAs(UnmanagedType.Interface)] EFIPoint P2, [MarshalAs(UnmanagedType.Interface)] EFIPoint P3);
     }
 
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
@@ -243,7 +243,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(4)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        void InitArcEllipse2([MarshalAs(UnmanagedType.Interface)] ELVENOPoint Depart, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Fin, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Centre, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Major, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Minor, double sens);
+        void InitArcEllipse2([MarshalAs(UnmanagedType.Interface)] EFIPoint Depart, [MarshalAs(UnmanagedType.Interface)] EFIPoint Fin, [MarshalAs(UnmanagedType.Interface)] EFIPoint Centre, [MarshalAs(UnmanagedType.Interface)] EFIPoint Major, [MarshalAs(UnmanagedType.Interface)] EFIPoint Minor, double sens);
     }
 
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
@@ -297,7 +297,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(4)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        void InitArcParabole2([MarshalAs(UnmanagedType.Interface)] ELVENOPoint Depart, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Fin, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Apex, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Focal);
+        void InitArcParabole2([MarshalAs(UnmanagedType.Interface)] EFIPoint Depart, [MarshalAs(UnmanagedType.Interface)] EFIPoint Fin, [MarshalAs(UnmanagedType.Interface)] EFIPoint Apex, [MarshalAs(UnmanagedType.Interface)] EFIPoint Focal);
     }
 
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
@@ -315,7 +315,7 @@ namespace TelvaBex
 
         [DispId(4)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        void Init3Points([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P1, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint P2, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint P3);
+        void Init3Points([MarshalAs(UnmanagedType.Interface)] EFIPoint P1, [MarshalAs(UnmanagedType.Interface)] EFIPoint P2, [MarshalAs(UnmanagedType.Interface)] EFIPoint P3);
 
         /// <summary>
         /// nb is passed through as an int. Zero or negative values are not rejected here.
@@ -339,7 +339,7 @@ namespace TelvaBex
 
         [DispId(10)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        void InitNormaleCentreRayon([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur VN, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PC, double R);
+        void InitNormaleCentreRayon([MarshalAs(UnmanagedType.Interface)] EFIVecteur VN, [MarshalAs(UnmanagedType.Interface)] EFIPoint PC, double R);
     }
 
     /// <summary>
@@ -366,11 +366,11 @@ namespace TelvaBex
         [DispId(10)]
         [return: MarshalAs(UnmanagedType.Interface)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        ELVENOArrete Copie();
+        EFIArrete Copie();
 
         [DispId(12)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        bool IsOn([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        bool IsOn([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
 
         /// <summary>
         /// Both arguments are marshalled as IDispatch. Results are placed in the Collection object
@@ -386,12 +386,12 @@ namespace TelvaBex
 
         [DispId(15)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        double getAngleSommet([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        double getAngleSommet([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(16)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOVecteur getNormale();
+        EFIVecteur getNormale();
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(18)]
@@ -404,7 +404,7 @@ namespace TelvaBex
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(19)]
-        ELVENOPoint Eval(double T, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object Tangente, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object DeriveSeconde);
+        EFIPoint Eval(double T, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object Tangente, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object DeriveSeconde);
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(20)]
@@ -416,7 +416,7 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(21)]
-        void Rotate([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Axe, double alpha, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object PAxe);
+        void Rotate([MarshalAs(UnmanagedType.Interface)] EFIVecteur Axe, double alpha, [DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct), In, Optional] object PAxe);
 
         [DispId(22)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -441,7 +441,7 @@ namespace TelvaBex
 
         [DispId(27)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        double Parametre([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        double Parametre([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
 
         [DispId(28)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -458,7 +458,7 @@ namespace TelvaBex
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(31)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        ELVENOPoint PlusLoinDirection([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Direction);
+        EFIPoint PlusLoinDirection([MarshalAs(UnmanagedType.Interface)] EFIVecteur Direction);
 
         [DispId(33)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -472,7 +472,7 @@ namespace TelvaBex
 
         [DispId(35)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        bool IsSame([MarshalAs(UnmanagedType.Interface)] ELVENOArrete Arete);
+        bool IsSame([MarshalAs(UnmanagedType.Interface)] EFIArrete Arete);
 
         [DispId(36)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
@@ -481,7 +481,7 @@ namespace TelvaBex
         [DispId(37)]
         [return: MarshalAs(UnmanagedType.Interface)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
-        ELVENOArrete Offset(double decalage);
+        EFIArrete Offset(double decalage);
 
         /// <summary>
         /// VN is passed by reference as an interface, so the component may replace the caller's
@@ -489,7 +489,7 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(38)]
-        bool IsPlane([MarshalAs(UnmanagedType.Interface)] ref ELVENOVecteur VN);
+        bool IsPlane([MarshalAs(UnmanagedType.Interface)] ref EFIVecteur VN);
 
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
         [DispId(39)]

@@ -30,7 +30,7 @@ namespace TelvaBex
         /// </summary>
         [DispId(3)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void AddLast([MarshalAs(UnmanagedType.Interface)] ELVENOArrete LA);
+        public virtual extern void AddLast([MarshalAs(UnmanagedType.Interface)] EFIArrete LA);
         /// <summary>
         /// Returns a new COM wrapper. The caller holds its own reference to the returned object,
         /// separate from this one.
@@ -51,24 +51,24 @@ namespace TelvaBex
         public virtual extern void Intersection([MarshalAs(UnmanagedType.IDispatch)] object objet, [MarshalAs(UnmanagedType.IDispatch)] object Collection);
         [DispId(8)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern double getAngleSommet([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern double getAngleSommet([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
         [DispId(9)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern bool IsIn([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern bool IsIn([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
         [DispId(10)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern bool IsOn([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern bool IsOn([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
         [DispId(11)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern bool IsClosed();
         [DispId(12)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOArrete getLast();
+        public virtual extern EFIArrete getLast();
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(13)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern ELVENOArrete Item(int i);
+        public virtual extern EFIArrete Item(int i);
         [DispId(14)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void toDoubleList([MarshalAs(UnmanagedType.IDispatch)] object Collection);
@@ -85,7 +85,7 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [DispId(17)]
-        public virtual extern bool IsPlane([MarshalAs(UnmanagedType.Interface)] out ELVENOVecteur VN);
+        public virtual extern bool IsPlane([MarshalAs(UnmanagedType.Interface)] out EFIVecteur VN);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [DispId(19)]
         [return: MarshalAs(UnmanagedType.Interface)]
@@ -132,17 +132,17 @@ namespace TelvaBex
         public virtual extern void InitVar([MarshalAs(UnmanagedType.Struct)] object V);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [DispId(0x1f)]
-        public virtual extern void ChangeStart([MarshalAs(UnmanagedType.Interface)] ELVENOArrete Arr);
+        public virtual extern void ChangeStart([MarshalAs(UnmanagedType.Interface)] EFIArrete Arr);
         [DispId(0x20)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void AddFirst([MarshalAs(UnmanagedType.Interface)] ELVENOArrete FA);
+        public virtual extern void AddFirst([MarshalAs(UnmanagedType.Interface)] EFIArrete FA);
         /// <summary>
         /// PAxe is optional with a default of 0. When omitted, the native side receives a VARIANT
         /// holding integer 0, not a point, so it must tell "no axis point" apart by type.
         /// </summary>
         [DispId(0x21)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern void Rotate([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Axe, double alpha, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object PAxe);
+        public virtual extern void Rotate([MarshalAs(UnmanagedType.Interface)] EFIVecteur Axe, double alpha, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object PAxe);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x22)]
         public virtual extern void RemoveLast();
         [DispId(0x23)]
@@ -155,11 +155,11 @@ namespace TelvaBex
         [DispId(0x25)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern EFIPLine ToNormalBase([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur N);
+        public virtual extern EFIPLine ToNormalBase([MarshalAs(UnmanagedType.Interface)] EFIVecteur N);
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(0x26)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern EFIPLine FromNormalBase([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur N);
+        public virtual extern EFIPLine FromNormalBase([MarshalAs(UnmanagedType.Interface)] EFIVecteur N);
         [DispId(0x27)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void Decoupe([MarshalAs(UnmanagedType.Interface)] EFIPLine PL2, [MarshalAs(UnmanagedType.IDispatch)] object COL1, [MarshalAs(UnmanagedType.IDispatch)] object COL2);
@@ -216,7 +216,7 @@ namespace TelvaBex
         [DispId(0x35)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOPoint PlusProche2D([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P, ref double T, [MarshalAs(UnmanagedType.Interface)] ref ELVENOArrete Arrete, [MarshalAs(UnmanagedType.Interface)] ref ELVENOVecteur Tangente);
+        public virtual extern EFIPoint PlusProche2D([MarshalAs(UnmanagedType.Interface)] EFIPoint P, ref double T, [MarshalAs(UnmanagedType.Interface)] ref EFIArrete Arrete, [MarshalAs(UnmanagedType.Interface)] ref EFIVecteur Tangente);
         [DispId(0x36), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern void Debug();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x37)]
@@ -237,7 +237,7 @@ namespace TelvaBex
         public virtual extern bool IsConvexe();
         [return: MarshalAs(UnmanagedType.Interface)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(60)]
-        public virtual extern ELVENOPoint PlusLoinDirection([MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Direction);
+        public virtual extern EFIPoint PlusLoinDirection([MarshalAs(UnmanagedType.Interface)] EFIVecteur Direction);
         /// <summary>
         /// Uses out, so L1 and L2 are always assigned on return, even when the result is false.
         /// IsOblong below uses ref instead, so its inputs are sent to the native side.
@@ -277,10 +277,10 @@ namespace TelvaBex
         public virtual extern void GetGorges(bool Exterieur, int cotematiere, [MarshalAs(UnmanagedType.IDispatch)] object ColRadiales, [MarshalAs(UnmanagedType.IDispatch)] object ColFrontales, [MarshalAs(UnmanagedType.IDispatch)] object ColBoth);
         [DispId(70)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern bool IsSame([MarshalAs(UnmanagedType.Interface)] EFIPLine pline, [MarshalAs(UnmanagedType.Interface)] ELVENOVecteur VTransToPline);
+        public virtual extern bool IsSame([MarshalAs(UnmanagedType.Interface)] EFIPLine pline, [MarshalAs(UnmanagedType.Interface)] EFIVecteur VTransToPline);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x47)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern EFIPLine TraceProfil([MarshalAs(UnmanagedType.Interface)] ELVENOPoint PDepart, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PFin);
+        public virtual extern EFIPLine TraceProfil([MarshalAs(UnmanagedType.Interface)] EFIPoint PDepart, [MarshalAs(UnmanagedType.Interface)] EFIPoint PFin);
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(0x48), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         public virtual extern EFIPLine SupprimeAretesInutiles(double EPSAngle);
@@ -299,7 +299,7 @@ namespace TelvaBex
         public virtual extern void InitSplineDXF([MarshalAs(UnmanagedType.Struct)] object V);
         [return: MarshalAs(UnmanagedType.Interface)]
         [DispId(0x4e), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern EFIPLine TraceProfilSimul([MarshalAs(UnmanagedType.Interface)] ELVENOPoint PDepart, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PFin);
+        public virtual extern EFIPLine TraceProfilSimul([MarshalAs(UnmanagedType.Interface)] EFIPoint PDepart, [MarshalAs(UnmanagedType.Interface)] EFIPoint PFin);
         [DispId(0x4f)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
@@ -311,7 +311,7 @@ namespace TelvaBex
         public virtual extern double getSurface();
         [DispId(0x52)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        public virtual extern double Parametre([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern double Parametre([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
         [DispId(0x54), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EFIPLine InterpolationCut(double Erreur, double lmin);
@@ -327,14 +327,14 @@ namespace TelvaBex
         /// </summary>
         [return: MarshalAs(UnmanagedType.Interface)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x57)]
-        public virtual extern ELVENOPoint Eval(double T, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object Tangente, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object DeriveSeconde);
+        public virtual extern EFIPoint Eval(double T, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object Tangente, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object DeriveSeconde);
         /// <summary>
         /// Same optional VARIANT pattern as Eval, but evaluated at the curvilinear length leval
         /// rather than at parameter T.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x58)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOPoint EvalCurviligne(double leval, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object Tangente, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object DeriveSeconde);
+        public virtual extern EFIPoint EvalCurviligne(double leval, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object Tangente, [In, Optional, DefaultParameterValue(0), MarshalAs(UnmanagedType.Struct)] object DeriveSeconde);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x59)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern EFIPLine ProjectOnPlane([MarshalAs(UnmanagedType.Struct)] object Plan);

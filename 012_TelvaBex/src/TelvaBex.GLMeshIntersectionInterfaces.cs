@@ -173,19 +173,19 @@ namespace TelvaBex
         /// native mesh, not a managed copy.
         /// </summary>
         [DispId(9)]
-        void Interference([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh Mesh2, int Stop);
+        void Interference([MarshalAs(UnmanagedType.Interface), In] EFIMesh Mesh2, int Stop);
         /// <summary>
         /// Copie returns a separate mesh object, so later transforms on the copy are not assumed to
         /// reach the original.
         /// </summary>
         [DispId(10)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOMesh Copie();
+        EFIMesh Copie();
         [DispId(11)]
         void SaveTime([MarshalAs(UnmanagedType.BStr), In] string fichier);
         [DispId(12)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOMesh Offset(double Offset, double Erreur);
+        EFIMesh Offset(double Offset, double Erreur);
         [DispId(13)]
         void ZoneRevolution([MarshalAs(UnmanagedType.IDispatch), In] object col);
         [DispId(14)]
@@ -209,14 +209,14 @@ namespace TelvaBex
         [DispId(17)]
         void ZoneProjection([MarshalAs(UnmanagedType.IDispatch), In] object col);
         [DispId(18)]
-        bool VolumeDeplaceOutil([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] ELVENOPoint PD, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] ELVENOPoint PF, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeF, double Erreur);
+        bool VolumeDeplaceOutil([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] EFIPoint PD, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] EFIPoint PF, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeF, double Erreur);
         [DispId(19)]
         void Translate([MarshalAs(UnmanagedType.Struct), In] object T);
         [DispId(20)]
         void ToAutocad([MarshalAs(UnmanagedType.BStr), In] string filename, int color);
         [DispId(21)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOMesh Offset2(double Offset);
+        EFIMesh Offset2(double Offset);
         /// <summary>
         /// Plan is both read and written, so the value held by the caller may be changed when the
         /// call returns.
@@ -226,9 +226,9 @@ namespace TelvaBex
         [DispId(25)]
         void Retourne();
         [DispId(26)]
-        void AddMeshForDrawing([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh Mesh);
+        void AddMeshForDrawing([MarshalAs(UnmanagedType.Interface), In] EFIMesh Mesh);
         [DispId(27)]
-        bool VolumeDeplaceOutilTournage([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] ELVENOArrete AreteDeplacement, double Erreur);
+        bool VolumeDeplaceOutilTournage([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] EFIArrete AreteDeplacement, double Erreur);
         /// <summary>
         /// Members after this point use DispIds that skip some numbers; any new member needs an
         /// identifier not already taken in the type library.
@@ -247,11 +247,11 @@ namespace TelvaBex
         [DispId(33)]
         void TestMesh(int TEST, [MarshalAs(UnmanagedType.Struct), In, Out] ref object VData);
         [DispId(34)]
-        bool VolumeDeplaceOutil2([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] ELVENOArrete AreteDeplacement, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeF, double Erreur);
+        bool VolumeDeplaceOutil2([MarshalAs(UnmanagedType.Interface), In] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] EFIArrete AreteDeplacement, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeF, double Erreur);
         [DispId(35)]
         void setTube(double Rmin, double RMax, double zmin, double zmax);
         [DispId(37)]
-        bool CreateBox([MarshalAs(UnmanagedType.Interface), In] ELVENOBox box);
+        bool CreateBox([MarshalAs(UnmanagedType.Interface), In] EFIBox box);
         [DispId(38)]
         bool InitFromAcDbPolygonMesh([MarshalAs(UnmanagedType.Struct), In] object PMeshData, [MarshalAs(UnmanagedType.Struct), In, Out] ref object VData);
         [DispId(39)]
@@ -259,17 +259,17 @@ namespace TelvaBex
         [DispId(40)]
         void Load([MarshalAs(UnmanagedType.BStr), In] string filename);
         [DispId(41)]
-        void BooleanDebug([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh pMesh2, int Operation, [MarshalAs(UnmanagedType.IDispatch), In] object pDispDebugControl);
+        void BooleanDebug([MarshalAs(UnmanagedType.Interface), In] EFIMesh pMesh2, int Operation, [MarshalAs(UnmanagedType.IDispatch), In] object pDispDebugControl);
         [DispId(42)]
         void BooleanDebugCommunication(int Action, [MarshalAs(UnmanagedType.Struct), In, Out] ref object VData);
         [DispId(43)]
-        void FastAddMesh([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh MeshtoAdd);
+        void FastAddMesh([MarshalAs(UnmanagedType.Interface), In] EFIMesh MeshtoAdd);
         [DispId(44)]
 
         void LoadSWComponent([MarshalAs(UnmanagedType.IDispatch), In] object pComponent2, double CurveDistError, double CurveAngError, double FaceDistError, double FaceAngError, bool withMaterial, [MarshalAs(UnmanagedType.Struct), In] object XForm);
         [DispId(45)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOMesh OffsetDebug(
+        EFIMesh OffsetDebug(
             double Offset, double Erreur, [MarshalAs(UnmanagedType.IDispatch), In] object pDispDebugControl);
 
         [DispId(46)]
@@ -282,7 +282,7 @@ namespace TelvaBex
         void RemoveTexture();
         [DispId(50)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        ELVENOBox getBox([MarshalAs(UnmanagedType.Struct), In] object XForm);
+        EFIBox getBox([MarshalAs(UnmanagedType.Struct), In] object XForm);
 
         [DispId(54)]
         void LoadSWBodyForOffset2([MarshalAs(UnmanagedType.IDispatch), In] object pPartDoc, [MarshalAs(UnmanagedType.IDispatch), In] object pBody, double Erreur, double AngleErreur, bool UseHighQuality);
@@ -302,7 +302,7 @@ namespace TelvaBex
         /// should be checked before its contents are trusted.
         /// </summary>
         [DispId(59)]
-        bool DetectCollision([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh pMesh2, [MarshalAs(UnmanagedType.Struct), In] object XForm1, [MarshalAs(UnmanagedType.Struct), In] object XForm2, [MarshalAs(UnmanagedType.Interface)] out ELVENOBox IntersectionBox);
+        bool DetectCollision([MarshalAs(UnmanagedType.Interface), In] EFIMesh pMesh2, [MarshalAs(UnmanagedType.Struct), In] object XForm1, [MarshalAs(UnmanagedType.Struct), In] object XForm2, [MarshalAs(UnmanagedType.Interface)] out EFIBox IntersectionBox);
 
         [DispId(60)]
         void Scale(double S);

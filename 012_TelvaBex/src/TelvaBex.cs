@@ -147,7 +147,7 @@ namespace TelvaBex
     [Guid("91C81845-3AEA-4089-A56A-B205CF645BEA")]
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport()]
-    public class ELVENOIntersectionPointClass : IEFIIntersectionPoint, ELVENOIntersectionPoint
+    public class EFIIntersectionPointClass : IEFIIntersectionPoint, EFIIntersectionPoint
     {
         
         [DispId(4)]
@@ -159,7 +159,7 @@ namespace TelvaBex
     [Guid("C12D3D6C-2CE5-4fcb-9686-37D1F4B79852")]
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport()]
-    public class ELVENOMedialAxisClass : IEFIMedialAxis, ELVENOMedialAxis
+    public class EFIMedialAxisClass : IEFIMedialAxis, EFIMedialAxis
     {
         
         [DispId(1)]

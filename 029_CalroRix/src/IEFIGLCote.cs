@@ -27,7 +27,7 @@ namespace CalroRix
         /// type-checked at compile time.
         /// </summary>
         [DispId(0x12), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)][return: MarshalAs(UnmanagedType.IDispatch)]
-        object GetPixelRect([MarshalAs(UnmanagedType.IDispatch)] object pELVENO_SWModelView);
+        object GetPixelRect([MarshalAs(UnmanagedType.IDispatch)] object pEFI_SWModelView);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(20)]
         void setDirectionCotation(double x, double y, double Z);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x15)]

@@ -6,10 +6,10 @@ namespace CalroRix
     using System.Runtime.CompilerServices;
     using System.Runtime.InteropServices;
 
-    [ComImport, Guid("7EE5FC05-CA81-4AE9-A0E6-13E5BB632DE3"), CoClass(typeof(ELVENOVue3DClass))] public interface ELVENOVue3D : IEFIVue3D, _IEFIVue3DEvents_Event { }
-    [ComImport, Guid("5A88B80E-9328-4285-BDF5-7270A37BD612"), CoClass(typeof(ELVENOVue2DClass))] public interface ELVENOVue2D : IEFIVue2D, _IEFIVue2DEvents_Event { }
-    [ComImport, Guid("2230FEB8-EF83-4999-9FA1-D96CBDC01B3A"), CoClass(typeof(ELVENO2DGLBitmapContextClass))] public interface ELVENO2DGLBitmapContext : IEFI2DGLBitmapContext { }
-    [ComImport, Guid("F3037FE0-DB57-45B4-B5C2-A33F8E820EBD"), CoClass(typeof(ELVENO3DGLBitmapContextClass))] public interface ELVENO3DGLBitmapContext : IEFI3DGLBitmapContext { }
+    [ComImport, Guid("7EE5FC05-CA81-4AE9-A0E6-13E5BB632DE3"), CoClass(typeof(EFIVue3DClass))] public interface EFIVue3D : IEFIVue3D, _IEFIVue3DEvents_Event { }
+    [ComImport, Guid("5A88B80E-9328-4285-BDF5-7270A37BD612"), CoClass(typeof(EFIVue2DClass))] public interface EFIVue2D : IEFIVue2D, _IEFIVue2DEvents_Event { }
+    [ComImport, Guid("2230FEB8-EF83-4999-9FA1-D96CBDC01B3A"), CoClass(typeof(EFI2DGLBitmapContextClass))] public interface EFI2DGLBitmapContext : IEFI2DGLBitmapContext { }
+    [ComImport, Guid("F3037FE0-DB57-45B4-B5C2-A33F8E820EBD"), CoClass(typeof(EFI3DGLBitmapContextClass))] public interface EFI3DGLBitmapContext : IEFI3DGLBitmapContext { }
     [ComImport, Guid("E5EAD2D8-B070-4660-859D-715F67AA46F8"), CoClass(typeof(EFIGLBitmapClass))] public interface EFIGLBitmap : IEFIGLBitmap { }
     [ComImport, Guid("6BCF185C-242D-4CBC-8C91-01778664F05D"), CoClass(typeof(EFIGLCoteClass))] public interface EFIGLCote : IEFIGLCote { }
     [ComImport, Guid("A489FD29-EBC2-46F9-BD08-017D17F26ECD"), CoClass(typeof(EFIGLTexteClass))] public interface EFIGLTexte : IEFIGLTexte { }
@@ -42,7 +42,7 @@ namespace CalroRix
         event _IEFIVue3DEvents_WindowSelectionEventHandler WindowSelection;
     }
 
-    public partial class ELVENOVue2DClass
+    public partial class EFIVue2DClass
     {
         [DispId(13)] public virtual extern int Mode { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
         [DispId(20)] public virtual extern bool LineAntialiasing { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)] set; }
@@ -70,7 +70,7 @@ namespace CalroRix
         public virtual extern event _IEFIVue2DEvents_MouseOn2EventHandler MouseOn2;
     }
 
-    public partial class ELVENOVue3DClass
+    public partial class EFIVue3DClass
     {
         public virtual extern event _IEFIVue3DEvents_MouseDownEventHandler MouseDown;
         public virtual extern event _IEFIVue3DEvents_MouseMoveEventHandler MouseMove;

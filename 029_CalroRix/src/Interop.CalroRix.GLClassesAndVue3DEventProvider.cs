@@ -11,7 +11,7 @@ namespace CalroRix
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(2)))]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class ELVENO2DGLBitmapContextClass : ELVENO2DGLBitmapContext, IEFI2DGLBitmapContext
+    public class EFI2DGLBitmapContextClass : EFI2DGLBitmapContext, IEFI2DGLBitmapContext
     {
         /// <summary>
         /// Every extern member has its body supplied by the runtime, which forwards the call to the
@@ -66,7 +66,7 @@ namespace CalroRix
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(2)))]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class ELVENO3DGLBitmapContextClass : ELVENO3DGLBitmapContext, IEFI3DGLBitmapContext
+    public class EFI3DGLBitmapContextClass : EFI3DGLBitmapContext, IEFI3DGLBitmapContext
     {
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(1)]
@@ -196,7 +196,7 @@ namespace CalroRix
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(18)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.IDispatch)]
-        public extern virtual object GetPixelRect([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.IDispatch)] object pELVENO_SWModelView);
+        public extern virtual object GetPixelRect([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.IDispatch)] object pEFI_SWModelView);
 
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [System.Runtime.InteropServices.DispIdAttribute(20)]

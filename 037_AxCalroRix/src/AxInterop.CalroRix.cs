@@ -15,14 +15,14 @@ namespace AxCalroRix
     [DesignTimeVisibleAttribute(true)]
     [DefaultEvent("MouseDownEvent")]
     [ClsidAttribute("{a603c9d1-ab21-4caa-8663-547eca993436}")]
-    public class AxELVENOVue2D : System.Windows.Forms.AxHost
+    public class AxEFIVue2D : System.Windows.Forms.AxHost
     {
         //Conversions Ocx / ActiveX
         private CalroRix.IEFIVue2D ocx = null;
         /// <summary>
         /// Kept as a field so the sink object lives as long as the connection made in CreateSink.
         /// </summary>
-        private AxELVENOVue2DEventMulticaster eventMulticaster;
+        private AxEFIVue2DEventMulticaster eventMulticaster;
         /// <summary>
         /// Needed in DetachSink to break the connection point link made in CreateSink.
         /// </summary>
@@ -32,7 +32,7 @@ namespace AxCalroRix
         /// The string passed to the base constructor must match the ClsidAttribute above. AxHost
         /// uses it to create the native control.
         /// </summary>
-        public AxELVENOVue2D()
+        public AxEFIVue2D()
             : base("a603c9d1-ab21-4caa-8663-547eca993436")
         {
         }
@@ -910,7 +910,7 @@ namespace AxCalroRix
                 // The multicaster is built before the connection point because the cookie needs
                 // the sink object to advise on. It holds this wrapper so it can call the internal
                 // RaiseOn methods below.
-                eventMulticaster = new AxELVENOVue2DEventMulticaster(this);
+                eventMulticaster = new AxEFIVue2DEventMulticaster(this);
                 // Subscribes the sink to the control's _IEFIVue2DEvents connection point. Any
                 // failure here is swallowed, so the control still works but no events reach host
                 // handlers, and cookie may be left null.

@@ -22,7 +22,7 @@ public class ViewControlTests
     {
         using (var form = new Form())
         {
-            var view = OnForm(form, new AxELVENOVue2D());
+            var view = OnForm(form, new AxEFIVue2D());
             var seen = new List<string>();
             view.MouseDownEvent += (s, e) => seen.Add((s == view) + " down " + e.button + " " + e.x + " " + e.y);
             view.MouseLeaveEvent += (s, e) => seen.Add("leave");
@@ -44,12 +44,12 @@ public class ViewControlTests
     {
         using (var form = new Form())
         {
-            var view = OnForm(form, new AxELVENOVue3D());
+            var view = OnForm(form, new AxEFIVue3D());
             var seen = new List<string>();
             view.MouseUpEvent += (s, e) => seen.Add("up " + e.button + " " + e.x + " " + e.y);
             view.WindowSelectionEvent += (s, e) => seen.Add("window " + e.key + " " + e.box);
 
-            var sink = new AxELVENOVue3DEventMulticaster(view);
+            var sink = new AxEFIVue3DEventMulticaster(view);
             sink.MouseUp(2, 10, 20);
             sink.WindowSelection(1, "box", null);
             sink.MouseDown(1, 0, 0);

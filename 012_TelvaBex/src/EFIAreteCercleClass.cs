@@ -1,16 +1,16 @@
 namespace TelvaBex
 {
     using System.Runtime.InteropServices;
-    // ELVENOAreteCercleClass
+    // EFIAreteCercleClass
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.GuidAttribute("2726DDA5-E6BF-42B8-9B9E-235AB3605405")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute((short)(((short)(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate) 
                     | (short)(System.Runtime.InteropServices.TypeLibTypeFlags.FHidden))))]
     [System.Runtime.InteropServices.ComImportAttribute()]
-    public class ELVENOAreteCercleClass : IEFIAreteCercle, ELVENOAreteCercle
+    public class EFIAreteCercleClass : IEFIAreteCercle, EFIAreteCercle
     {
 /// <summary>
-/// On this class setCentre and setNormale are DispIds 1 and 2. On ELVENOArcClass the same names
+/// On this class setCentre and setNormale are DispIds 1 and 2. On EFIArcClass the same names
 /// are 3 and 4.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(1)]
@@ -25,7 +25,7 @@ namespace TelvaBex
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(4)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern void Init3Points([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P1, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P2, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P3);
+        public virtual extern void Init3Points([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P1, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P2, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P3);
 /// <summary>
 /// This takes an integer count nb rather than the tolerance-style doubles the other approximations
 /// use.
@@ -50,6 +50,6 @@ namespace TelvaBex
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(10)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern void InitNormaleCentreRayon([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOVecteur VN, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint PC, double R);
+        public virtual extern void InitNormaleCentreRayon([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIVecteur VN, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint PC, double R);
     }
 }

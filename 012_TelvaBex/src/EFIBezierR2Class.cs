@@ -8,7 +8,7 @@ namespace TelvaBex
     /// Rational Bezier wrapper, hidden in the type library but creatable like the cubic one.
     /// </summary>
     [Guid("0665508B-E973-4D07-A63F-0D29EA4ECE00"), ClassInterface(ClassInterfaceType.None), ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate | TypeLibTypeFlags.FHidden)]
-    public class ELVENOBezierR2Class : IEFIBezierR2, ELVENOBezierR2
+    public class EFIBezierR2Class : IEFIBezierR2, EFIBezierR2
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(3)]
         [return: MarshalAs(UnmanagedType.Interface)]
@@ -27,7 +27,7 @@ namespace TelvaBex
         /// side as a null pointer.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(6)]
-        public virtual extern void InitArcHyperbole([MarshalAs(UnmanagedType.Interface)] ELVENOPoint Sommet, [MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Axe, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint Point1, [MarshalAs(UnmanagedType.Interface)] ELVENOVecteur Tan1, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PDepart, [MarshalAs(UnmanagedType.Interface)] ELVENOPoint PFin);
+        public virtual extern void InitArcHyperbole([MarshalAs(UnmanagedType.Interface)] EFIPoint Sommet, [MarshalAs(UnmanagedType.Interface)] EFIVecteur Axe, [MarshalAs(UnmanagedType.Interface)] EFIPoint Point1, [MarshalAs(UnmanagedType.Interface)] EFIVecteur Tan1, [MarshalAs(UnmanagedType.Interface)] EFIPoint PDepart, [MarshalAs(UnmanagedType.Interface)] EFIPoint PFin);
         /// <summary>
         /// V is marshalled as a VARIANT, like InitBezier on the cubic class.
         /// </summary>

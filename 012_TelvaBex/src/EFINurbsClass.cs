@@ -8,7 +8,7 @@ namespace TelvaBex
     /// listed DispIds.
     /// </summary>
     [ComImport, Guid("3F2AE9C8-6A70-44B4-8656-ED4AD2B4463F"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public class ELVENONurbsClass : IEFINurbs, ELVENONurbs
+    public class EFINurbsClass : IEFINurbs, EFINurbs
     {
         // Methods
         [MethodImpl(MethodImplOptions.InternalCall)]

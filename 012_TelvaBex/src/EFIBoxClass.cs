@@ -8,11 +8,11 @@ namespace TelvaBex
     /// COM wrapper for an axis-aligned box built from bounds on each axis.
     /// </summary>
     [TypeLibType(TypeLibTypeFlags.FCanCreate), Guid("09E0C3A5-4A80-4F79-8CBF-F72259C94F7F"), ComImport, ClassInterface(ClassInterfaceType.None)]
-    public class ELVENOBoxClass : IEFIBox, ELVENOBox
+    public class EFIBoxClass : IEFIBox, EFIBox
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(8)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOBox Copie();
+        public virtual extern EFIBox Copie();
         /// <summary>
         /// Arguments alternate min and max per axis (xmin, xmax, ymin, ...), not all minima first;
         /// swapping the order passes wrong bounds.
@@ -23,14 +23,14 @@ namespace TelvaBex
         /// Strict is forwarded as a COM boolean; its effect on touching boxes is decided natively.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x10)]
-        public virtual extern bool Intersect([MarshalAs(UnmanagedType.Interface)] ELVENOBox box, bool Strict);
+        public virtual extern bool Intersect([MarshalAs(UnmanagedType.Interface)] EFIBox box, bool Strict);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x11)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOBox Intersection([MarshalAs(UnmanagedType.Interface)] ELVENOBox box, bool Strict);
+        public virtual extern EFIBox Intersection([MarshalAs(UnmanagedType.Interface)] EFIBox box, bool Strict);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(13)]
-        public virtual extern bool IsIn([MarshalAs(UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern bool IsIn([MarshalAs(UnmanagedType.Interface)] EFIPoint P);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(9)]
-        public virtual extern void Add([MarshalAs(UnmanagedType.Interface)] ELVENOBox box);
+        public virtual extern void Add([MarshalAs(UnmanagedType.Interface)] EFIBox box);
         /// <summary>
         /// Returns the box packed in a VARIANT, marshalled back as a managed object.
         /// </summary>
@@ -38,7 +38,7 @@ namespace TelvaBex
         [return: MarshalAs(UnmanagedType.Struct)]
         public virtual extern object ToVariant();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x12)]
-        public virtual extern void AddPoint([MarshalAs(UnmanagedType.Interface)] ELVENOPoint pt);
+        public virtual extern void AddPoint([MarshalAs(UnmanagedType.Interface)] EFIPoint pt);
         /// <summary>
         /// XForm is passed as a VARIANT; Transform and TransformInverse share that argument form
         /// but have distinct DispIds 14 and 0x17.
@@ -48,6 +48,6 @@ namespace TelvaBex
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x17)]
         public virtual extern void TransformInverse([MarshalAs(UnmanagedType.Struct)] object XForm);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x13)]
-        public virtual extern void InitWithPoint([MarshalAs(UnmanagedType.Interface)] ELVENOPoint pt);
+        public virtual extern void InitWithPoint([MarshalAs(UnmanagedType.Interface)] EFIPoint pt);
     }
 }

@@ -8,14 +8,14 @@ namespace TelvaBex
     /// each.
     /// </summary>
     [Guid("BC558D7D-B373-47F4-B234-AF94BED5FB81"), TypeLibType(TypeLibTypeFlags.FCanCreate), ComImport, ClassInterface(ClassInterfaceType.None)]
-    public class ELVENOCoordSysClass : IEFICoordSys, ELVENOCoordSys
+    public class EFICoordSysClass : IEFICoordSys, EFICoordSys
     {
         /// <summary>
         /// DispId 0x1f is 31; it must stay matched to the type library.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x1f)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOCoordSys Copie();
+        public virtual extern EFICoordSys Copie();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(1)]
         public virtual extern void setOrigine(double X, double Y, double Z);
         [MethodImpl(MethodImplOptions.InternalCall), DispId(2)]

@@ -8,7 +8,7 @@ namespace TelvaBex
     /// FHidden marks this class hidden from browsers of the type library; it is still creatable.
     /// </summary>
     [ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate | TypeLibTypeFlags.FHidden), Guid("16C0D439-186D-4835-BE66-BFE662745967"), ComImport]
-    public class ELVENOBezier3Class : IEFIBezier3, ELVENOBezier3
+    public class EFIBezier3Class : IEFIBezier3, EFIBezier3
     {
         /// <summary>
         /// Erreur and lmin are passed to the native approximation unchanged; the result comes back

@@ -1,12 +1,12 @@
 namespace TelvaBex
 {
     using System.Runtime.InteropServices;
-    // ELVENOAttGLSelectionClass
+    // EFIAttGLSelectionClass
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.TypeLibTypeAttribute((short)(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate))]
     [System.Runtime.InteropServices.GuidAttribute("67A42C5C-712D-4AC2-8C12-54C3A5B5B7AA")]
-    public class ELVENOAttGLSelectionClass : IEFIAttGLSelection, ELVENOAttGLSelection
+    public class EFIAttGLSelectionClass : IEFIAttGLSelection, EFIAttGLSelection
     {
         // Methodes
 [System.Runtime.InteropServices.DispIdAttribute(4)]

@@ -9,7 +9,7 @@ namespace TelvaBex
     /// than this class.
     /// </summary>
     [ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None), Guid("BFEF58D7-EE03-4F7C-B1CF-F20C0F5265EA")]
-    public class ELVENOCodageAttributClass : IEFICodageAttribut, ELVENOCodageAttribut, IEFIAttribut
+    public class EFICodageAttributClass : IEFICodageAttribut, EFICodageAttribut, IEFIAttribut
     {
         [MethodImpl(MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.Interface)]

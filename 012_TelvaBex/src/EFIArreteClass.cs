@@ -2,12 +2,12 @@ namespace TelvaBex
 {
     using System;
     using System.Runtime.InteropServices;
-    // ELVENOArreteClass
+    // EFIArreteClass
     [System.Runtime.InteropServices.GuidAttribute("0687088A-7131-4C9C-A8C1-8AD05BE4D70C")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute((short)(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate))]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComImportAttribute()]
-    public class ELVENOArreteClass : IEFIArrete, ELVENOArrete, IEFIAttributList
+    public class EFIArreteClass : IEFIArrete, EFIArrete, IEFIAttributList
     {
 /// <summary>
 /// Every member of this ComImport class is extern InternalCall, so the runtime routes calls to the
@@ -17,7 +17,7 @@ namespace TelvaBex
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern void ChangeType(int Type);
 /// <summary>
-/// This takes raw X, Y, Z doubles rather than a ELVENOPoint. The same applies to setFin.
+/// This takes raw X, Y, Z doubles rather than a EFIPoint. The same applies to setFin.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(8)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
@@ -26,16 +26,16 @@ namespace TelvaBex
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern void setFin(double X, double Y, double Z);
 /// <summary>
-/// The return value is an ELVENOArrete interface pointer, so callers receive it through that
+/// The return value is an EFIArrete interface pointer, so callers receive it through that
 /// interface, not this class.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(10)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern ELVENOArrete Copie();
+        public virtual extern EFIArrete Copie();
 [System.Runtime.InteropServices.DispIdAttribute(12)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern bool IsOn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern bool IsOn([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P);
 /// <summary>
 /// Both arguments are marshalled as IDispatch. The method returns nothing, so any output can only
 /// reach the caller through the objects passed in.
@@ -51,11 +51,11 @@ namespace TelvaBex
         public virtual extern void Insere([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.IDispatch)] object objet);
 [System.Runtime.InteropServices.DispIdAttribute(15)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern double getAngleSommet([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern double getAngleSommet([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P);
 [System.Runtime.InteropServices.DispIdAttribute(16)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern ELVENOVecteur getNormale();
+        public virtual extern EFIVecteur getNormale();
 /// <summary>
 /// V is a VARIANT. Whatever boxed value is passed is forwarded unchanged for the library to
 /// interpret.
@@ -70,7 +70,7 @@ namespace TelvaBex
 [System.Runtime.InteropServices.DispIdAttribute(19)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern ELVENOPoint Eval(double T, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object Tangente, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object DeriveSeconde);
+        public virtual extern EFIPoint Eval(double T, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object Tangente, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object DeriveSeconde);
 [System.Runtime.InteropServices.DispIdAttribute(20)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern double getLongueur();
@@ -79,7 +79,7 @@ namespace TelvaBex
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(21)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern void Rotate([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOVecteur Axe, double alpha, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object PAxe);
+        public virtual extern void Rotate([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIVecteur Axe, double alpha, [System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OptionalAttribute()] [System.Runtime.InteropServices.DefaultParameterValueAttribute(0)] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Struct)] object PAxe);
 /// <summary>
 /// Unlike the arc approximations, this takes no Erreur or lmin. The polyline is produced from the
 /// edge alone.
@@ -108,7 +108,7 @@ namespace TelvaBex
         public virtual extern void FacteurEchelle(double S);
 [System.Runtime.InteropServices.DispIdAttribute(27)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern double Parametre([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint P);
+        public virtual extern double Parametre([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint P);
 [System.Runtime.InteropServices.DispIdAttribute(28)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern bool IsValid();
@@ -125,7 +125,7 @@ namespace TelvaBex
 [System.Runtime.InteropServices.DispIdAttribute(31)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern ELVENOPoint PlusLoinDirection([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOVecteur Direction);
+        public virtual extern EFIPoint PlusLoinDirection([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIVecteur Direction);
 /// <summary>
 /// SegmenteTout takes a step Pas, while SegmenteTournage takes Erreur. The two doubles are not
 /// interchangeable even though both compile.
@@ -139,26 +139,26 @@ namespace TelvaBex
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
         public virtual extern EFIPLine SegmenteTournage(double Erreur);
 /// <summary>
-/// Arete is passed as an ELVENOArrete interface pointer and compared by the library, not by
+/// Arete is passed as an EFIArrete interface pointer and compared by the library, not by
 /// managed equality.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(35)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern bool IsSame([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOArrete Arete);
+        public virtual extern bool IsSame([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIArrete Arete);
 [System.Runtime.InteropServices.DispIdAttribute(36)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern void InsereParametre(double T);
 [System.Runtime.InteropServices.DispIdAttribute(37)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
-        public virtual extern ELVENOArrete Offset(double decalage);
+        public virtual extern EFIArrete Offset(double decalage);
 /// <summary>
 /// Because VN is ref, the library may replace the caller's variable. Pass a variable whose value
 /// may change, not a shared vector that must stay intact.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(38)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern bool IsPlane([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ref ELVENOVecteur VN);
+        public virtual extern bool IsPlane([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ref EFIVecteur VN);
 /// <summary>
 /// Plan is a VARIANT, and so is Mirror's plane argument. Their expected contents are checked only
 /// by the library.

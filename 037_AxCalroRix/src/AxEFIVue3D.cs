@@ -1,8 +1,5 @@
 // Windows Forms wrapper of the 3D view control (CLSID 60FAFD53-5C0F-431E-A214-4F622423B4E7), the
-// parent that AxELVENOVue3DEventMulticaster raises its events on. The generated sources name the
-// 2D wrapper and its multicaster with two prefixes (ELVENO and EFI); the second name is an alias.
-global using AxEFIVue2D = AxCalroRix.AxELVENOVue2D;
-global using AxELVENOVue2DEventMulticaster = AxCalroRix.AxEFIVue2DEventMulticaster;
+// parent that AxEFIVue3DEventMulticaster raises its events on.
 
 namespace AxCalroRix
 {
@@ -12,13 +9,13 @@ namespace AxCalroRix
     [DesignTimeVisible(true)]
     [DefaultEvent("MouseDownEvent")]
     [Clsid("{60fafd53-5c0f-431e-a214-4f622423b4e7}")]
-    public class AxELVENOVue3D : AxHost
+    public class AxEFIVue3D : AxHost
     {
         private CalroRix.IEFIVue3D ocx;
-        private AxELVENOVue3DEventMulticaster eventMulticaster;
+        private AxEFIVue3DEventMulticaster eventMulticaster;
         private ConnectionPointCookie cookie;
 
-        public AxELVENOVue3D()
+        public AxEFIVue3D()
             : base("60fafd53-5c0f-431e-a214-4f622423b4e7")
         {
         }
@@ -34,7 +31,7 @@ namespace AxCalroRix
         {
             try
             {
-                eventMulticaster = new AxELVENOVue3DEventMulticaster(this);
+                eventMulticaster = new AxEFIVue3DEventMulticaster(this);
                 cookie = new ConnectionPointCookie(this.ocx, eventMulticaster, typeof(CalroRix._IEFIVue3DEvents));
             }
             catch (System.Exception)

@@ -1,13 +1,13 @@
 namespace TelvaBex
 {
     using System.Runtime.InteropServices;
-    // ELVENOArcEllipseClass
+    // EFIArcEllipseClass
     [System.Runtime.InteropServices.GuidAttribute("C4296986-37E8-4142-99F6-B9325D491AE2")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.TypeLibTypeAttribute((short)(((short)(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate) 
                     | (short)(System.Runtime.InteropServices.TypeLibTypeFlags.FHidden))))]
-    public class ELVENOArcEllipseClass : IEFIArcEllipse, ELVENOArcEllipse
+    public class EFIArcEllipseClass : IEFIArcEllipse, EFIArcEllipse
     {
 /// <summary>
 /// Because of UnmanagedType.Struct, V travels as a VARIANT. Any boxed value compiles, and the
@@ -34,6 +34,6 @@ namespace TelvaBex
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(4)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
-        public virtual extern void InitArcEllipse2([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint Depart, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint Fin, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint Centre, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint Major, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ELVENOPoint Minor, double sens);
+        public virtual extern void InitArcEllipse2([System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint Depart, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint Fin, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint Centre, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint Major, [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] EFIPoint Minor, double sens);
     }
 }

@@ -9,7 +9,7 @@ namespace CalroRix
     /// interface. Both must match the registered component.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), Guid("60FAFD53-5C0F-431E-A214-4F622423B4E7"), ComSourceInterfaces("CalroRix._IEFIVue3DEvents\0\0"), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public partial class ELVENOVue3DClass : IEFIVue3D, ELVENOVue3D, _IEFIVue3DEvents_Event
+    public partial class EFIVue3DClass : IEFIVue3D, EFIVue3D, _IEFIVue3DEvents_Event
     {
         /// <summary>
         /// The suffixes p and m pair each view plane with its opposite direction. surplus is passed

@@ -8,18 +8,18 @@ namespace AxCalroRix
     /// implements.
     /// </summary>
     [ClassInterface(ClassInterfaceType.None)]
-    public class AxELVENOVue3DEventMulticaster : _IEFIVue3DEvents
+    public class AxEFIVue3DEventMulticaster : _IEFIVue3DEvents
     {
         /// <summary>
         /// Every event is raised on this control with the control itself as sender, never the
         /// multicaster.
         /// </summary>
-        private AxELVENOVue3D parent;
+        private AxEFIVue3D parent;
 
         /// <summary>
         /// Parent must not be null, or the first incoming event throws when it is raised.
         /// </summary>
-        public AxELVENOVue3DEventMulticaster(AxELVENOVue3D parent)
+        public AxEFIVue3DEventMulticaster(AxEFIVue3D parent)
         {
             this.parent = parent;
         }

@@ -8,18 +8,18 @@ namespace TelvaBex
     /// forwards to native code, so DispIds and marshalling attributes must match the type library.
     /// </summary>
     [ComImport, Guid("D3C3CC5F-E1A7-4037-B41B-A4F0593F1457"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None)]
-    public class ELVENOModeleGeomUtilClass : IEFIModeleGeomUtil, ELVENOModeleGeomUtil
+    public class EFIModeleGeomUtilClass : IEFIModeleGeomUtil, EFIModeleGeomUtil
     {
         // Methods
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(1)]
-        public virtual extern double SetELVENOModeleGeomTOL([In] double epsilon);
+        public virtual extern double SetEFIModeleGeomTOL([In] double epsilon);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(2)]
         public virtual extern int Clock();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(3)]
-        public virtual extern double GetELVENOModeleGeomTOL();
+        public virtual extern double GetEFIModeleGeomTOL();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(4)]
         public virtual extern int CheckMemory();

@@ -10,7 +10,7 @@ namespace CalroRix
     /// </summary>
     [ComImport, Guid("A603C9D1-AB21-4CAA-8663-547ECA993436")]
     [ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("CalroRix._IEFIVue2DEvents\0\0"), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-    public partial class ELVENOVue2DClass : IEFIVue2D, ELVENOVue2D, _IEFIVue2DEvents_Event
+    public partial class EFIVue2DClass : IEFIVue2D, EFIVue2D, _IEFIVue2DEvents_Event
     {
         /// <summary>
         /// Calls are bound by DispId, so each number has to match the native component's.

@@ -10,7 +10,7 @@ namespace TelvaBex
     /// library declares them, or calls reach the wrong member or pass mismatched arguments.
     /// </summary>
     [ComImport, Guid("E7E0F5B4-036D-428F-A2E8-19F350544240"), TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None)]
-    public class ELVENOMeshClass : IEFIMesh, ELVENOMesh
+    public class EFIMeshClass : IEFIMesh, EFIMesh
     {
         // Methods
         [MethodImpl(MethodImplOptions.InternalCall)]
@@ -54,7 +54,7 @@ namespace TelvaBex
         public virtual extern void MultMatrix([MarshalAs(UnmanagedType.Struct), In] object M);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(9)]
-        public virtual extern void Interference([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh Mesh2, [In] int Stop);
+        public virtual extern void Interference([MarshalAs(UnmanagedType.Interface), In] EFIMesh Mesh2, [In] int Stop);
         /// <summary>
         /// The returned interface gets its own runtime callable wrapper, separate from this
         /// instance. Releasing one wrapper does not release the other.
@@ -62,14 +62,14 @@ namespace TelvaBex
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(10)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOMesh Copie();
+        public virtual extern EFIMesh Copie();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(11)]
         public virtual extern void SaveTime([In, MarshalAs(UnmanagedType.BStr)] string fichier);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(12)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOMesh Offset([In] double Offset, [In] double Erreur);
+        public virtual extern EFIMesh Offset([In] double Offset, [In] double Erreur);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(13)]
         public virtual extern void ZoneRevolution([MarshalAs(UnmanagedType.IDispatch), In] object col);
@@ -87,7 +87,7 @@ namespace TelvaBex
         public virtual extern void ZoneProjection([In, MarshalAs(UnmanagedType.IDispatch)] object col);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x12)]
-        public virtual extern bool VolumeDeplaceOutil([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [In, MarshalAs(UnmanagedType.Interface)] ELVENOPoint PD, [In, MarshalAs(UnmanagedType.Interface)] ELVENOVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] ELVENOPoint PF, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeF, [In] double Erreur);
+        public virtual extern bool VolumeDeplaceOutil([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [In, MarshalAs(UnmanagedType.Interface)] EFIPoint PD, [In, MarshalAs(UnmanagedType.Interface)] EFIVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] EFIPoint PF, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeF, [In] double Erreur);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x13)]
         public virtual extern void Translate([MarshalAs(UnmanagedType.Struct), In] object T);
@@ -101,7 +101,7 @@ namespace TelvaBex
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x15)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOMesh Offset2([In] double Offset);
+        public virtual extern EFIMesh Offset2([In] double Offset);
         /// <summary>
         /// A ref object parameter passes a pointer to a VARIANT, so the caller must supply a
         /// variable rather than a value.
@@ -114,13 +114,13 @@ namespace TelvaBex
         public virtual extern void Retourne();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x1a)]
-        public virtual extern void AddMeshForDrawing([In, MarshalAs(UnmanagedType.Interface)] ELVENOMesh Mesh);
+        public virtual extern void AddMeshForDrawing([In, MarshalAs(UnmanagedType.Interface)] EFIMesh Mesh);
         /// <summary>
         /// A bool return is converted from VARIANT_BOOL, where any nonzero value reads as true.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x1b)]
-        public virtual extern bool VolumeDeplaceOutilTournage([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] ELVENOArrete AreteDeplacement, [In] double Erreur);
+        public virtual extern bool VolumeDeplaceOutilTournage([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] EFIArrete AreteDeplacement, [In] double Erreur);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x1d)]
         public virtual extern bool InitFromAutocad([In, MarshalAs(UnmanagedType.Struct)] object MeshData);
@@ -138,13 +138,13 @@ namespace TelvaBex
         public virtual extern void TestMesh([In] int TEST, [MarshalAs(UnmanagedType.Struct), In] ref object VData);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x22)]
-        public virtual extern bool VolumeDeplaceOutil2([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] ELVENOArrete AreteDeplacement, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] ELVENOVecteur AxeF, [In] double Erreur);
+        public virtual extern bool VolumeDeplaceOutil2([In, MarshalAs(UnmanagedType.Interface)] EFIPLine ProfilOutil, [MarshalAs(UnmanagedType.Interface), In] EFIArrete AreteDeplacement, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeD, [MarshalAs(UnmanagedType.Interface), In] EFIVecteur AxeF, [In] double Erreur);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x23)]
         public virtual extern void setTube([In] double Rmin, [In] double RMax, [In] double zmin, [In] double zmax);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x25)]
-        public virtual extern bool CreateBox([In, MarshalAs(UnmanagedType.Interface)] ELVENOBox box);
+        public virtual extern bool CreateBox([In, MarshalAs(UnmanagedType.Interface)] EFIBox box);
         /// <summary>
         /// PMeshData goes in by value as a VARIANT, while VData crosses by reference as a VARIANT
         /// pointer.
@@ -160,20 +160,20 @@ namespace TelvaBex
         public virtual extern void Load([MarshalAs(UnmanagedType.BStr), In] string filename);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x29)]
-        public virtual extern void BooleanDebug([In, MarshalAs(UnmanagedType.Interface)] ELVENOMesh pMesh2, [In] int Operation, [In, MarshalAs(UnmanagedType.IDispatch)] object pDispDebugControl);
+        public virtual extern void BooleanDebug([In, MarshalAs(UnmanagedType.Interface)] EFIMesh pMesh2, [In] int Operation, [In, MarshalAs(UnmanagedType.IDispatch)] object pDispDebugControl);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x2a)]
         public virtual extern void BooleanDebugCommunication([In] int Action, [MarshalAs(UnmanagedType.Struct)] ref object VData);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x2b)]
-        public virtual extern void FastAddMesh([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh MeshtoAdd);
+        public virtual extern void FastAddMesh([MarshalAs(UnmanagedType.Interface), In] EFIMesh MeshtoAdd);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x2c)]
         public virtual extern void LoadSWComponent([In, MarshalAs(UnmanagedType.IDispatch)] object pComponent2, [In] double CurveDistError, [In] double CurveAngError, [In] double FaceDistError, [In] double FaceAngError, [In] bool withMaterial, [MarshalAs(UnmanagedType.Struct), In] object XForm);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x2d)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOMesh OffsetDebug([In] double Offset, [In] double Erreur, [In, MarshalAs(UnmanagedType.IDispatch)] object pDispDebugControl);
+        public virtual extern EFIMesh OffsetDebug([In] double Offset, [In] double Erreur, [In, MarshalAs(UnmanagedType.IDispatch)] object pDispDebugControl);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x2e)]
         public virtual extern void OffsetDebugCommunication([In] int Action, [MarshalAs(UnmanagedType.Struct)] ref object VData);
@@ -189,7 +189,7 @@ namespace TelvaBex
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(50)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOBox getBox([In, MarshalAs(UnmanagedType.Struct)] object XForm);
+        public virtual extern EFIBox getBox([In, MarshalAs(UnmanagedType.Struct)] object XForm);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x36)]
         public virtual extern void LoadSWBodyForOffset2([In, MarshalAs(UnmanagedType.IDispatch)] object pPartDoc, [In, MarshalAs(UnmanagedType.IDispatch)] object pBody, [In] double Erreur, [In] double AngleErreur, [In] bool UseHighQuality);
@@ -209,7 +209,7 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x3b)]
-        public virtual extern bool DetectCollision([MarshalAs(UnmanagedType.Interface), In] ELVENOMesh pMesh2, [MarshalAs(UnmanagedType.Struct), In] object XForm1, [MarshalAs(UnmanagedType.Struct), In] object XForm2, [MarshalAs(UnmanagedType.Interface)] out ELVENOBox IntersectionBox);
+        public virtual extern bool DetectCollision([MarshalAs(UnmanagedType.Interface), In] EFIMesh pMesh2, [MarshalAs(UnmanagedType.Struct), In] object XForm1, [MarshalAs(UnmanagedType.Struct), In] object XForm2, [MarshalAs(UnmanagedType.Interface)] out EFIBox IntersectionBox);
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(60)]
         public virtual extern void Scale([In] double S);

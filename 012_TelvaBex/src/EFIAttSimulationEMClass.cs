@@ -9,7 +9,7 @@ namespace TelvaBex
     /// match the registered class. Members have no managed body and forward through the interface.
     /// </summary>
     [Guid("481366AF-6576-44B1-BF05-E05C0E739B46"), ComImport, TypeLibType(TypeLibTypeFlags.FCanCreate), ClassInterface(ClassInterfaceType.None)]
-    public class ELVENOAttSimulationEMClass : IEFIAttSimulationEM, ELVENOAttSimulationEM
+    public class EFIAttSimulationEMClass : IEFIAttSimulationEM, EFIAttSimulationEM
     {
         /// <summary>
         /// DispIds must match the type library; getters use 8 and 9 while the setters use 6 and 7,
@@ -17,10 +17,10 @@ namespace TelvaBex
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall), DispId(8)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOVecteur getTangenteDepart();
+        public virtual extern EFIVecteur getTangenteDepart();
         [MethodImpl(MethodImplOptions.InternalCall), DispId(9)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        public virtual extern ELVENOVecteur getTangenteFin();
+        public virtual extern EFIVecteur getTangenteFin();
         /// <summary>
         /// Stores the start tangent from three separate doubles rather than a vector object.
         /// </summary>

@@ -2,20 +2,20 @@ namespace TelvaBex
 {
     using System;
     using System.Runtime.InteropServices;
-    // ELVENOArcHeliceClass
+    // EFIArcHeliceClass
     [System.Runtime.InteropServices.GuidAttribute("8975F9E9-669E-4381-AA35-1956E99615B1")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.TypeLibTypeAttribute((short)(((short)(System.Runtime.InteropServices.TypeLibTypeFlags.FCanCreate) 
                     | (short)(System.Runtime.InteropServices.TypeLibTypeFlags.FHidden))))]
-    public class ELVENOArcHeliceClass : IEFIArcHelice, ELVENOArcHelice
+    public class EFIArcHeliceClass : IEFIArcHelice, EFIArcHelice
     {
         // Methodes
 [System.Runtime.InteropServices.DispIdAttribute(4)]
 [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         public virtual extern void setCentre(double X, double Y, double Z);
 /// <summary>
-/// setCentre and setNormale use DispIds 4 and 5 here, one higher than on ELVENOArcClass. DispIds
+/// setCentre and setNormale use DispIds 4 and 5 here, one higher than on EFIArcClass. DispIds
 /// cannot be copied between these wrappers.
 /// </summary>
 [System.Runtime.InteropServices.DispIdAttribute(5)]
