@@ -83,7 +83,7 @@ Public Class CreateReport
         '--- Bedingung abfragen
         Dim _alreadyAddin As Boolean = False
 
-        '--- #65267: Wenn nur die Zeichnungen in das Ziel kopiert werden soll, kann ohne die Module ausgegeben werden.
+        '--- Wenn nur die Zeichnungen in das Ziel kopiert werden soll, kann ohne die Module ausgegeben werden.
         If Me.CncPrograms = False Then
             '--- Hat die Variable den Wert FALSE und das Modul CAM ist aktiv, dann muss es deaktiviert werden.
             If _isAddInActive = True Then
