@@ -169,10 +169,7 @@ KANTE_RECHTS_ZUSCHNITT_DICKE
     End Property
 
 
-    ''' <summary>
-    ''' 0 is CreateBomTableEnum.Never.
-    ''' </summary>
-    Private _CreateBomTable As CreateBomTableEnum = 0
+    Private _CreateBomTable As CreateBomTableEnum = CreateBomTableEnum.Never
     <CategoryOrder("BomImport_Category_SolidWorks", CategoryPosition.Final)>
     <DisplayName("BomImport_CreateBomTable_DisplayName")>
     <Description("BomImport_CreateBomTable_Description")>
@@ -349,7 +346,7 @@ KANTE_RECHTS_ZUSCHNITT_DICKE
         End If
 
         Try
-            Dim tenth = options.StepPercent / 4
+            Dim quarter = options.StepPercent / 4
 
             RunGetOpenSwx(context, options)
 
