@@ -155,10 +155,10 @@ Public Class BomMerge
     Dim dtMetaDataMerged As DataTable = sql.Read("SELECT * FROM MetaData WHERE 1=0", False)
     Dim dtParentChildMerged = sql.Read("SELECT * FROM ParentChild WHERE 1=0", False)
 
-    ' Alias2 holds the names present in set 1, and Alias3 the names present in set 2.
-    Dim Alias2 As List(Of AliasElement) = AliasNames.Where(Function(itm) itm.Parameter1 > 0).ToList
-    Dim Alias3 As List(Of AliasElement) = AliasNames.Where(Function(itm) itm.Parameter2 > 0).ToList
-    Dim Alias4 As AliasElement = AliasNames.Where(Function(itm) itm.Name.Equals("DateitypSWX", StringComparison.OrdinalIgnoreCase)).FirstOrDefault
+    ' AliasNames1 holds the names present in set 1, and AliasNames2 the names present in set 2.
+    Dim AliasNames1 As List(Of AliasElement) = AliasNames.Where(Function(itm) itm.Parameter1 > 0).ToList
+    Dim AliasNames2 As List(Of AliasElement) = AliasNames.Where(Function(itm) itm.Parameter2 > 0).ToList
+    Dim AliasDateitypSwx As AliasElement = AliasNames.Where(Function(itm) itm.Name.Equals("DateitypSWX", StringComparison.OrdinalIgnoreCase)).FirstOrDefault
 
     ' Only DPSGUID and the alias-mapped attributes are taken from list 1; other columns stay
     ' null.
@@ -167,7 +167,7 @@ Public Class BomMerge
       rowNewMetaData("GUID") = dpstaskidmerged
       dtMetaDataMerged.Rows.Add(rowNewMetaData)
       rowNewMetaData("DPSGUID") = rowMetaData("DPSGUID")
-      For Each AliasMetaData In Alias2
+      For Each AliasMetaData In AliasNames1
         ' Attribute numbers have at least two digits. For example, merged number 3 and set 1
         ' position 7 give Attribute03 = Attribute07.
         rowNewMetaData(String.Format("Attribute{0}", AliasMetaData.Parameter.ToString("00"))) = rowMetaData(String.Format("Attribute{0}", AliasMetaData.Parameter1.ToString("00")))
@@ -220,7 +220,7 @@ Public Class BomMerge
             ' row's DateitypSWX value is the string "2", or otherwise when the matched row is
             ' already a child in list 1's structure. Top-level rows of list 1 get no list 2
             ' children unless the first condition holds.
-            If Not Alias4 Is Nothing AndAlso Alias4.Parameter2 > 0 AndAlso rowMetaData("Attribute" & Alias4.Parameter2.ToString("00")).Equals("2") OrElse
+            If Not AliasDateitypSwx Is Nothing AndAlso AliasDateitypSwx.Parameter2 > 0 AndAlso rowMetaData("Attribute" & AliasDateitypSwx.Parameter2.ToString("00")).Equals("2") OrElse
               Not IsRootRow(dtParentChild1, rowadd("DPSGUID")) Then
 
               Dim rowparentnew = dtParentChildMerged.NewRow
@@ -242,7 +242,7 @@ Public Class BomMerge
 
       '--- Set Eigenschaften
       For Each rowfound As DataRow In lRowFound
-        For Each AliasMetaData In Alias3
+        For Each AliasMetaData In AliasNames2
           ' List 1 values win. A list 2 value only fills an attribute that is null or empty.
           If String.IsNullOrEmpty(rowfound(String.Format("Attribute{0}", AliasMetaData.Parameter.ToString("00"))).ToString) Then
             rowfound(String.Format("Attribute{0}", AliasMetaData.Parameter.ToString("00"))) = rowMetaData(String.Format("Attribute{0}", AliasMetaData.Parameter2.ToString("00")))
