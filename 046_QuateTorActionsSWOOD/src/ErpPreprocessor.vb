@@ -118,7 +118,7 @@ Public Class ErpPreprocessor
     ' If several metadata rows match, the first one is used.
     Dim drMetaData = dvMetaData.Item(0).Row
 
-    ' Val gives 0 for non-numeric text, so such values fail the check at 142.
+    ' Val gives 0 for non-numeric text, so such values fail the check below.
     Dim dateiTyp As ModelType = CType(Val(drMetaData(erp.MetaData.DateitypSwx).ToString), ModelType)
     Dim bMenge = drMetaData(erp.MetaData.BMenge).ToString
     ' An empty or zero reference quantity becomes 1, because it is later used as a multiplier.
@@ -135,8 +135,8 @@ Public Class ErpPreprocessor
       Case "P" : bMengeVon = BMengeVonEnum.Position
       Case "PJP" : bMengeVon = BMengeVonEnum.ProjektUndPosition
     End Select
-    ' Position-type assemblies use only the project reference quantity, so the structure walk at
-    ' 182 is skipped for them.
+    ' Position-type assemblies use only the project reference quantity, so the structure walk
+    ' below is skipped for them.
     If (dateiTyp = ModelType.Assembly) AndAlso (stk = StuecklistentypEnum.Position) Then
       bMengeVon = BMengeVonEnum.Projekt
     End If
@@ -147,7 +147,7 @@ Public Class ErpPreprocessor
     Dim konfiguration = drMetaData(erp.MetaData.Konfiguration).ToString
     Dim dpsGuid = drMetaData(col.DpsGuid).ToString
     drMetaData(col.Datum) = Now.ToString
-    If (dateiTyp < 1) OrElse (dateiTyp > 2) Then
+    If (dateiTyp < ModelType.Part) OrElse (dateiTyp > ModelType.Assembly) Then
       Throw New ApplicationException(String.Format("Dateityp SOLIDWORKS ({0}) ist nicht 1 oder 2", erp.MetaData.DateitypSwx))
     End If
 
@@ -242,8 +242,8 @@ Public Class ErpPreprocessor
         dtMetaData.Rows.Add(drNewMetaData)
 
         If PartLines Then
-          ' Only rows filled by the join at 158 have PosNrTmp set. This excludes the new project
-          ' row and guarantees the metadata lookup at 245 finds a row.
+          ' Only rows filled by the join above have PosNrTmp set. This excludes the new project
+          ' row and guarantees the metadata lookup below finds a row.
           dvParentChild.RowFilter = String.Format("{0} IS NOT NULL", col.PosNrTmp)
           Dim dvChildren = New DataView(dtParentChild)
           For Each rowView As DataRowView In dvParentChild
@@ -416,7 +416,7 @@ Public Class ErpPreprocessor
 
       'Positionen ermitteln
       Dim pNr As String
-      ' Position-type documents already received their output positions in the loop at 356.
+      ' Position-type documents already received their output positions in the loop above.
       If ((dateiTyp = ModelType.Part) OrElse (dateiTyp = ModelType.Assembly)) AndAlso (stk <> StuecklistentypEnum.Position) Then
         Dim posNr As String = dr.Item(col.PosNrTmp).ToString
         Dim posNrDat As String = dr.Item(col.PosNrDatTmp).ToString
