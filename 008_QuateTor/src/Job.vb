@@ -507,7 +507,7 @@ Namespace QuateTor
                 End If
 
                 'setze alle Variablen auf nothing
-                DirectCast(RunContext.Variable.List, Dictionary(Of String, Object)).Clear()
+                RunContext.Variable.List.Clear()
 
                 Dim listVariables As New Dictionary(Of String, Object)(StringComparer.CurrentCultureIgnoreCase)
                 RaiseEvent JobList(Me, New JobListEventArgs(listVariables))
@@ -517,7 +517,7 @@ Namespace QuateTor
                     Next
                 End If
 
-                For Each varName In UsedVariables.Where(Function(v) Not DirectCast(RunContext.Variable.List, Dictionary(Of String, Object)).Keys.Contains(v, StringComparer.OrdinalIgnoreCase)).OrderBy(Function(v) v)
+                For Each varName In UsedVariables.Where(Function(v) Not RunContext.Variable.List.Keys.Contains(v, StringComparer.OrdinalIgnoreCase)).OrderBy(Function(v) v)
                     'alle die Job benötigt, die noch nicht da sind 
                     RunContext.Variable.Set(varName, Nothing)
                 Next

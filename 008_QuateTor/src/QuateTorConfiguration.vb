@@ -162,12 +162,12 @@ Public Class QuateTorConfiguration
     End Sub
 
     Private Shared Sub SetFileAccess(ByVal [file] As String)
-        Dim s = New IO.FileInfo([file])
-        Dim rules = s.GetAccessControl()
+        Dim fileInfo = New IO.FileInfo([file])
+        Dim rules = fileInfo.GetAccessControl()
         Dim authenticatedUsers = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
 
         rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(authenticatedUsers, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
-        s.SetAccessControl(rules)
+        fileInfo.SetAccessControl(rules)
     End Sub
 End Class
 End Namespace

@@ -249,12 +249,12 @@ Public Class QuateTorSettings
     End Property
 
     Private Shared Sub SetFileAccess(ByVal [file] As String)
-        Dim s = New IO.FileInfo([file])
-        Dim rules = s.GetAccessControl()
+        Dim fileInfo = New IO.FileInfo([file])
+        Dim rules = fileInfo.GetAccessControl()
         Dim authenticatedUsers = New Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.AuthenticatedUserSid, Nothing)
 
         rules.AddAccessRule(New Security.AccessControl.FileSystemAccessRule(authenticatedUsers, Security.AccessControl.FileSystemRights.FullControl, Security.AccessControl.AccessControlType.Allow))
-        s.SetAccessControl(rules)
+        fileInfo.SetAccessControl(rules)
     End Sub
 
 
@@ -269,9 +269,9 @@ Public Class QuateTorSettings
         Public Shared Function Encrypt(ByVal stringToEncrypt As String, ByVal key As String) As String
             Aes.Key = Md5Hash(key)
             Aes.Mode = Security.Cryptography.CipherMode.ECB
-            Dim DESEncrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
+            Dim encryptor As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
             Dim Buffer As Byte() = Encoding.UTF8.GetBytes(stringToEncrypt)
-            Return Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            Return Convert.ToBase64String(encryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
         End Function
 
         Public Shared Function Decrypt(ByVal encryptedString As String, ByVal key As String) As String
@@ -279,9 +279,9 @@ Public Class QuateTorSettings
                 Aes.Key = Md5Hash(key)
                 Aes.Mode = Security.Cryptography.CipherMode.ECB
 
-                Dim DESDecrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
+                Dim decryptor As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
                 Dim Buffer As Byte() = Convert.FromBase64String(encryptedString)
-                Return Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+                Return Encoding.UTF8.GetString(decryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Catch
                 Return String.Empty
             End Try
