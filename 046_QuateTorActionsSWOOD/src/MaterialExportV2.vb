@@ -78,12 +78,12 @@ Public Class MaterialExportV2
 
         ' The importer is looked up in a SWOOD folder beside the executing assembly, after the XML
         ' has been written.
-        Dim ExportHelperName = IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "SWOOD", CImportHelperName)
-        If IO.File.Exists(ExportHelperName) Then
+        Dim ExportHelperPath = IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "SWOOD", CImportHelperName)
+        If IO.File.Exists(ExportHelperPath) Then
             context.Log(IRunContext.LogLevel.Info, $"Write XML data into SWOOD with {CImportHelperName}")
 
             Using swoodHelper As New Process
-            Dim swoodHelperInfo = New ProcessStartInfo(ExportHelperName, """" & xmlFile & """ " & "0")
+            Dim swoodHelperInfo = New ProcessStartInfo(ExportHelperPath, """" & xmlFile & """ " & "0")
             With swoodHelperInfo
                 .WindowStyle = ProcessWindowStyle.Hidden
                 .RedirectStandardOutput = True
@@ -108,7 +108,7 @@ Public Class MaterialExportV2
             context.Log(IRunContext.LogLevel.Success, My.Resources.Language.MaterialExport_SuccessMessage)
             End Using
         Else
-            Throw New ApplicationException(String.Format(My.Resources.Language.MaterialExport_Msg_ExeNotFound, ExportHelperName))
+            Throw New ApplicationException(String.Format(My.Resources.Language.MaterialExport_Msg_ExeNotFound, ExportHelperPath))
         End If
         Finally
             IO.File.Delete(xmlFile)

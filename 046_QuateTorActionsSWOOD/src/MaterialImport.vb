@@ -44,7 +44,7 @@ Required()>
 
     Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
 
-        Dim datasource2 As Dictionary(Of String, Object) = Nothing
+        Dim datasourceValues As Dictionary(Of String, Object) = Nothing
         ' Datasource holds the name of a run variable, not the connection data. An empty name
         ' fails before any lookup.
         If (String.IsNullOrEmpty(Datasource)) Then
@@ -55,19 +55,19 @@ Required()>
         ' covers a missing variable, a value that is not a Dictionary(Of String, Object), and
         ' one rejected by CheckDatasource.
         Try
-            datasource2 = CType(context.Variable.Get(Datasource), Dictionary(Of String, Object))
-            If (datasource2 Is Nothing OrElse Not SqlUtil.CheckDatasource(datasource2)) Then
+            datasourceValues = CType(context.Variable.Get(Datasource), Dictionary(Of String, Object))
+            If (datasourceValues Is Nothing OrElse Not SqlUtil.CheckDatasource(datasourceValues)) Then
                 Throw new ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoDatasourceInVariable, Datasource))
             End If
         Catch ex As Exception
             Throw new ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoDatasourceInVariable, Datasource))
         End Try
 
-        Dim DpsTaskId2 As String
+        Dim resolvedTaskId As String
         ' The task id may contain variable references, so it is checked only after resolving.
-        DpsTaskId2 = context.Variable.Resolve(Me.DpsTaskId)
+        resolvedTaskId = context.Variable.Resolve(Me.DpsTaskId)
 
-        If (String.IsNullOrEmpty(DpsTaskId2)) Then
+        If (String.IsNullOrEmpty(resolvedTaskId)) Then
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDpsTaksId)
         End If
 
@@ -133,7 +133,7 @@ Required()>
         Dim utils As XmlUtils
         utils = New XmlUtils()
         ' swoodMetaDataSets is Nothing when no alias names were given.
-        XmlUtils.Import(datasource2, DpsTaskId2, context, xmlFile, swoodMetaDataSets)
+        XmlUtils.Import(datasourceValues, resolvedTaskId, context, xmlFile, swoodMetaDataSets)
         Finally
             File.Delete(xmlFile)
             File.Delete(tmpFile)
