@@ -235,8 +235,7 @@ Public Class OsdPost
         Dim dpsGuidParent = mdpc.pc("DPSGUIDChild").ToString
         ' Matches on the MetaData row type and row type id under this row's DPSGUIDChild. When
         ' several rows match, only the first is used.
-        Dim mdpcSub = (From item In mdpcList Where item.md(osd.MetaData.Zeilentyp.Field).ToString.Equals(typeOsd.Zeilentyp, StringComparison.OrdinalIgnoreCase) AndAlso item.md(osd.MetaData.ZeilentypId.Field).ToString.Equals(typeOsd.ZeilentypId, StringComparison.OrdinalIgnoreCase) AndAlso item.pc("DPSGUIDParent").ToString.Equals(dpsGuidParent) Select item).FirstOrDefault
-        Return mdpcSub
+        Return (From item In mdpcList Where item.md(osd.MetaData.Zeilentyp.Field).ToString.Equals(typeOsd.Zeilentyp, StringComparison.OrdinalIgnoreCase) AndAlso item.md(osd.MetaData.ZeilentypId.Field).ToString.Equals(typeOsd.ZeilentypId, StringComparison.OrdinalIgnoreCase) AndAlso item.pc("DPSGUIDParent").ToString.Equals(dpsGuidParent) Select item).FirstOrDefault
     End Function
 
     ''' <summary>
@@ -436,8 +435,7 @@ Public Class OsdPost
     End Sub
 
     Private Function GetRowByDpsGuid(ByVal mdpcList As List(Of ERP.StdXml.MetaDataParentChild), ByVal dpsGuid As String) As Object
-        Dim mdpc = (From item In mdpcList Where item.md("DPSGUID").ToString.Equals(dpsGuid, StringComparison.OrdinalIgnoreCase)).FirstOrDefault
-        Return mdpc
+        Return (From item In mdpcList Where item.md("DPSGUID").ToString.Equals(dpsGuid, StringComparison.OrdinalIgnoreCase)).FirstOrDefault
     End Function
 
     ''' <summary>

@@ -481,9 +481,7 @@ Partial Friend MustInherit Class StdXml2
     ''' name returns Nothing, which Data and GetValue treat as unmapped.
     ''' </summary>
     Public Function TableLink(name As String) As IXmlTableLinkItem2 Implements IStdXml2.TableLink
-        Dim tlItem As XmlTableLinkItem2 = _tableLinkItems.Where(Function(itm) itm.Name.Equals(name, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault
-
-        Return tlItem
+        Return _tableLinkItems.Where(Function(itm) itm.Name.Equals(name, StringComparison.InvariantCultureIgnoreCase)).FirstOrDefault
     End Function
 
     Friend Shared Function ReadNodeAttribute(node As XmlElement, attributeName As String, Optional defaultValue As String = "") As String
