@@ -233,9 +233,8 @@ namespace DirectoryWatcher {
             }
             catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
-                DirectoryWatcher.Logger.Error(exception, exception.ToString());
-                throw exception;
+                DirectoryWatcher.Logger.Error(ex, ex.ToString());
+                throw ex;
             }
         }
 
@@ -270,8 +269,7 @@ namespace DirectoryWatcher {
             }
             catch (ArgumentException ex) {
                 ProjectData.SetProjectError(ex);
-                ArgumentException argumentException = ex;
-                DirectoryWatcher.Logger.Error<ArgumentException>(argumentException.ToString(), argumentException);
+                DirectoryWatcher.Logger.Error<ArgumentException>(ex.ToString(), ex);
                 this.ReanimateFileSystemWatcher();
                 ProjectData.ClearProjectError();
             }
@@ -281,17 +279,17 @@ namespace DirectoryWatcher {
             List<object> jobParameter = this.CreateJobParameter(e.FullPath);
             // ChangeType's name is parsed into the local enum; this relies on the matching member
             // names and values above.
-            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)((int)(Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()))), jobParameter);
+            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()), jobParameter);
         }
 
         private void _fileSystemWatcher_Created(object sender, System.IO.FileSystemEventArgs e) {
             List<object> jobParameter = this.CreateJobParameter(e.FullPath);
-            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)((int)(Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()))), jobParameter);
+            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()), jobParameter);
         }
 
         private void _fileSystemWatcher_Deleted(object sender, System.IO.FileSystemEventArgs e) {
             List<object> jobParameter = this.CreateJobParameter(e.FullPath);
-            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)((int)(Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()))), jobParameter);
+            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()), jobParameter);
         }
 
         private void _fileSystemWatcher_Disposed(object sender, EventArgs e) {
@@ -314,7 +312,7 @@ namespace DirectoryWatcher {
             // For real renames the old full path is appended as the fifth job parameter.
             List<object> additionalParameter = new List<object> { e.OldFullPath };
             List<object> jobParameter = this.CreateJobParameter(e.FullPath, additionalParameter);
-            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)((int)(Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()))), jobParameter);
+            this.ExecuteEvent(e.FullPath, (DirectoryWatcherTypes)Enum.Parse(typeof(DirectoryWatcherTypes), e.ChangeType.ToString()), jobParameter);
         }
 
         /// <summary>
@@ -362,8 +360,7 @@ namespace DirectoryWatcher {
             }
             catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
-                DirectoryWatcher.Logger.Error(exception, exception.ToString());
+                DirectoryWatcher.Logger.Error(ex, ex.ToString());
                 this.ReanimateTimer();
                 ProjectData.ClearProjectError();
             }
@@ -508,8 +505,7 @@ namespace DirectoryWatcher {
             }
             catch (Exception ex) {
                 ProjectData.SetProjectError(ex);
-                Exception exception = ex;
-                DirectoryWatcher.Logger.Error(exception, exception.ToString());
+                DirectoryWatcher.Logger.Error(ex, ex.ToString());
                 ProjectData.ClearProjectError();
             }
         }
@@ -605,14 +601,13 @@ namespace DirectoryWatcher {
                 if (loadedJob != null && !loadedJob.HasNotLoadedActions()) {
                     DirectoryWatcher.Logger.Debug("Jobparameter - Start --------------------------------------");
                     foreach (object obj in parameter)
-                        DirectoryWatcher.Logger.Debug(RuntimeHelpers.GetObjectValue(obj).ToString());
+                        DirectoryWatcher.Logger.Debug(obj.ToString());
                     DirectoryWatcher.Logger.Debug("Jobparameter - End --------------------------------------");
                     try {
                         loadedJob.LogFileId = loadedJob.GetNewLogFileId("");
                         loadedJob.Trigger = trigger;
-                        QuateTor.Interop.Job runJob = loadedJob;
-                        ((List<object>)runJob.Parameter).AddRange(parameter);
-                        QuateTor.Interop.Job.JobRunResult jobRunResult = runJob.Run();
+                        loadedJob.Parameter.AddRange(parameter);
+                        QuateTor.Interop.Job.JobRunResult jobRunResult = loadedJob.Run();
                         // A run error is rethrown to reach the shared log-and-return-false path.
                         if (jobRunResult.Error != null)
                             throw jobRunResult.Error;
@@ -620,8 +615,7 @@ namespace DirectoryWatcher {
                     }
                     catch (Exception ex) {
                         ProjectData.SetProjectError(ex);
-                        Exception exception = ex;
-                        DirectoryWatcher.Logger.Error(exception, exception.ToString());
+                        DirectoryWatcher.Logger.Error(ex, ex.ToString());
                         ProjectData.ClearProjectError();
                         return false;
                     }
