@@ -57,7 +57,7 @@ Public Class clsEPDM_File_CheckPath
 	''' </summary>
 	Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
 		Dim Vault As EdmVault5
-		Dim strTmp As String
+		Dim strPath As String
 		Dim lngFileID As Long
 		Dim lngFolderID As Long
 
@@ -70,7 +70,7 @@ Public Class clsEPDM_File_CheckPath
 
 
 			' Path is used only when the file ID is 0.
-			strTmp = context.Variable.Resolve(Me.Path)
+			strPath = context.Variable.Resolve(Me.Path)
 			Dim strFileID As String = context.Variable.Resolve(Me.FileID)
 			Dim strFolderID As String = context.Variable.Resolve(Me.FolderID)
 			lngFileID = If(String.IsNullOrEmpty(strFileID), 0, CLng(strFileID))
@@ -81,9 +81,9 @@ Public Class clsEPDM_File_CheckPath
 
 				' Both IDs are taken from Path here, so a folder ID given with a zero file ID is
 				' overwritten.
-				GetIDsFromPath(strTmp, Vault, lngFileID, lngFolderID)
+				GetIDsFromPath(strPath, Vault, lngFileID, lngFolderID)
 				Dim edmFile5 As IEdmFile5 = Vault.GetObject(EdmObjectType.EdmObject_File, lngFileID)
-				strTmp = edmFile5.GetLocalPath(lngFolderID)
+				strPath = edmFile5.GetLocalPath(lngFolderID)
 
 			Else
 
@@ -96,15 +96,15 @@ Public Class clsEPDM_File_CheckPath
 					Dim FolderPosition As IEdmPos5 = edmFile5.GetFirstFolderPosition
 					Dim myFolder = edmFile5.GetNextFolder(FolderPosition)
 
-					strTmp = edmFile5.GetLocalPath(myFolder.ID)
+					strPath = edmFile5.GetLocalPath(myFolder.ID)
 				Else
 					Dim edmFile5 As IEdmFile5 = Vault.GetObject(EdmObjectType.EdmObject_File, lngFileID)
-					strTmp = edmFile5.GetLocalPath(lngFolderID)
+					strPath = edmFile5.GetLocalPath(lngFolderID)
 				End If
 			End If
 
 			' OutputPath names the job variable that receives the path.
-			context.Variable.Set(Me.OutputPath, strTmp)
+			context.Variable.Set(Me.OutputPath, strPath)
 
 		Catch ex As Exception
 			Throw New System.ApplicationException(ex.Message)

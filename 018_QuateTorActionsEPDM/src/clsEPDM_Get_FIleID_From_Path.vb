@@ -28,10 +28,10 @@ Public Class clsEPDM_Get_FIleID_From_Path
             ' Only the path is resolved; msID is the name of the output variable and is used
             ' exactly as entered.
             Dim Path As String = context.Variable.Resolve(msPath)
-            Dim FolderID As IEdmFolder5 = Nothing
+            Dim Folder As IEdmFolder5 = Nothing
             ' A path that does not resolve to a vault file yields Nothing, which is reported
             ' as a non-vault folder.
-            File = vault.GetFileFromPath(Path, FolderID)
+            File = vault.GetFileFromPath(Path, Folder)
             If File Is Nothing Then
                 Throw New ApplicationException(My.Resources.Language.TOOL_GET_ID_FROM_FILEPATH_MESSAGE_NON_EPDM_FOLDER)
             Else

@@ -151,8 +151,8 @@ Public Class clsEPDM_Get_LocalFileCopy
     Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
         ' Both start at 0. They are passed to GetIDsFromPath and afterwards logged and used as
         ' the file ID and folder ID.
-        Dim tmpLong As Long = 0
-        Dim tmpLongFolder As Long = 0
+        Dim fileID As Long = 0
+        Dim folderID As Long = 0
 
         Try
             Dim vault As EdmVault5
@@ -162,15 +162,15 @@ Public Class clsEPDM_Get_LocalFileCopy
             vault = CType(context.Variable.Get(Me.EPDM), EdmVault5)
             If vault Is Nothing Then Throw New ApplicationException(My.Resources.Language.Global_Msg_EPDMObjectError)
 
-            basFunction.GetIDsFromPath(context.Variable.Resolve(Me.Path), vault, tmpLong, tmpLongFolder)
+            basFunction.GetIDsFromPath(context.Variable.Resolve(Me.Path), vault, fileID, folderID)
 
-            context.Log(QuateTor.Interfaces.IRunContext.LogLevel.Information, "File ID: " + tmpLong.ToString)
-            context.Log(QuateTor.Interfaces.IRunContext.LogLevel.Information, "Folder ID: " + tmpLongFolder.ToString)
+            context.Log(QuateTor.Interfaces.IRunContext.LogLevel.Information, "File ID: " + fileID.ToString)
+            context.Log(QuateTor.Interfaces.IRunContext.LogLevel.Information, "Folder ID: " + folderID.ToString)
 
             ' Any error from GetObject, such as an ID that matches no file, is reported as an
             ' invalid file path instead of the API message.
             Try
-                File = vault.GetObject(EdmObjectType.EdmObject_File, tmpLong)
+                File = vault.GetObject(EdmObjectType.EdmObject_File, fileID)
             Catch ex As Exception
                 Throw New ApplicationException(My.Resources.Language.Global_Msg_InvalidFilePath)
             End Try
@@ -179,15 +179,15 @@ Public Class clsEPDM_Get_LocalFileCopy
             If Not (File Is Nothing) Then
                 Dim FilVers As Long = context.Variable.Resolve(Me.Version)
                 ' The three calls fetch the chosen version into the folder given by
-                ' tmpLongFolder. They differ only in the flag value passed last.
+                ' folderID. They differ only in the flag value passed last.
                 If context.Variable.Resolve(Me.WithReferences) Then
                     If context.Variable.Resolve(Me.AsBuild) Then
-                        File.GetFileCopy(0, FilVers, tmpLongFolder, 5)
+                        File.GetFileCopy(0, FilVers, folderID, 5)
                     Else
-                        File.GetFileCopy(0, FilVers, tmpLongFolder, 21)
+                        File.GetFileCopy(0, FilVers, folderID, 21)
                     End If
                 Else
-                    File.GetFileCopy(0, FilVers, tmpLongFolder, 1)
+                    File.GetFileCopy(0, FilVers, folderID, 1)
                 End If
 
                 ' With an empty target folder the step ends after the vault fetch, and nothing
@@ -206,9 +206,9 @@ Public Class clsEPDM_Get_LocalFileCopy
                         End If
                     End If
 
-                    ' File.Copy below reads from CheckOut.FoundPath, so the local copy fetched
+                    ' File.Copy below reads from referenceTree.FoundPath, so the local copy fetched
                     ' above has to exist before the tree is read.
-                    Dim CheckOut = File.GetReferenceTree(tmpLongFolder, FilVers)
+                    Dim referenceTree = File.GetReferenceTree(folderID, FilVers)
 
                     ' Target paths are built by plain concatenation. For example, "C:\Out"
                     ' becomes "C:\Out\", and a file named "A.dat" then lands at
@@ -218,18 +218,18 @@ Public Class clsEPDM_Get_LocalFileCopy
                     End If
                     ' With overwriting off, an existing target file makes File.Copy throw,
                     ' which ends the step before any references are copied.
-                    System.IO.File.Copy(CheckOut.FoundPath, strTarget & CheckOut.File.Name, OverwriteFiles)
+                    System.IO.File.Copy(referenceTree.FoundPath, strTarget & referenceTree.File.Name, OverwriteFiles)
                     If removeProtection = True Then
                         ' This clears read-only only on the top-level file. Referenced files
                         ' are handled by CopyTreeToTargetFolder.
-                        Dim objFileIO As IO.FileInfo = New IO.FileInfo(strTarget & CheckOut.File.Name)
+                        Dim objFileIO As IO.FileInfo = New IO.FileInfo(strTarget & referenceTree.File.Name)
                         objFileIO.IsReadOnly = False
                     End If
 
                     ' The referenced files are copied to the target only when references are
                     ' enabled.
                     If context.Variable.Resolve(Me.WithReferences) Then
-                        basFunction.CopyTreeToTargetFolder(CheckOut, strTarget, OverwriteTargetFiles, removeProtection)
+                        basFunction.CopyTreeToTargetFolder(referenceTree, strTarget, OverwriteTargetFiles, removeProtection)
                     End If
 
                 End If

@@ -74,14 +74,14 @@ Public Class clsEPDM_Get_Serialnumber
             SNG.GetSerialNumberNames(arrGenerators)
 
             ' The resolved value is the name of a generator, not a number.
-            Dim Number As String = context.Variable.Resolve(Me.Serialnumbergenerator)
+            Dim GeneratorName As String = context.Variable.Resolve(Me.Serialnumbergenerator)
             ' The exact name must match, since Contains on a string array is case-sensitive.
             ' Checking first makes a mistyped name fail with a clear message rather than an
             ' API error.
-            If Not (arrGenerators.Contains(Number)) Then Throw New ApplicationException(My.Resources.Language.TOOL_GET_SERIALNUMBER_FROM_NUMBERGENERATOR_SERNO_NOT_EXISTING)
+            If Not (arrGenerators.Contains(GeneratorName)) Then Throw New ApplicationException(My.Resources.Language.TOOL_GET_SERIALNUMBER_FROM_NUMBERGENERATOR_SERNO_NOT_EXISTING)
             ' Each call draws a number from the generator, so running the step twice uses up
             ' two numbers.
-            Dim ResultNumber As String = SNG.GenerateSerNo(Number, 0, "0", 0, 0, 0, 0)
+            Dim ResultNumber As String = SNG.GenerateSerNo(GeneratorName, 0, "0", 0, 0, 0, 0)
             ' Serialnumber holds the name of the output variable that receives the generated
             ' number.
             context.Variable.Set(Me.Serialnumber, ResultNumber)

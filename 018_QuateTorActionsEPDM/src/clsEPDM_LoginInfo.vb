@@ -124,22 +124,22 @@ Public Class clsEPDM_LoginInfo
             ' GetUser.
             Dim MyName As String = context.Variable.Resolve(Me.Name)
             ' The cast to IEdmUser10 gives access to the members read below.
-            Dim EPDMName As IEdmUser10 = CType(UserMgr.GetUser(MyName), IEdmUser10)
+            Dim EPDMUser As IEdmUser10 = CType(UserMgr.GetUser(MyName), IEdmUser10)
             ' An unknown user leaves all outputs unset and does not fail the step.
-            If Not EPDMName Is Nothing Then
+            If Not EPDMUser Is Nothing Then
                 ' Each output is written only when its variable name is set, so any of the
                 ' four outputs can be left blank and skipped.
                 If Not String.IsNullOrEmpty(Me.FullName) Then
-                    context.Variable.Set(Me.FullName, EPDMName.FullName)
+                    context.Variable.Set(Me.FullName, EPDMUser.FullName)
                 End If
                 If Not String.IsNullOrEmpty(Me.Initials) Then
-                    context.Variable.Set(Me.Initials, EPDMName.Initials)
+                    context.Variable.Set(Me.Initials, EPDMUser.Initials)
                 End If
                 If Not String.IsNullOrEmpty(Me.UserData) Then
-                    context.Variable.Set(Me.UserData, EPDMName.UserData)
+                    context.Variable.Set(Me.UserData, EPDMUser.UserData)
                 End If
                 If Not String.IsNullOrEmpty(Me.Email) Then
-                    context.Variable.Set(Me.Email, EPDMName.Email)
+                    context.Variable.Set(Me.Email, EPDMUser.Email)
                 End If
             End If
 

@@ -107,8 +107,8 @@ Public Class clsEPDM_Variable_Write
             ' config_name is kept.
             Dim cfg As IEdmStrLst5 = ThisFile.GetConfigurations()
             Dim errors As EdmBatchError2() = Nothing
-            Dim IVariable As IEdmVariableMgr5 = EPDMObj.CreateUtility(EdmUtility.EdmUtil_VariableMgr)
-            Dim ThisVariable As IEdmVariable5 = IVariable.GetVariable(variable_name)
+            Dim VariableMgr As IEdmVariableMgr5 = EPDMObj.CreateUtility(EdmUtility.EdmUtil_VariableMgr)
+            Dim ThisVariable As IEdmVariable5 = VariableMgr.GetVariable(variable_name)
             If ThisVariable Is Nothing Then Throw New ApplicationException("Variable not found: " & variable_name)
 
             ' The batch call with flag 1 and an empty configuration name runs only when all
