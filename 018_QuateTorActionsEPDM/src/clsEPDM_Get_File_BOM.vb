@@ -58,8 +58,8 @@ Public Class clsEPDM_Get_File_BOM
 	Public Property ID As String = String.Empty
 
 	''' <summary>
-	''' Passed unchanged to GetView and GetComputedBOM. The version that GetIDsFromPath puts
-	''' into lngVersion is never used for the BOM.
+	''' Passed unchanged to GetView and GetComputedBOM. The folder ID that GetIDsFromPath puts
+	''' into lngFolderID is never used for the BOM.
 	''' </summary>
 	<CategoryOrder("Global_Category_Input", 1)>
 	<DisplayName("FILE_GET_BOM_VERSION_TITLE")>
@@ -133,7 +133,7 @@ Public Class clsEPDM_Get_File_BOM
 		Dim strFilepath As String
 		Dim strConfiguration As String
 		Dim strLayout As String
-		Dim lngVersion As Long
+		Dim lngFolderID As Long
 		Dim ex1 As Exception
 
 		Try
@@ -164,9 +164,9 @@ Public Class clsEPDM_Get_File_BOM
 				Throw New ApplicationException(My.Resources.Language.Global_Msg_EPDMObjectError)
 			End If
 
-			lngVersion = 0
+			lngFolderID = 0
 			' The already resolved path is passed through Resolve again before the ID lookup.
-			basFunction.GetIDsFromPath(context.Variable.Resolve(strFilepath), VaultApp, FileID, lngVersion)
+			basFunction.GetIDsFromPath(context.Variable.Resolve(strFilepath), VaultApp, FileID, lngFolderID)
 
 			Try
 				' Any GetObject failure is reported as an invalid file path, whatever its real

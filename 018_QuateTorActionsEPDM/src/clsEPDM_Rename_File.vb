@@ -54,12 +54,12 @@ Public Class clsEPDM_Rename_File
 	Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
 
 		Dim VaultApplication As EdmVault5
-		Dim ParentFolderID As Long = 0
+		Dim CurrentFileID As Long = 0
 		Dim CurrentFolderID As Long = 0
-		Dim CurrentFileId As IEdmFile6
+		Dim CurrentFile As IEdmFile6
 		Dim strFilenameOrDescription As String
 		Dim strFilepath As String
-		Dim blnRenameSucceeded As Boolean
+		Dim blnRenameNeeded As Boolean
 		Dim strTargetFolderPath As String
 		Dim NewFolderID As Long
 		Dim NewFileID As Long
@@ -132,8 +132,8 @@ Public Class clsEPDM_Rename_File
 
 			' True when a rename is to be done: the name is non-empty and differs from the
 			' current one, ignoring case.
-			blnRenameSucceeded = Not String.IsNullOrEmpty(strNewFilename) AndAlso Not strNewFilename.Equals(strActualFilename, StringComparison.OrdinalIgnoreCase)
-			Dim blnMoveSucceeded As Boolean = Not String.IsNullOrEmpty(NewFolderPath) AndAlso Not NewFolderPath.TrimEnd("\"c).Equals(strActualFolderPath.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)
+			blnRenameNeeded = Not String.IsNullOrEmpty(strNewFilename) AndAlso Not strNewFilename.Equals(strActualFilename, StringComparison.OrdinalIgnoreCase)
+			Dim blnMoveNeeded As Boolean = Not String.IsNullOrEmpty(NewFolderPath) AndAlso Not NewFolderPath.TrimEnd("\"c).Equals(strActualFolderPath.TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)
 
 			' The name is sanitized after the rename decision, so that decision uses the
 			' unsanitized name. For example, "A*B" becomes "A_B".
@@ -141,26 +141,26 @@ Public Class clsEPDM_Rename_File
 
 			' The first output is used as the file ID and the second as its folder ID in the
 			' steps below.
-			If Not basFunction.GetIDsFromPath(strFilepath, VaultApplication, ParentFolderID, CurrentFolderID) Then
+			If Not basFunction.GetIDsFromPath(strFilepath, VaultApplication, CurrentFileID, CurrentFolderID) Then
 				Throw New ApplicationException(My.Resources.Language.FILE_ADD_MESSAGE_TARGETFOLDER_MISSING)
 			End If
 
-			CurrentFileId = VaultApplication.GetObject(EdmObjectType.EdmObject_File, ParentFolderID)
+			CurrentFile = VaultApplication.GetObject(EdmObjectType.EdmObject_File, CurrentFileID)
 
 			' The rename happens before the move, so the move acts on the already renamed
 			' file.
-			If blnRenameSucceeded Then
-				CurrentFileId.Rename(0, strNewFilename & Path.GetExtension(CurrentFileId.Name), True)
+			If blnRenameNeeded Then
+				CurrentFile.Rename(0, strNewFilename & Path.GetExtension(CurrentFile.Name), True)
 			End If
-			If blnMoveSucceeded Then
+			If blnMoveNeeded Then
 				If Not basFunction.GetIDsFromPath(NewFolderPath, VaultApplication, NewFileID, NewFolderID) Then
 					Throw New ApplicationException(My.Resources.Language.FILE_ADD_MESSAGE_TARGETFOLDER_MISSING)
 				End If
-				CurrentFileId.Move(0, CurrentFolderID, NewFolderID, 0)
+				CurrentFile.Move(0, CurrentFolderID, NewFolderID, 0)
 				' The returned path is the file's local path in the folder it ends up in.
-				strTargetFolderPath = CurrentFileId.GetLocalPath(NewFolderID)
+				strTargetFolderPath = CurrentFile.GetLocalPath(NewFolderID)
 			Else
-				strTargetFolderPath = CurrentFileId.GetLocalPath(CurrentFolderID)
+				strTargetFolderPath = CurrentFile.GetLocalPath(CurrentFolderID)
 			End If
 
 			context.Log(IRunContext.LogLevel.Info, String.Format("{0}: {1} = {2}", My.Resources.Language.FILE_RENAME_TITLE, My.Resources.Language.FILE_RENAME_NEWFILENAME_TITLE, strTargetFolderPath))
