@@ -219,9 +219,9 @@ namespace DirectoryWatcher {
                 }
                 // Service names match case-insensitively; only the first match is used, and no
                 // match aborts construction.
-                IEnumerable<WatcherService> source = serviceConfiguration.Services.Where(ws => serviceName.Equals(ws.Name, StringComparison.OrdinalIgnoreCase));
-                if (source.Count() > 0) {
-                    this._config = source.First();
+                IEnumerable<WatcherService> matchingServices = serviceConfiguration.Services.Where(ws => serviceName.Equals(ws.Name, StringComparison.OrdinalIgnoreCase));
+                if (matchingServices.Count() > 0) {
+                    this._config = matchingServices.First();
                 }
                 else
                     throw new ArgumentException();
@@ -374,13 +374,13 @@ namespace DirectoryWatcher {
                 searchOption = SearchOption.AllDirectories;
             else
                 searchOption = SearchOption.TopDirectoryOnly;
-            List<string> stringList = new List<string>();
+            List<string> filePaths = new List<string>();
             // The file list is a snapshot; files deleted meanwhile are logged and skipped, and
             // locked files are retried every 500 ms with no upper limit.
-            stringList.AddRange(System.IO.Directory.GetFiles(dirPath, "*.*", searchOption));
-            long count = stringList.Count;
+            filePaths.AddRange(System.IO.Directory.GetFiles(dirPath, "*.*", searchOption));
+            long count = filePaths.Count;
             for (long index = 1; index <= count; index = checked(index + 1)) {
-                string filePath = stringList[checked((int)(index - 1L))];
+                string filePath = filePaths[checked((int)(index - 1L))];
                 int iterationCount = 0;
                 while (true) {
                     if (!File.Exists(filePath)) {
@@ -468,8 +468,8 @@ namespace DirectoryWatcher {
                 DirectoryWatcher.Logger.Debug("Type: " + type.ToString());
                 if (parameter != null) {
                     string logParameter = "";
-                    int num = checked(parameter.Count - 1);
-                    for (int Index = 0; Index <= num; Index = checked(Index + 1))
+                    int lastIndex = checked(parameter.Count - 1);
+                    for (int Index = 0; Index <= lastIndex; Index = checked(Index + 1))
                         logParameter = logParameter + Index.ToString() + ": \"" + parameter[Index].ToString() + "\"  ";
                     DirectoryWatcher.Logger.Debug("Parameter: " + logParameter);
                 }
