@@ -175,9 +175,9 @@ Public Class ViewBoxInfo : Implements IAction
     ' is written.
     If Not String.IsNullOrEmpty(ClassAreaGuid) AndAlso Not String.IsNullOrEmpty(LinkAreaGuid) Then
       Dim classGuidLocale As String = context.Variable.Resolve(ClassAreaGuid)
-      Dim classAreaGuidLocale As String = context.Variable.Resolve(LinkAreaGuid)
+      Dim linkAreaGuidLocale As String = context.Variable.Resolve(LinkAreaGuid)
 
-      If Not String.IsNullOrEmpty(classGuidLocale) AndAlso Not String.IsNullOrEmpty(classAreaGuidLocale) Then
+      If Not String.IsNullOrEmpty(classGuidLocale) AndAlso Not String.IsNullOrEmpty(linkAreaGuidLocale) Then
         Dim classLocale As Global.ViewBox.Class = Global.ViewBox.ClassList.GetClassByGuid(classGuidLocale)
 
         If classLocale Is Nothing Then
@@ -186,12 +186,12 @@ Public Class ViewBoxInfo : Implements IAction
 
         ' The area ID is matched ignoring case, so a differently cased ID still finds its linked
         ' class.
-        Dim connectedClassLocale As Global.ViewBox.ConnectedClass = classLocale.ConnectedClasses.Find(Function(cc) cc.Guid.Equals(classAreaGuidLocale, StringComparison.OrdinalIgnoreCase))
+        Dim connectedClassLocale As Global.ViewBox.ConnectedClass = classLocale.ConnectedClasses.Find(Function(cc) cc.Guid.Equals(linkAreaGuidLocale, StringComparison.OrdinalIgnoreCase))
 
         If connectedClassLocale Is Nothing Then
           ' The same not-found message is used for a missing linked area, filled with the area
           ' ID instead of the class ID.
-          Throw New ApplicationException(String.Format(My.Resources.Language.ViewBoxInfo_Run_NoClassFound, classAreaGuidLocale))
+          Throw New ApplicationException(String.Format(My.Resources.Language.ViewBoxInfo_Run_NoClassFound, linkAreaGuidLocale))
         End If
 
         If Not String.IsNullOrEmpty(ConnectedClassName) Then
