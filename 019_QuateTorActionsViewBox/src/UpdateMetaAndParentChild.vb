@@ -314,11 +314,11 @@ Public Class UpdateMetaAndParentChild
             End If
         Next
 
-        ' dvSource and dvDestinationMulti both view dtSource. dvDestinationCopy tracks
+        ' dvSource and dvSourceMulti both view dtSource. dvDestinationCopy tracks
         ' destination rows not yet matched.
         Using dvSource As DataView = New DataView(dtSource)
             Using dvDestinationCopy As DataView = New DataView(dtDestinationCopy)
-                Using dvDestinationMulti As DataView = New DataView(dtSource)
+                Using dvSourceMulti As DataView = New DataView(dtSource)
                     Using dvDestination As DataView = New DataView(dtDestination)
 
                         ' toevoegen en wijzigen
@@ -336,16 +336,16 @@ Public Class UpdateMetaAndParentChild
 
                                 ' alle parent/childs in de setten (destination)
                                 Dim parentChildFilter = String.Format("DPSGUID_1='{0}' AND DPSGUID_2='{1}' ", SqlText(dpsguid_1), SqlText(dpsguid_2))
-                                dvDestinationMulti.RowFilter = parentChildFilter
+                                dvSourceMulti.RowFilter = parentChildFilter
                                 dvDestination.RowFilter = parentChildFilter
                                 ' These are the source rows for this parent/child pair.
-                                Dim rowsSource = dvDestinationMulti.Cast(Of Object)().Select(Function(drv) CType(drv, DataRowView)).Select(Function(drv) drv.Row).ToList()
+                                Dim rowsSource = dvSourceMulti.Cast(Of Object)().Select(Function(drv) CType(drv, DataRowView)).Select(Function(drv) drv.Row).ToList()
 
                                 ' If either side has more than one row for the pair, the pair
                                 ' is replaced wholesale. Example: 2 source rows and 1
                                 ' destination row delete that row and add 2 new rows with new
                                 ' GUIDs.
-                                If dvDestinationMulti.Count > 1 OrElse dvDestination.Count > 1 Then
+                                If dvSourceMulti.Count > 1 OrElse dvDestination.Count > 1 Then
                                     ' meervoudige parent/child, eerst wissen, daarna toevoegen
                                     RowsDeleteParentChild(dtDestination, New ParentChild() {New ParentChild(dpsguid_1, dpsguid_2)}.ToList())
                                     RowsAddParentChild(dtDestination, rowsSource, cc.Guid, sDpsSource, colsSame)
