@@ -329,7 +329,7 @@ Public Class OsdPreprocessor
         ' same date.
         rowMetadata.Item(colDef.Datum) = Date.Now.ToString
 
-        If CInt(swxModelType) < 1 OrElse CInt(swxModelType) > 2 Then Throw New ApplicationException(String.Format("Dateityp SOLIDWORKS ({0}) ist nicht 1 oder 2", osd.MetaData.DateitypSwx))
+        If swxModelType < ModelType.Part OrElse swxModelType > ModelType.Assembly Then Throw New ApplicationException(String.Format("Dateityp SOLIDWORKS ({0}) ist nicht 1 oder 2", osd.MetaData.DateitypSwx))
 
         ' The temporary columns exist only in the in-memory table for the calculation below.
         dtParentChild.Columns.Add(colDef.PosNrTmp, GetType(String))
@@ -692,9 +692,9 @@ Public Class OsdPreprocessor
                 ' row itself included. For example, a project BMenge of 2 with path BMenge values
                 ' 3 and 1 gives 6.
                 If (bMengeVon And BMengeVonEnum.Position) > 0 Then
-                    Dim parentRow As List(Of DataRow) = GetStructureRows(row, dtParentChild, colDef)
-                    For Each childRow As DataRow In parentRow
-                        If IsNumeric(childRow(colDef.BMengeTmp).ToString) Then quantity = quantity * CLng(childRow(colDef.BMengeTmp).ToString)
+                    Dim structureRows As List(Of DataRow) = GetStructureRows(row, dtParentChild, colDef)
+                    For Each structureRow As DataRow In structureRows
+                        If IsNumeric(structureRow(colDef.BMengeTmp).ToString) Then quantity = quantity * CLng(structureRow(colDef.BMengeTmp).ToString)
                     Next
                 End If
 

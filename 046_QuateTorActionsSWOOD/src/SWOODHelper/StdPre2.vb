@@ -247,7 +247,7 @@ Namespace SWOODHelper
 			End If
 
 			' Es wird nur ein Bauteil oder eine Baugruppe unterstützt
-			If CType(modelTypeSwx, Integer) < 1 OrElse CType(modelTypeSwx, Integer) > 2 Then
+			If modelTypeSwx < ModelType.Part OrElse modelTypeSwx > ModelType.Assembly Then
 				Throw New ApplicationException(String.Format("Dateityp SOLIDWORKS ({0}) ist nicht 1 oder 2", xmlConfig.Documents.DateitypSWX.Field))
 			End If
 
