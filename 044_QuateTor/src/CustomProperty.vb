@@ -140,16 +140,16 @@ Public Class CustomProperty
 
     Public ReadOnly Property Category As String
         Get
-            Dim tab As String = _category
-            Dim t As String = ""
+            Dim text As String = _category
+            Dim tabs As String = ""
             ' Leading tabs are split off so only the rest is translated. Example: two tabs +
             ' "General" gives two tabs + the translated text, and the grid still sorts on the tab
             ' prefix.
-            Do While tab.StartsWith(vbTab)
-                t &= vbTab
-                tab = tab.Substring(1)
+            Do While text.StartsWith(vbTab)
+                tabs &= vbTab
+                text = text.Substring(1)
             Loop
-            Return t & CustomPropertyGrid.GetString(tab)
+            Return tabs & CustomPropertyGrid.GetString(text)
         End Get
     End Property
 

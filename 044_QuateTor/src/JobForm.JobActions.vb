@@ -116,7 +116,7 @@ Partial Public Class JobForm
                 ' inserted, which gives the same order.
                 If index + 1 = Me.ActiveJob.ActionItems.Count Then index = -1
             End If
-            Dim LastAddedItem As ActionItem = Nothing
+            Dim firstAddedItem As ActionItem = Nothing
             Try
                 Me._stopSelectionChanged = True
                 ' For a bulk paste, the tree is unbound and row numbering is switched off. Both
@@ -133,8 +133,8 @@ Partial Public Class JobForm
                             Me.ActiveJob.ActionItems.Add(actionItem)
                             ' This keeps the first inserted item, which is the one selected after
                             ' the paste.
-                            If LastAddedItem Is Nothing Then
-                                LastAddedItem = Me.ActiveJob.ActionItems.Last
+                            If firstAddedItem Is Nothing Then
+                                firstAddedItem = Me.ActiveJob.ActionItems.Last
                             End If
                         Else
                             ' The index is incremented before each insert. The pasted items then
@@ -142,8 +142,8 @@ Partial Public Class JobForm
                             ' selected at 3 gives 4, 5, 6.
                             index += 1
                             Me.ActiveJob.ActionItems.Insert(index, actionItem)
-                            If LastAddedItem Is Nothing Then
-                                LastAddedItem = Me.ActiveJob.ActionItems(index)
+                            If firstAddedItem Is Nothing Then
+                                firstAddedItem = Me.ActiveJob.ActionItems(index)
                             End If
                         End If
                     Next
@@ -164,7 +164,7 @@ Partial Public Class JobForm
             End Try
             Me.JobSaveEnabled = True
 
-            Dim n As Node = Me.FindNodeInTree(Me.atJob, LastAddedItem)
+            Dim n As Node = Me.FindNodeInTree(Me.atJob, firstAddedItem)
             If n IsNot Nothing Then
                 Me.atJob.SelectNode(n, eTreeAction.Code)
             End If
@@ -376,9 +376,9 @@ Partial Public Class JobForm
         Dim list = QuateTorSettings.VariableGetList()
         Dim staticNames = From v In list Where v.Static Select v.Key
         For Each n As String In staticNames
-            Dim i As Object = ActiveJob.RunContext.Variable.Get(n)
-            If i IsNot Nothing Then
-                QuateTorSettings.Variable(n) = i.ToString
+            Dim value As Object = ActiveJob.RunContext.Variable.Get(n)
+            If value IsNot Nothing Then
+                QuateTorSettings.Variable(n) = value.ToString
             Else
                 QuateTorSettings.Variable(n) = ""
             End If

@@ -174,8 +174,8 @@ Partial Public Class JobForm
         ' calls from code do not overwrite the saved Expanded flag.
         Select Case e.Action
             Case eTreeAction.Keyboard, eTreeAction.Mouse
-                Dim nodeOutlook As ActionItem = TryCast(e.Node.DataKey, ActionItem)
-                If nodeOutlook IsNot Nothing Then nodeOutlook.Expanded = False
+                Dim actionItem As ActionItem = TryCast(e.Node.DataKey, ActionItem)
+                If actionItem IsNot Nothing Then actionItem.Expanded = False
                 Exit Select
         End Select
     End Sub
@@ -191,8 +191,8 @@ Partial Public Class JobForm
         ' collapse.
         Select Case e.Action
             Case eTreeAction.Keyboard, eTreeAction.Mouse
-                Dim nodeOutlook As ActionItem = TryCast(e.Node.DataKey, ActionItem)
-                If nodeOutlook IsNot Nothing Then nodeOutlook.Expanded = True
+                Dim actionItem As ActionItem = TryCast(e.Node.DataKey, ActionItem)
+                If actionItem IsNot Nothing Then actionItem.Expanded = True
                 Exit Select
         End Select
     End Sub

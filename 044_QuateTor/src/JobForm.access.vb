@@ -114,7 +114,7 @@ Partial Public Class JobForm
                                         ' a case-insensitive one compares the lowercased display
                                         ' text. Either way the lowercased display text is stored
                                         ' with the match.
-                                        Dim A As String = CStr(IIf(_Casesensitive, CStr(value), CStr(valueDisplay)))
+                                        Dim A As String = CStr(IIf(_Casesensitive, value, valueDisplay))
                                         Dim B As String = CStr(IIf(_Casesensitive, _text, _text.ToLower))
                                         If A Like B Then
                                             If _found Is Nothing Then _found = New FoundElement

@@ -367,7 +367,7 @@ Friend Class SyntaxEditorConverter
             If s Is Nothing Then s = String.Empty
 
             Dim _syntaxeditortype As SyntaxEditorAttribute.SyntaxType
-            Dim _syntaxeditortyp As SyntaxEditorAttribute.IoType
+            Dim _syntaxeditorio As SyntaxEditorAttribute.IoType
             Try
                 currentJob = cc.Job()
                 If String.IsNullOrEmpty(currentJob.JobFile) = False Then
@@ -378,7 +378,7 @@ Friend Class SyntaxEditorConverter
                 s_title = cc.Item(cc.IndexOf(propertyname)).FileDialogTitle
 
                 _syntaxeditortype = cc.Item(cc.IndexOf(propertyname)).SyntaxEditorSyntax
-                _syntaxeditortyp = cc.Item(cc.IndexOf(propertyname)).SyntaxEditorIo
+                _syntaxeditorio = cc.Item(cc.IndexOf(propertyname)).SyntaxEditorIo
 
                 _title = cc.Item(cc.IndexOf(propertyname)).Title
 
@@ -431,7 +431,7 @@ Friend Class SyntaxEditorConverter
 
             ' Only a property that is exactly Variable falls back to its DisplayName for the
             ' title.
-            If _syntaxeditortyp = SyntaxEditorAttribute.IoType.Variable AndAlso
+            If _syntaxeditorio = SyntaxEditorAttribute.IoType.Variable AndAlso
                     String.IsNullOrEmpty(_title) Then
                 _title = cc.Item(cc.IndexOf(propertyname)).DisplayName
             End If
@@ -475,7 +475,7 @@ Friend Class SyntaxEditorConverter
             End Try
 
 
-            If (_syntaxeditortyp And SyntaxEditorAttribute.IoType.File) > 0 AndAlso 'Datei
+            If (_syntaxeditorio And SyntaxEditorAttribute.IoType.File) > 0 AndAlso 'Datei
                 String.IsNullOrEmpty(s) = False Then 'und nichtleer
 
                 If b_file_exists OrElse
@@ -556,7 +556,7 @@ Friend Class SyntaxEditorConverter
                 s_text = s
             End If
 
-            Dim sw As New EditorWindow(_syntaxeditortype, _syntaxeditortyp, _title, s_text, s_variables,
+            Dim sw As New EditorWindow(_syntaxeditortype, _syntaxeditorio, _title, s_text, s_variables,
                                        s_filename, s_title, s_filter, s_path, False)
 
             Dim frm As Form = Nothing
@@ -575,8 +575,8 @@ Friend Class SyntaxEditorConverter
                 ' The value holds the text itself when the property is not file-backed, or when it
                 ' allows Variable and the editor returned no file. Otherwise the text goes to a
                 ' file and the value holds its path.
-                If ((_syntaxeditortyp And SyntaxEditorAttribute.IoType.File) = 0) OrElse
-                     (String.IsNullOrEmpty(sw.File) AndAlso (_syntaxeditortyp And SyntaxEditorAttribute.IoType.Variable) > 0) Then
+                If ((_syntaxeditorio And SyntaxEditorAttribute.IoType.File) = 0) OrElse
+                     (String.IsNullOrEmpty(sw.File) AndAlso (_syntaxeditorio And SyntaxEditorAttribute.IoType.Variable) > 0) Then
 
                     value = sw.EditedText
                 Else
@@ -584,7 +584,7 @@ Friend Class SyntaxEditorConverter
                     ' Only a property that is exactly File, with no file from the editor, asks for
                     ' a save location. File combined with Variable was handled above.
                     If String.IsNullOrEmpty(sw.File) AndAlso
-                       (_syntaxeditortyp = SyntaxEditorAttribute.IoType.File) Then
+                       (_syntaxeditorio = SyntaxEditorAttribute.IoType.File) Then
 
                         'ask for a file to save
 

@@ -120,11 +120,11 @@ Class YesNoTypeConverter
     End Function
 
     Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As StandardValuesCollection
-        Dim temp(1) As Boolean
-        temp(0) = True
-        temp(1) = False
+        Dim values(1) As Boolean
+        values(0) = True
+        values(1) = False
         ' True comes first, so the dropdown lists yes before no.
-        Return New StandardValuesCollection(temp)
+        Return New StandardValuesCollection(values)
     End Function
 End Class
 
