@@ -166,8 +166,7 @@ Public Class QuateTorMdi
          Dim fileEnumerator = My.Settings.LastFiles.GetEnumerator
 
          While fileEnumerator.MoveNext
-            Dim FS As String = fileEnumerator.Current
-            _lastFiles.Add(FS)
+            _lastFiles.Add(fileEnumerator.Current)
          End While
       End If
 
