@@ -89,7 +89,7 @@ Class CustomPropertyGrid
             Next
         End Sub
 
-        Default Public Property Proper(index As Integer) As CustomProperty
+        Default Public Property Item(index As Integer) As CustomProperty
             Get
                 Return DirectCast(List(index), CustomProperty)
             End Get
