@@ -43,12 +43,12 @@ Public Class PrintPreparations
         '設定
         GetOutputFormatForEchPage(printDocument)    'Zeitbedarf ca. 1ms pro Seite
         'Ausgabe
-        For Each ou As IPrintDocument.PrintDocumentPage In printDocument.Pages
+        For Each docPage As IPrintDocument.PrintDocumentPage In printDocument.Pages
             ' Formats are assigned to all selected pages before any page is printed, so a
             ' failing page stops the job before output starts. Page is compared with the page
             ' number as text, and an empty Page prints every page.
-            If String.IsNullOrEmpty(Page) OrElse ou.Page.ToString = Page Then
-                printDocument.PrintPage(ou)
+            If String.IsNullOrEmpty(Page) OrElse docPage.Page.ToString = Page Then
+                printDocument.PrintPage(docPage)
             End If
         Next
         ' Failures surface as exceptions, so this never returns False.

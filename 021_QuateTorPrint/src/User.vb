@@ -86,12 +86,12 @@ Public Class User
 
         Public Overrides Function GetStandardValues(context As ITypeDescriptorContext) As TypeConverter.StandardValuesCollection
             Dim myList As New List(Of String)
-            Dim counts = (TryCast(context.Instance.instance, User))._groups
+            Dim groups = (TryCast(context.Instance.instance, User))._groups
             ' The leading empty entry lets the editor pick no group, which the setter turns
             ' into Nothing.
             myList.Add("")
-            If Not counts Is Nothing Then
-                myList.AddRange(From group As Group In counts Select group.Name)
+            If Not groups Is Nothing Then
+                myList.AddRange(From group As Group In groups Select group.Name)
             End If
             Return New TypeConverter.StandardValuesCollection(myList)
         End Function
