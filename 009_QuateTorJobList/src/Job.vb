@@ -99,7 +99,7 @@ Public Class Job
 				Dim tbl = JobListSettings.Datasource.Read("SELECT * FROM JobList_Files WHERE 1=0", True)
 				If tbl IsNot Nothing Then
 					'add parameters
-					Dim cols = (From col As DataColumn In CType(tbl.Columns, System.Collections.IEnumerable) Where Not DataSourceJobList.NotVisibleTableColumns.Contains(col.ColumnName, StringComparer.OrdinalIgnoreCase)).Select(Function(col) col.ColumnName).ToList
+					Dim cols = (From col As DataColumn In tbl.Columns Where Not DataSourceJobList.NotVisibleTableColumns.Contains(col.ColumnName, StringComparer.OrdinalIgnoreCase)).Select(Function(col) col.ColumnName).ToList
 
 					RefreshParameters(cols)
 					' Set only after a successful read, so a failed read (Nothing) is retried

@@ -401,8 +401,7 @@ Public Class JobList
 
             'Set columns of joblist
             For Each col In rowJobList.Table.Columns.Cast(Of DataColumn)() _
-                                              .Where(Function(c) Not DataSourceJobList.FixedTableColumns.Contains(c.ColumnName, StringComparer.OrdinalIgnoreCase)) _
-                                              .[Select](Function(c) CType(c, DataColumn))
+                                              .Where(Function(c) Not DataSourceJobList.FixedTableColumns.Contains(c.ColumnName, StringComparer.OrdinalIgnoreCase))
                 Dim paras = job.Parameters.Where(Function(para) para.Name.Equals(col.ColumnName, StringComparison.OrdinalIgnoreCase))
                 If paras.Count > 0 Then
                     If paras.First.ControlType = Parameter.ControlTypeEnum.Label_is_filled_with_Textboxvalue AndAlso Not String.IsNullOrEmpty(paras.First.ControlTypeAddition) Then
@@ -427,7 +426,6 @@ Public Class JobList
 
         'Set grid
         For Each colName In rowGrid.Table.Columns.Cast(Of DataColumn)() _
-                                                 .[Select](Function(col) CType(col, DataColumn)) _
                                                  .Where(Function(col) col.ColumnName.StartsWith(JobList.CColumnInternParameterAlias)) _
                                                  .[Select](Function(col) col.ColumnName)
             Dim [alias] As String = Right(colName, Len(colName) - JobList.CColumnInternParameterAlias.Length)
@@ -497,7 +495,7 @@ Public Class JobList
             Return False
         End If
 
-        For Each para As Parameter In job.Parameters.Where(Function(p) p.ExportOrder > 0).[Select](Function(p) p).OrderBy(Function(p) p.ExportOrder)
+        For Each para As Parameter In job.Parameters.Where(Function(p) p.ExportOrder > 0).OrderBy(Function(p) p.ExportOrder)
             Dim P_Value As Object = rowDb(para.Name)
             If (P_Value Is Nothing OrElse IsDBNull(P_Value)) Or String.IsNullOrEmpty(P_Value.ToString) Then
                 JOB_PARAMETER &= "<::>"
@@ -628,7 +626,6 @@ Public Class JobList
 
         'Set columns
         For Each colName In rowGrid.Table.Columns.Cast(Of DataColumn)() _
-                                                 .[Select](Function(col) CType(col, DataColumn)) _
                                                  .[Select](Function(col) col.ColumnName)
             If colName.StartsWith(JobList.CColumnInternParameterAlias) Then
                 Dim [alias] As String = Right(colName, Len(colName) - JobList.CColumnInternParameterAlias.Length)
