@@ -632,8 +632,6 @@ Public Class PrintPdf
             System.Drawing.Printing.PrinterSettings.InstalledPrinters _
                 .Cast(Of Object)() _
                 .Select(Function(printers) CStr(printers)) _
-                .Select(Function(printers) printers _
-                ) _
                 .ToList()
 
     End Sub
