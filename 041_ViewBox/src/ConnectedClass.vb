@@ -417,7 +417,7 @@ Public Class ConnectedClass
         For Each col As Column In Me.Columns.List
             ' A column is listed if it is visible, or if its Editable value is nonzero. A Hidden
             ' column is never listed.
-            If (col.Visible AndAlso col.Editable <> Column.EditableEnum.Hidden) OrElse (col.Editable <> 0 AndAlso col.Editable <> Column.EditableEnum.Hidden) Then
+            If (col.Visible AndAlso col.Editable <> Column.EditableEnum.Hidden) OrElse (col.Editable <> Column.EditableEnum.No AndAlso col.Editable <> Column.EditableEnum.Hidden) Then
                 Dim row = ds.Rows.Add
                 row.Item("DisplayName") = IIf(col.AliasName.Length > 0, col.AliasName, col.Name)
                 row.Item("Column") = col
@@ -576,9 +576,8 @@ Public Class ConnectedClass
         Dim Result As New List(Of ConnectedClass.DataConnection)
         Dim ds As DataTable
         ds = ViewBoxSettings.Datasource().Read(sql, True)
-        Dim DhDS_FROM_SQL As DataTable = ds
-        If DhDS_FROM_SQL IsNot Nothing Then
-            For Each DhDSRow In DhDS_FROM_SQL.Rows
+        If ds IsNot Nothing Then
+            For Each DhDSRow In ds.Rows
                 ' Inverted when the current object is not on side 1 of the record, that is, when
                 ' GUID_1 is not this area's class or DPSGUID_1 is not the given object. Both
                 ' checks ignore case.
@@ -622,9 +621,8 @@ Public Class ConnectedClass
         Dim Result As New List(Of ConnectedClass.DataConnection)
         Dim ds As DataTable
         ds = ViewBoxSettings.Datasource().Read(sql, True)
-        Dim DhDS_FROM_SQL As DataTable = ds
-        If DhDS_FROM_SQL IsNot Nothing Then
-            For Each DhDSRow In DhDS_FROM_SQL.Rows
+        If ds IsNot Nothing Then
+            For Each DhDSRow In ds.Rows
                 Dim bInvertGuids = Not (DhDSRow.Item("GUID_1").ToString.Equals(_classAreaGuid, StringComparison.OrdinalIgnoreCase) And DhDSRow.Item("DPSGUID_1").ToString.Equals(classAreaSolrotiaGuid, StringComparison.OrdinalIgnoreCase))
                 Dim item As New ConnectedClass.DataConnection
                 item.ConnectedGuid = CStr(DhDSRow.Item("GUID"))

@@ -391,7 +391,7 @@ Public Class [Class]
         For Each col As Column In columnList
             ' A column is shown when it is visible and not Hidden, or when it is invisible but has
             ' a non-zero Editable value other than Hidden.
-            If (col.Visible AndAlso col.Editable <> Column.EditableEnum.Hidden) OrElse (col.Editable <> 0 AndAlso col.Editable <> Column.EditableEnum.Hidden) Then
+            If (col.Visible AndAlso col.Editable <> Column.EditableEnum.Hidden) OrElse (col.Editable <> Column.EditableEnum.No AndAlso col.Editable <> Column.EditableEnum.Hidden) Then
                 Dim dr As DataRow = dt.Rows.Add()
                 dr("DisplayName") = If(col.AliasName.Length > 0, col.AliasName, col.Name)
                 dr("Column") = col

@@ -908,7 +908,7 @@ Friend Class XmlUtils
                         info.Info = info.Info Or PropertyInfoEnum.List
                         info.List = CType(customAttributes(i), ListAttribute).Values
                         If value IsNot Nothing Then
-                            info.ListIndex = CType(info.List.IndexOf(Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture)), Integer) + 1
+                            info.ListIndex = info.List.IndexOf(Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture)) + 1
                         End If
                 End Select
             Next
