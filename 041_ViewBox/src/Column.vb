@@ -168,12 +168,12 @@ Public Class Columns
                     _cache.Order = 9999 + fields.IndexOf(ff)
                 End If
 
-                Dim _l As List(Of Column)
+                Dim matchingColumns As List(Of Column)
                 ' Only the first column per name is kept, which is the same one Find returned.
-                _l = List.FindAll(Function(col) col.Name.Equals(ff.Name, StringComparison.OrdinalIgnoreCase) And col.Attribute = 0)
-                If _l.Count > 1 Then
-                    For counter As Integer = 1 To _l.Count - 1
-                        List.Remove(_l(counter))
+                matchingColumns = List.FindAll(Function(col) col.Name.Equals(ff.Name, StringComparison.OrdinalIgnoreCase) And col.Attribute = 0)
+                If matchingColumns.Count > 1 Then
+                    For counter As Integer = 1 To matchingColumns.Count - 1
+                        List.Remove(matchingColumns(counter))
                     Next
                 End If
             End If
@@ -229,12 +229,12 @@ Public Class Columns
                     List.Add(col)
                 End If
 
-                Dim _l As List(Of Column)
-                _l = List.FindAll(Function(col) col.Attribute = _index)
+                Dim matchingColumns As List(Of Column)
+                matchingColumns = List.FindAll(Function(col) col.Attribute = _index)
 
-                If _l.Count > 1 Then
-                    For counter As Integer = 1 To _l.Count - 1
-                        List.Remove(_l(counter))
+                If matchingColumns.Count > 1 Then
+                    For counter As Integer = 1 To matchingColumns.Count - 1
+                        List.Remove(matchingColumns(counter))
                     Next
                 End If
 

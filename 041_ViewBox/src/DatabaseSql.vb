@@ -308,11 +308,11 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
 
         '_______________________________
         'UPDATE
-        Dim strU As New System.Data.SqlClient.SqlCommand("", cn)
+        Dim cmdUpdate As New System.Data.SqlClient.SqlCommand("", cn)
 
         '_______________________________
         'DELETE
-        Dim strD As New System.Data.SqlClient.SqlCommand("", cn)
+        Dim cmdDelete As New System.Data.SqlClient.SqlCommand("", cn)
 
         Dim up As String = "UPDATE [" & view & "] SET "
         Dim dl As String = If("DELETE FROM " & view, "")
@@ -338,7 +338,7 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
                 i = i + 1
                 up &= " [" & val.Name & "]=@v" & i.ToString & ","
                 If True Then
-                    strU.Parameters.Add("@v" & i.ToString,
+                    cmdUpdate.Parameters.Add("@v" & i.ToString,
                                         converter.ConvertFrom(val.DataTypeName),
                                         val.Size,
                                         val.Name)
@@ -348,25 +348,25 @@ Public Class DatabaseSql : Implements IDatasource, System.ICloneable
         Next
         If up.Last = "," Then up = up.Substring(0, up.Length - 1)
 
-        strU.CommandText = up & w
+        cmdUpdate.CommandText = up & w
 
         For Each idx In index
-            strU.Parameters.Add("@primary" & idx.index.ToString,
+            cmdUpdate.Parameters.Add("@primary" & idx.index.ToString,
                                 converter.ConvertFrom(idx.field.DataTypeName),
                                 idx.field.Size,
                                 idx.key)
         Next
 
-        strD.CommandText = dl & w
+        cmdDelete.CommandText = dl & w
         For Each idx In index
-            strD.Parameters.Add("@primary" & idx.index.ToString,
+            cmdDelete.Parameters.Add("@primary" & idx.index.ToString,
                                 converter.ConvertFrom(idx.field.DataTypeName),
                                 idx.field.Size,
                                 idx.key)
         Next
 
-        da.UpdateCommand = strU
-        da.DeleteCommand = strD
+        da.UpdateCommand = cmdUpdate
+        da.DeleteCommand = cmdDelete
 
     End Sub
     Public Function Fields(view As String) As System.Collections.Generic.List(Of IField) Implements IDatasource.Fields

@@ -185,8 +185,8 @@ Public Class [Class]
     Public Function GetPicture(ByVal width As Integer, ByVal height As Integer) As Bitmap
         Dim bmp As Bitmap = Nothing
         If Not String.IsNullOrEmpty(_iconGuid) Then
-            Dim Icon = IconList.GetIconByGuid(_iconGuid)
-            If Icon IsNot Nothing Then bmp = Icon.Picture(width, height)
+            Dim iconItem = IconList.GetIconByGuid(_iconGuid)
+            If iconItem IsNot Nothing Then bmp = iconItem.Picture(width, height)
         End If
         Return bmp
     End Function
