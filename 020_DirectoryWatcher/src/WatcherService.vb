@@ -335,8 +335,8 @@ Public Class WatcherService
             ' value unchanged.
             If Me.IsInstalled Then
                 Try
-                    Dim x As New ManagementObject("\\.\root\cimv2:Win32_Service.Name='" & Me.Name & "'")
-                    Dim mode = x("StartMode")
+                    Dim service As New ManagementObject("\\.\root\cimv2:Win32_Service.Name='" & Me.Name & "'")
+                    Dim mode = service("StartMode")
                     If mode = "Auto" Then
                         _startMode = ServiceProcess.ServiceStartMode.Automatic
                     ElseIf mode = "Manual" Then

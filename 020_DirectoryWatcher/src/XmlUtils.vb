@@ -168,30 +168,30 @@ Public Class XmlUtils
                         'ignore item if value cant put into list
                     End Try
                 Else
-                    Dim o As String = ReadNodeText(prop, pi.Name)
-                    If (o.Length > 0) Then
+                    Dim strValue As String = ReadNodeText(prop, pi.Name)
+                    If (strValue.Length > 0) Then
                         Try
-                            Dim pInfo = GetPropertyInfo(pi, o)
+                            Dim pInfo = GetPropertyInfo(pi, strValue)
                             Select Case pInfo.Info
                                 Case PropertyInfoEnum.Enum
-                                    If (IsNumeric(o)) Then
-                                        pi.SetValue(itemInstace, [Enum].Parse(pi.PropertyType, o))
+                                    If (IsNumeric(strValue)) Then
+                                        pi.SetValue(itemInstace, [Enum].Parse(pi.PropertyType, strValue))
                                     Else
-                                        pi.SetValue(itemInstace, CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, o), [Enum]))
+                                        pi.SetValue(itemInstace, CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, strValue), [Enum]))
                                     End If
                                 Case PropertyInfoEnum.Password
-                                    pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(o, CCryptoKey), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture))
+                                    pi.SetValue(itemInstace, Convert.ChangeType(Crypto.Decrypt(strValue, CCryptoKey), pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture))
                                 Case PropertyInfoEnum.List
                                     If pInfo.ListIndex = 0 Then
                                         Dim i As Integer = ReadNodeTextAttribute(prop, pi.Name, "Index", "0")
                                         If i > 0 Then
-                                            o = GetString(pInfo.List(i - 1), itemInstace)
+                                            strValue = GetString(pInfo.List(i - 1), itemInstace)
                                         End If
                                     End If
-                                    pi.SetValue(itemInstace, Convert.ChangeType(o, pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture))
+                                    pi.SetValue(itemInstace, Convert.ChangeType(strValue, pi.PropertyType, System.Globalization.CultureInfo.InvariantCulture))
                                 Case PropertyInfoEnum.Bitmap, PropertyInfoEnum.Ignore, PropertyInfoEnum.Type
                                 Case Else
-                                    pi.SetValue(itemInstace, ConvertToPropType(o, pi.PropertyType), Nothing)
+                                    pi.SetValue(itemInstace, ConvertToPropType(strValue, pi.PropertyType), Nothing)
                             End Select
                             pInfo = Nothing
                         Catch ex As Exception
@@ -279,7 +279,7 @@ Public Class XmlUtils
         For Each pi As PropertyInfo In itemInstace.GetType.GetProperties
 
             If pi.CanRead Then
-                Dim permissionsWrite As Boolean = True
+                Dim save As Boolean = True
                 If pi.GetCustomAttributes(GetType(IgnoreSaveAttribute), False).Count = 0 Then
                     Dim xProp As XmlElement = xmlDoc.CreateElement(pi.Name)
                     Dim value As Object = pi.GetValue(itemInstace, Nothing)
@@ -308,7 +308,7 @@ Public Class XmlUtils
                                     Next
                                 End If
                             Case PropertyInfoEnum.Ignore
-                                permissionsWrite = False
+                                save = False
                             Case PropertyInfoEnum.Bitmap
 
                             Case Else
@@ -316,7 +316,7 @@ Public Class XmlUtils
                         End Select
                         pInfo = Nothing
                     End If
-                    If permissionsWrite Then
+                    If save Then
                         parentNode.AppendChild(xProp)
                     End If
                 End If
@@ -349,11 +349,11 @@ Public Class XmlUtils
 
     Private Shared Function ReadNodeTextAttribute(xmlAction As XmlElement, name As String, attribute As String, Optional defaultValue As String = "") As String
         Try
-            Dim xmlConSuffix As XmlElement = xmlAction.SelectSingleNode(name)
-            If xmlConSuffix Is Nothing Then
+            Dim xProp As XmlElement = xmlAction.SelectSingleNode(name)
+            If xProp Is Nothing Then
                 Return defaultValue
             End If
-            Dim tmp As String = xmlConSuffix.GetAttribute(attribute)
+            Dim tmp As String = xProp.GetAttribute(attribute)
             If tmp Is Nothing OrElse tmp.Length = 0 Then
                 tmp = defaultValue
             End If
