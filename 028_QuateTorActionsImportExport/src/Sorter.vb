@@ -370,12 +370,12 @@ Public Class Sorter
   ''' </summary>
   Private Function FindChild(ByVal sArr(,) As String, ByVal child As String) As Integer
 
-    ' high starts at the lower bound and low at the upper bound, and the search narrows between
-    ' them despite the names.
-    Dim high As Integer = sArr.GetLowerBound(1)
-    Dim low As Integer = sArr.GetUpperBound(1)
+    ' low starts at the lower bound and high at the upper bound, and the search narrows between
+    ' them.
+    Dim low As Integer = sArr.GetLowerBound(1)
+    Dim high As Integer = sArr.GetUpperBound(1)
 
-    If low = -1 Then
+    If high = -1 Then
       FindChild = -1
       Exit Function
     End If
@@ -390,17 +390,17 @@ Public Class Sorter
         Exit Function
       End If
       If child < Value Then
-        low = midpoint
-      Else
         high = midpoint
+      Else
+        low = midpoint
       End If
       Dim newmidpoint As Integer = (low + high) / 2
       If midpoint = newmidpoint Then
-        ' When the midpoint stops moving and the ends are adjacent, the index held in low is
+        ' When the midpoint stops moving and the ends are adjacent, the index held in high is
         ' tested once more before giving up.
-        If (low - high) = 1 Then
-          high = low
-          newmidpoint = high
+        If (high - low) = 1 Then
+          low = high
+          newmidpoint = low
         Else
           FindChild = -1
           ' Not found
@@ -418,10 +418,10 @@ Public Class Sorter
   ''' </summary>
   Private Function GetParents(ByVal sArr(,) As String, ByVal child As String) As List(Of String)
 
-    Dim high As Integer = sArr.GetLowerBound(1)
-    Dim low As Integer = sArr.GetUpperBound(1)
+    Dim low As Integer = sArr.GetLowerBound(1)
+    Dim high As Integer = sArr.GetUpperBound(1)
 
-    If low = -1 Then
+    If high = -1 Then
       Return New List(Of String)
     End If
 
@@ -459,15 +459,15 @@ Public Class Sorter
 
       End If
       If child < Value Then
-        low = midpoint
-      Else
         high = midpoint
+      Else
+        low = midpoint
       End If
       Dim newmidpoint As Integer = (low + high) / 2
       If midpoint = newmidpoint Then
-        If (low - high) = 1 Then
-          high = low
-          newmidpoint = high
+        If (high - low) = 1 Then
+          low = high
+          newmidpoint = low
         Else
           'Not found
           Return New List(Of String)
