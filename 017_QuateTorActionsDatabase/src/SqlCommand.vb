@@ -130,29 +130,29 @@ Public Class SqlCommand
             context.Log(IRunContext.LogLevel.Verbose, $"{My.Resources.Language.SqlCommand_Title}: {sql}")
         End If
 
-        Dim cmd As IDatabase = Nothing
+        Dim db As IDatabase = Nothing
         Dim cn As IDbConnection
         Dim dt As DataTable = Nothing
 
         Select Case Connector
             Case SqlConnector.MicrosoftSqlServer
-                cmd = New DatabaseMsSql()
+                db = New DatabaseMsSql()
             Case SqlConnector.OleDb
-                cmd = New DatabaseOleDb()
+                db = New DatabaseOleDb()
             Case SqlConnector.Odbc
-                cmd = New DatabaseOdbc()
+                db = New DatabaseOdbc()
         End Select
 
         ' Connection failures and statement failures get separate messages, and only the statement
         ' error includes the resolved SQL.
         Try
-            cn = cmd.BuildConnection("", context.Variable.Resolve(Server), context.Variable.Resolve(Me.Database), context.Variable.Resolve(User), context.Variable.Resolve(Password), IntegratedSecurity)
+            cn = db.BuildConnection("", context.Variable.Resolve(Server), context.Variable.Resolve(Me.Database), context.Variable.Resolve(User), context.Variable.Resolve(Password), IntegratedSecurity)
         Catch ex As Exception
             Throw New ApplicationException(My.Resources.Language.SqlCommand_Run_ConnectionError, ex)
         End Try
 
         Try
-            dt = cmd.Read(cn, sql, 3600)
+            dt = db.Read(cn, sql, 3600)
         Catch ex As Exception
             Throw New ApplicationException(String.Format(My.Resources.Language.SqlCommand_Run_SqlError, sql), ex)
         Finally
