@@ -20,7 +20,7 @@ Friend Class PRECIXData
                 Try
                     Dim Objt As Object = SQLCmd.ExecuteScalar()
                     ' MAX and MIN over no rows return DBNull rather than Nothing.
-                    If CObj(Objt).GetType Is GetType(DBNull) Then
+                    If Objt.GetType Is GetType(DBNull) Then
                         ReturnID = 0
                     Else
                         ReturnID = CLng(Objt)
@@ -48,7 +48,7 @@ Friend Class PRECIXData
                 MSSQLConnection.ConnectionInstance.Open()
                 Try
                     Dim Objt As Object = SQLCmd.ExecuteScalar()
-                    If CObj(Objt).GetType Is GetType(DBNull) Then
+                    If Objt.GetType Is GetType(DBNull) Then
                         ReturnID = 0
                     Else
                         ReturnID = CLng(Objt)
@@ -79,7 +79,7 @@ Friend Class PRECIXData
                 MSSQLConnection.ConnectionInstance.Open()
                 Try
                     Dim Objt As Object = SQLCmd.ExecuteScalar()
-                    If CObj(Objt).GetType Is GetType(DBNull) Then
+                    If Objt.GetType Is GetType(DBNull) Then
                         ReturnID = 0
                     Else
                         ReturnID = CLng(Objt)
@@ -107,7 +107,7 @@ Friend Class PRECIXData
                 MSSQLConnection.ConnectionInstance.Open()
                 Try
                     Dim Objt As Object = SQLCmd.ExecuteScalar()
-                    If CObj(Objt).GetType Is GetType(DBNull) Then
+                    If Objt.GetType Is GetType(DBNull) Then
                         ReturnID = 0
                     Else
                         ReturnID = CLng(Objt)
