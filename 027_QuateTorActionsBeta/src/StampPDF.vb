@@ -121,7 +121,7 @@ Public Class StampPDF
       Dim SourcePDFPage As String
       ' The timestamp prefix keeps stamped pages apart from the burst and renamed page files in
       ' the same TmpDir. The search before merging therefore finds only stamped pages.
-      strTmpPDFFilesPrefix = "QuateTorTempPDF_" & Date.Now.ToString("yyyyMMddHHmmss").ToString() & "_"
+      strTmpPDFFilesPrefix = "QuateTorTempPDF_" & Date.Now.ToString("yyyyMMddHHmmss") & "_"
       For cnt As Int32 = 0 To UBound(SourcePDFArray)
         DinFormat = ""
         SourcePDFPage = SourcePDFArray(cnt)
@@ -144,7 +144,7 @@ Public Class StampPDF
       Array.Sort(PDFPageFiles)
       ' The merge writes inside TmpDir first and then overwrites the target. An existing target
       ' is therefore only replaced after a merge has succeeded.
-      Dim saveName As String = Path.Combine(_tmpDir, Path.GetFileName(TargetPDFPath))
+      Dim saveName As String = Path.Combine(TmpDir, Path.GetFileName(TargetPDFPath))
       If Not MergePdFs(PDFPageFiles, saveName) Then
         Throw New Exception("Fehler: MergePDFs gab FALSE zurück.")
       End If
@@ -292,16 +292,14 @@ Public Class StampPDF
       strTMPPDFFiles = Directory.GetFiles(TmpDir, strTMPCapturePDFFilesPrefix & "_???.pdf")
 
       Dim strFilename As String
-      Dim strFilenameorgninal As String
       For Each TMPPDFFile As String In strTMPPDFFiles
         ' Both bursts write the same prefix into TmpDir, so each page is renamed to the input's
         ' base name before the next burst. This keeps mask pages out of the source list.
         ' File.Move throws if the target exists, so the source and mask files must have
         ' different names.
         strFilename = TMPPDFFile.Replace(strTMPCapturePDFFilesPrefix, IO.Path.GetFileNameWithoutExtension(OriginalPDFFile))
-        strFilenameorgninal = strFilename
-        File.Move(TMPPDFFile, strFilenameorgninal)
-        LstPDfLists.Add(strFilenameorgninal)
+        File.Move(TMPPDFFile, strFilename)
+        LstPDfLists.Add(strFilename)
       Next
 
       OutputPDFFiles = LstPDfLists.ToArray
