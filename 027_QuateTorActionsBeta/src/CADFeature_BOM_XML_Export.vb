@@ -312,10 +312,10 @@ Public Class AliasSetsUtil
             Dim setTable As DataTable = CType(context.RunInfo("AliasSetTable"), DataTable)
             If setTable Is Nothing Then Return AliasSetsUtil.Result.NoAliasSet
             If String.IsNullOrEmpty(aliasNamesOrSetName) Then Return AliasSetsUtil.Result.NoAlias
-            Dim setRow As String = Split(aliasNamesOrSetName, vbNewLine).First
-            If Not (setTable.Columns.Contains(setRow)) Then Return AliasSetsUtil.Result.AliasSetNotFound
+            Dim column As String = Split(aliasNamesOrSetName, vbNewLine).First
+            If Not (setTable.Columns.Contains(column)) Then Return AliasSetsUtil.Result.AliasSetNotFound
             For Each row In setTable.Rows
-                lstAlias.Add(If(IsDBNull(row(setRow)), String.Empty, row(setRow)))
+                lstAlias.Add(If(IsDBNull(row(column)), String.Empty, row(column)))
             Next
         Else
             lstAlias.AddRange(Split(aliasNamesOrSetName, vbNewLine))

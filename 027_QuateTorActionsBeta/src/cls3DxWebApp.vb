@@ -240,11 +240,11 @@ Public Class cls3DxWebApp
                     Dim dt As DataTable = oJSON.GetValue("collabspaces", "")
                     For Each row As DataRow In dt.Rows()
                         Dim oCoupleJSON As New clsJSON(row("couples"))
-                        Dim dt2 As DataTable = oCoupleJSON.GetValue("", "")
-                        For Each col As DataRow In dt2.Rows
-                            oCoupleJSON = New clsJSON(col(1))
+                        Dim dtCouples As DataTable = oCoupleJSON.GetValue("", "")
+                        For Each couple As DataRow In dtCouples.Rows
+                            oCoupleJSON = New clsJSON(couple(1))
                             Dim sSecContext As String = oCoupleJSON.GetValue("name", "")
-                            oCoupleJSON = New clsJSON(col(0))
+                            oCoupleJSON = New clsJSON(couple(0))
                             sSecContext += "." + oCoupleJSON.GetValue("name", "")
                             sSecContext += "." + row("name")
                             oSecContext.SecurityContexts.Add(sSecContext)
