@@ -218,18 +218,18 @@ Public Class clsWebRequest
 
                 Case Else
 
-                    Dim oContent As HttpRequestMessage
-                    oContent = New HttpRequestMessage(HttpMethod.Get, mstRequestOptions.URL)
+                    Dim oRequest As HttpRequestMessage
+                    oRequest = New HttpRequestMessage(HttpMethod.Get, mstRequestOptions.URL)
 
                     If moHeader IsNot Nothing Then
                         For Each oHeader As clsHeader In moHeader
                             ' GET headers go on this message only, so they do not reach later
                             ' requests. Headers.Add throws for content headers such as
                             ' Content-Type.
-                            oContent.Headers.Add(oHeader.Name, oHeader.Value)
+                            oRequest.Headers.Add(oHeader.Name, oHeader.Value)
                         Next
                     End If
-                    Dim oTask = moHttpClient.SendAsync(oContent, HttpCompletionOption.ResponseContentRead).ConfigureAwait(False)
+                    Dim oTask = moHttpClient.SendAsync(oRequest, HttpCompletionOption.ResponseContentRead).ConfigureAwait(False)
 
                     oResponse = Await oTask
 
@@ -281,8 +281,6 @@ Public Class clsWebRequest
             mlStatusCode = oResponse.StatusCode
             msHTTPResponse = oResponse.ReasonPhrase
 
-            Dim statusCode = oResponse.StatusCode
-
         Catch ex As Exception
             Throw
         End Try
@@ -291,17 +289,17 @@ Public Class clsWebRequest
     Private Shared Async Function DownloadAsync(fromUrl As String, toFile As String, oHttpClient As HttpClient, oHeader As List(Of clsHeader)) As Task
         Try
 
-            Dim oContent As HttpRequestMessage
-            oContent = New HttpRequestMessage(HttpMethod.Get, fromUrl)
+            Dim oRequest As HttpRequestMessage
+            oRequest = New HttpRequestMessage(HttpMethod.Get, fromUrl)
 
             If oHeader IsNot Nothing Then
                 For Each oValue As clsHeader In oHeader
-                    oContent.Headers.Add(oValue.Name, oValue.Value)
+                    oRequest.Headers.Add(oValue.Name, oValue.Value)
                 Next
             End If
 
             ' ResponseContentRead buffers the whole body in memory before the copy starts.
-            Dim oTask = oHttpClient.SendAsync(oContent, HttpCompletionOption.ResponseContentRead).ConfigureAwait(False)
+            Dim oTask = oHttpClient.SendAsync(oRequest, HttpCompletionOption.ResponseContentRead).ConfigureAwait(False)
             Dim response = Await oTask
 
             Dim contentStream = Await response.Content.ReadAsStreamAsync()
