@@ -187,7 +187,7 @@ Public Class FilterGrid
                 'Liste aller entfernten Zeilen
                 Dim removedRows As New List(Of DataGridViewRow)
                 'Löschen
-                For Each row In dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).Select(Function(rowView) rowView).ToList
+                For Each row In dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).ToList
                     'Zeile löschen
                     removedRows.Add(row)
                     ' Rows are only marked deleted here. The grid rows are removed only if
@@ -216,7 +216,7 @@ Public Class FilterGrid
                 ' Completed jobs are deleted by GUID in the store, and NeedRefresh asks the owner
                 ' to reload. The grid is not changed locally, and OutstandingJob selections are
                 ' never deleted.
-                Dim delRows As List(Of String) = dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).Select(Function(rowView) TryCast(TryCast(rowView.DataBoundItem, DataRowView).Row("Row"), DataRow).Item("GUID").ToString()).Select(Function(delRow) delRow).ToList
+                Dim delRows As List(Of String) = dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).Select(Function(rowView) TryCast(TryCast(rowView.DataBoundItem, DataRowView).Row("Row"), DataRow).Item("GUID").ToString()).ToList
                 JobList.DeleteJobs(delRows)
                 RaiseEvent NeedRefresh(Me, New EventArgs)
         End Select
@@ -250,7 +250,7 @@ Public Class FilterGrid
                 'Dieses Vorgehen ist notwendig, weil einerseits die 
                 'Spalten der SQL-Tabelle übernommen werden müssen (Codetabellen-Statement),
                 'andererseits auch die nicht via Format-Optionen einsehbaren Spalten.
-                For Each row As DataGridViewRow In dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).Select(Function(rowView) rowView).ToList
+                For Each row As DataGridViewRow In dgvData.SelectedRows.Cast(Of Object).Select(Function(rowView) DirectCast(rowView, DataGridViewRow)).ToList
                     Dim oldGuid As Object = TryCast(TryCast(row.DataBoundItem, DataRowView).Row("Row"), DataRow).Item("GUID")
                     ' GUIDs are written upper case in braces, as
                     ' {XXXXXXXX-XXXX-XXXX-XXXX-XXXXXXXXXXXX}.
