@@ -383,7 +383,7 @@ Public Class StdPre
                         ' A top-level position with no ordinary child gets a part line "PosNr.1"
                         ' with quantity 1, so "3" gets "3.1", carrying a copy of the position's
                         ' metadata.
-                        parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
+                        parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
 
                         If parentView.Count = 0 Then
 
@@ -414,7 +414,7 @@ Public Class StdPre
                             meta.Rows.Add(row3)
 
                             ' The position's SWOOD-XML lines are moved under the new part line.
-                            parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND {"Attribute01"}='{"<SWOOD-XML>"}'"
+                            parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row(col.SolrotiaGuidChild)}' AND {CParentChildSwoodXmlAttribute}='{CParentChildSwoodXmlValue}'"
                             For Each rowView As DataRowView In parentView
                                 rowView(col.SolrotiaGuidParent) = solrotiaGuidP
                             Next
@@ -498,7 +498,7 @@ Public Class StdPre
                             For Each row In part
                                 ' ISNULL makes a child with a null Attribute01 count as an
                                 ' ordinary child.
-                                parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row.solrotiaGuidChild}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
+                                parentView.RowFilter = $"{col.SolrotiaGuidParent}='{row.solrotiaGuidChild}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
 
                                 If parentView.Count = 0 Then
                                     id = Guid.NewGuid()
@@ -526,7 +526,7 @@ Public Class StdPre
                                     rowM(col.SolrotiaGuid) = solrotiaGuidP
                                     meta.Rows.Add(rowM)
 
-                                    parView.RowFilter = $"{col.SolrotiaGuidParent}='{row.solrotiaGuidChild}' AND {"Attribute01"}='{"<SWOOD-XML>"}'"
+                                    parView.RowFilter = $"{col.SolrotiaGuidParent}='{row.solrotiaGuidChild}' AND {CParentChildSwoodXmlAttribute}='{CParentChildSwoodXmlValue}'"
                                     For Each rowView As DataRowView In parView
                                         rowView(col.SolrotiaGuidParent) = solrotiaGuidP
                                     Next
@@ -636,7 +636,7 @@ Public Class StdPre
                 If pos.Contains(".") Then
                     Dim parentGuid = row(col.SolrotiaGuidParent).ToString()
                     Do While Not String.IsNullOrEmpty(parentGuid)
-                        parentView.RowFilter = $"{col.SolrotiaGuidChild}='{parentGuid}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
+                        parentView.RowFilter = $"{col.SolrotiaGuidChild}='{parentGuid}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
                         parentGuid = String.Empty
 
                         ' If no parent row is found, the row's own PosNrDat stays.
@@ -1113,8 +1113,7 @@ Public Class StdPre
     Friend Shared Function GetStucklistenTyp(valueMetaData As String, defaultValue As StuecklistentypEnum) As StuecklistentypEnum
         Dim val As StuecklistentypEnum = defaultValue
 
-        Dim tmp As String = valueMetaData.ToLower()
-        Select Case tmp
+        Select Case valueMetaData.ToLower()
             Case "Position".ToLower
                 val = StuecklistentypEnum.Position
             Case "Komponente".ToLower
