@@ -357,7 +357,7 @@ Namespace SWOODHelper
 
 					' Teilzeile aufsplitten
 					For Each row1 As DataRow In rowList
-						dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
+						dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
 						' A part row with no non-add-on child gets a split child. PosNr 3 becomes
 						' 3.1 with Menge and BMenge 1, it gets a copy of the part's metadata under
 						' a new id, and the part's add-on rows move under it.
@@ -384,7 +384,7 @@ Namespace SWOODHelper
 							rowMetaData(paramCol.DpsGuid) = newDpsGuidChild
 							dtMetaData.Rows.Add(rowMetaData)
 
-							dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND {"Attribute01"}='{"<SWOOD-XML>"}'"
+							dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1(paramCol.DpsGuidChild)}' AND {CParentChildSwoodXmlAttribute}='{CParentChildSwoodXmlValue}'"
 							For Each drView As DataRowView In dvParentChild
 								drView(paramCol.DpsGuidParent) = newDpsGuidChild
 							Next
@@ -431,7 +431,7 @@ Namespace SWOODHelper
 							' also qualify. The copy takes its parent's list type and the
 							' Teiledaten line type.
 							For Each row1 In listEbene2
-								dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1.dpsGuidChild}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
+								dvParentChild.RowFilter = $"{paramCol.DpsGuidParent}='{row1.dpsGuidChild}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
 								If dvParentChild.Count = 0 Then
 									newDpsGuidChild = System.Guid.NewGuid.ToString
 									rowParentChild = dtParentChild.NewRow()
@@ -456,7 +456,7 @@ Namespace SWOODHelper
 									rowMetaData(paramCol.DpsGuid) = newDpsGuidChild
 									dtMetaData.Rows.Add(rowMetaData)
 
-									dvPM.RowFilter = $"{paramCol.DpsGuidParent}='{row1.dpsGuidChild}' AND {"Attribute01"}='{"<SWOOD-XML>"}'"
+									dvPM.RowFilter = $"{paramCol.DpsGuidParent}='{row1.dpsGuidChild}' AND {CParentChildSwoodXmlAttribute}='{CParentChildSwoodXmlValue}'"
 									For Each drView As DataRowView In dvPM
 										drView(paramCol.DpsGuidParent) = newDpsGuidChild
 									Next
@@ -536,15 +536,15 @@ Namespace SWOODHelper
 					' For a dotted PosNr the walk skips ancestors whose PosNr also holds a dot,
 					' and takes PosNrDat from the first ancestor without one.
 					If posNrTmp.Contains(".") Then
-						Dim tmpStr As String
-						tmpStr = row(paramCol.DpsGuidParent).ToString
-						While Not String.IsNullOrEmpty(tmpStr)
-							dvParentChild.RowFilter = $"{paramCol.DpsGuidChild}='{tmpStr}' AND ISNULL({"Attribute01"},'')<>'{"<SWOOD-XML>"}'"
-							tmpStr = String.Empty
+						Dim parentGuid As String
+						parentGuid = row(paramCol.DpsGuidParent).ToString
+						While Not String.IsNullOrEmpty(parentGuid)
+							dvParentChild.RowFilter = $"{paramCol.DpsGuidChild}='{parentGuid}' AND ISNULL({CParentChildSwoodXmlAttribute},'')<>'{CParentChildSwoodXmlValue}'"
+							parentGuid = String.Empty
 							If dvParentChild.Count > 0 Then
 								If dvParentChild(0)(paramCol.PosNr).ToString.Contains(".") Then
 									' Eine Baugruppe, erste Ebene wird hochgehopt
-									tmpStr = dvParentChild(0)(paramCol.DpsGuidParent).ToString
+									parentGuid = dvParentChild(0)(paramCol.DpsGuidParent).ToString
 								Else
 									' Hier ist das erste Bauteil, auch dessen Position muss benutzt werden
 									posNrDatTmp = dvParentChild(0)(paramCol.PosNrDat).ToString
