@@ -85,9 +85,9 @@ Partial Public Class JobTimeplaner
                 myscheduleview.Remove(item)
 
             Next
-            For Each al As StartEnd In myJob.DayList
+            For Each timeframe As StartEnd In myJob.DayList
 
-                Call ConvertStartEndToDateAndSetAppointment(al)
+                Call ConvertStartEndToDateAndSetAppointment(timeframe)
 
             Next
         End If

@@ -19,14 +19,14 @@ Friend Class Utils
 
         ' Log always writes to "File_Log". The current id is saved, pending output is flushed if
         ' the id differs, and afterwards the id is restored and flushed again.
-        Dim tmp = LogH.LogFileId
+        Dim previousLogFileId = LogH.LogFileId
         If LogH.LogFileId.Equals("File_Log") = False Then
             LogH.Flush()
         End If
         LogH.LogFileId = "File_Log"
         LogH.Log(level, msg, ex)
 
-        LogH.LogFileId = tmp
+        LogH.LogFileId = previousLogFileId
         LogH.Flush()
     End Sub
 
