@@ -37,10 +37,10 @@ Public Class MetaDataParentChildData
         Me.Tree.Visible = True
 
         ' Build Hierarchie from metadata
-        Dim rootdpsguids = (From rowMd As DataRow In metadata.Rows.Cast(Of Object)() Where Not (From rowPc As DataRow In parentchild.Rows.Cast(Of Object)() Where rowPc("DPSGUIDChild").Equals(rowMd("DPSGUID"))).Any() Select dpsguid = rowMd("DPSGUID").ToString()).Distinct().ToList()
+        Dim rootdpsguids = (From rowMd As DataRow In metadata.Rows Where Not (From rowPc As DataRow In parentchild.Rows Where rowPc("DPSGUIDChild").Equals(rowMd("DPSGUID"))).Any() Select dpsguid = rowMd("DPSGUID").ToString()).Distinct().ToList()
 
         ' Add the others who only occur as parent
-        Dim dpsguidsParent = (From rowPc1 As DataRow In parentchild.Rows.Cast(Of Object)() Where Not (From rowPc As DataRow In parentchild.Rows.Cast(Of Object)() Where rowPc("DPSGUIDChild").Equals(rowPc1("DPSGUIDParent"))).Any() Select dpsguid = rowPc1("DPSGUIDParent").ToString()).Distinct().ToList()
+        Dim dpsguidsParent = (From rowPc1 As DataRow In parentchild.Rows Where Not (From rowPc As DataRow In parentchild.Rows Where rowPc("DPSGUIDChild").Equals(rowPc1("DPSGUIDParent"))).Any() Select dpsguid = rowPc1("DPSGUIDParent").ToString()).Distinct().ToList()
         ' Roots are metadata items never named as a child, plus parents never named as a
         ' child, which may have no metadata row. Distinct drops an item found both ways.
         rootdpsguids.AddRange(dpsguidsParent)
@@ -327,8 +327,8 @@ Public Class MetaDataParentChildData
         ' Substring(9) takes the digits after "Attribute", so "Attribute12" gives 12. Each
         ' source table needs at least one such column with a numeric suffix, or Max or CInt
         ' throws.
-        Dim maxMeta As Integer = (From c As DataColumn In metadata.Columns.Cast(Of Object)() Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase) Select CInt(c.ColumnName.Substring(9))).Max()
-        Dim maxPc As Integer = (From c As DataColumn In parentchild.Columns.Cast(Of Object)() Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase) Select CInt(c.ColumnName.Substring(9))).Max()
+        Dim maxMeta As Integer = (From c As DataColumn In metadata.Columns Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase) Select CInt(c.ColumnName.Substring(9))).Max()
+        Dim maxPc As Integer = (From c As DataColumn In parentchild.Columns Where c.ColumnName.StartsWith("Attribute", StringComparison.OrdinalIgnoreCase) Select CInt(c.ColumnName.Substring(9))).Max()
 
         ' With a limit, both counts take it, so the table has exactly that many attribute
         ' columns whether the sources have more or fewer.
