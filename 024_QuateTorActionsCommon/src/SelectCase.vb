@@ -63,13 +63,13 @@ Public Class SelectCase
                 Exit Select
             Case WertArt.Boolean
                 Try
-                    Dim tmp As String = context.Variable.Resolve(Wert)
+                    Dim resolvedValue As String = context.Variable.Resolve(Wert)
                     Dim value As String
 
                     ' English and German words are matched case-insensitively, e.g. "Ja" gives
                     ' "b|0|True"; anything else goes to CBool, where "0" is False, other numbers
                     ' True, and other text throws.
-                    Select Case tmp.ToLower()
+                    Select Case resolvedValue.ToLower()
                         Case "false", "falsch", "nein", "no"
                             value = "False"
 
@@ -77,7 +77,7 @@ Public Class SelectCase
                             value = "True"
 
                         Case Else
-                            If CBool(tmp) Then
+                            If CBool(resolvedValue) Then
                                 value = "True"
                             Else
                                 value = "False"

@@ -201,8 +201,8 @@ Public Class SendMail
             End If
         End With
         '' Typprüfung Ende
-        Dim u As String = context.Variable.Resolve(UserName)
-        Dim p As String = context.Variable.Resolve(Password)
+        Dim sUserName As String = context.Variable.Resolve(UserName)
+        Dim sPassword As String = context.Variable.Resolve(Password)
 
         ' Credentials are set only when user name or password is non-empty; with both empty the
         ' client sends without authentication.
@@ -211,16 +211,16 @@ Public Class SendMail
             .Port = _Port, 'erweitert
             .EnableSsl = UseSsl,
             .UseDefaultCredentials = False,
-            .Credentials = If(String.IsNullOrEmpty(u) And String.IsNullOrEmpty(p), Nothing, New NetworkCredential(u, p))
+            .Credentials = If(String.IsNullOrEmpty(sUserName) And String.IsNullOrEmpty(sPassword), Nothing, New NetworkCredential(sUserName, sPassword))
             }
 
         ' The Sender header defaults to the From address and is replaced by the user name only
         ' when that parses as an address; a parse failure is ignored.
         Dim mSender As MailAddress = mFrom
 
-        If Not String.IsNullOrEmpty(u) Then
+        If Not String.IsNullOrEmpty(sUserName) Then
             Try
-                mSender = New MailAddress(u)
+                mSender = New MailAddress(sUserName)
             Catch
             End Try
         End If
