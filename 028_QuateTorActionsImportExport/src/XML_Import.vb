@@ -191,7 +191,7 @@ Public MustInherit Class XML_Import
         Dim parentChildTbl As DataTable = parentChildRow.Table
 
         For Each proPinfo As Reflection.PropertyInfo In obj.GetType().GetProperties()
-            sPropertyName = proPinfo.Name.ToString
+            sPropertyName = proPinfo.Name
             ' A property named "value" in any letter case is stored under nodeName, so a Value
             ' property with nodeName "ExternalGroupName" fills column ExternalGroupName.
             If String.Compare(sPropertyName, "value", True) = 0 Then sPropertyName = nodeName
