@@ -125,9 +125,9 @@ Public Class WebServiceConnection : Implements IDisposable
 
         If Not String.IsNullOrEmpty(headersString) Then
             ' Splits on CR and LF separately, so CRLF, LF and blank lines all work.
-            Dim d As String() = headersString.Split(vbCrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+            Dim headerLines As String() = headersString.Split(vbCrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
 
-            For Each headerString In d
+            For Each headerString In headerLines
                 ' ich brauche nur die Werte auf der ersten Ebene. Trennung an Key-Value-Device, also an ':' 
                 Dim headerList As String() = headerString.Split({":"c}, StringSplitOptions.RemoveEmptyEntries)
 
