@@ -128,7 +128,7 @@ Partial Public Class ActionsConfiguration
   ''' <summary>
   ''' An empty handler stops the grid from showing its default error dialog.
   ''' </summary>
-  Private Sub dgvColumns_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvActions.DataError
+  Private Sub dgvActions_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles dgvActions.DataError
   End Sub
 
   Private Sub CheckCheckboxes()
@@ -193,7 +193,7 @@ Partial Public Class ActionsConfiguration
     End If
   End Sub
 
-  Private Sub dgvColumns_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles dgvActions.RowPostPaint
+  Private Sub dgvActions_RowPostPaint(sender As Object, e As DataGridViewRowPostPaintEventArgs) Handles dgvActions.RowPostPaint
     'show a line where the mouse is 
     'Template from https://www.codeproject.com/Tips/505980/Draggable-Rows-Inside-DataGridView
 
@@ -212,7 +212,7 @@ Partial Public Class ActionsConfiguration
   End Sub
 
   <DebuggerStepThrough()>
-  Private Sub dgvColumns_MouseMove(sender As Object, e As MouseEventArgs) Handles dgvActions.MouseMove
+  Private Sub dgvActions_MouseMove(sender As Object, e As MouseEventArgs) Handles dgvActions.MouseMove
     If ((e.Button And MouseButtons.Left) = MouseButtons.Left) Then
       ' A drag starts only after the pointer leaves the system drag rectangle around the press
       ' point. Rectangle.Empty means the press was not on a row header or name cell.
@@ -225,7 +225,7 @@ Partial Public Class ActionsConfiguration
   End Sub
 
   <DebuggerStepThrough()>
-  Private Sub dgvColumns_MouseDown(sender As Object, e As MouseEventArgs) Handles dgvActions.MouseDown
+  Private Sub dgvActions_MouseDown(sender As Object, e As MouseEventArgs) Handles dgvActions.MouseDown
     Me._mouseDownRectangle = Rectangle.Empty
     ' Drags start only from the row header or the name column, so clicks on the group checkboxes
     ' still toggle them.
@@ -239,7 +239,7 @@ Partial Public Class ActionsConfiguration
   End Sub
 
   <DebuggerStepThrough()>
-  Private Sub dgvColumns_DragOver(sender As Object, e As DragEventArgs) Handles dgvActions.DragOver
+  Private Sub dgvActions_DragOver(sender As Object, e As DragEventArgs) Handles dgvActions.DragOver
     e.Effect = DragDropEffects.Move
 
     Dim clientPoint As Point = dgvActions.PointToClient(New Point(e.X, e.Y))
@@ -335,7 +335,7 @@ Partial Public Class ActionsConfiguration
     Next
   End Sub
 
-  Private Sub dgvColumns_DragLeave(sender As Object, e As EventArgs) Handles dgvActions.DragLeave
+  Private Sub dgvActions_DragLeave(sender As Object, e As EventArgs) Handles dgvActions.DragLeave
     Dim rowsToInvalidate As New List(Of Integer)
     If (Me._rowTop <> -99) Then
       rowsToInvalidate.Add(Me._rowTop)
@@ -350,7 +350,7 @@ Partial Public Class ActionsConfiguration
     Next
   End Sub
 
-  Private Sub dgvColumns_DragDrop(sender As Object, e As DragEventArgs) Handles dgvActions.DragDrop
+  Private Sub dgvActions_DragDrop(sender As Object, e As DragEventArgs) Handles dgvActions.DragDrop
     ' Remove the line
     Dim rowsToInvalidate As New List(Of Integer)
     If (Me._rowTop <> -99) Then
@@ -507,11 +507,11 @@ Partial Public Class ActionsConfiguration
           ' added through _bs go into that same list.
           Dim listActions As List(Of ActionItem) = TryCast(Me._bs.DataSource, List(Of ActionItem))
           For Each act As IViewBox In sf.SelectedItems
-            Dim act2 = TryCast(act, Action)
+            Dim selectedAction = TryCast(act, Action)
             ' An action already in the list is skipped, compared by reference.
-            If listActions.Find(Function(ai) ai.Action Is act2) Is Nothing Then
+            If listActions.Find(Function(ai) ai.Action Is selectedAction) Is Nothing Then
               BindingChanged = True
-              Me._bs.Add(New ActionItem(act2))
+              Me._bs.Add(New ActionItem(selectedAction))
             End If
           Next
           If BindingChanged Then

@@ -158,17 +158,17 @@ Public Class Members
         End If
     End Sub
 
-    Private Sub lstAllusers_DoubleClick(ByVal sender As Object, _
+    Private Sub lstAll_DoubleClick(ByVal sender As Object, _
                                         ByVal e As System.EventArgs) Handles lstAll.DoubleClick
         cmdAdd.PerformClick()
     End Sub
 
-    Private Sub lstMembers_DoubleClick(ByVal sender As Object, _
+    Private Sub lstSelected_DoubleClick(ByVal sender As Object, _
                                        ByVal e As System.EventArgs) Handles lstSelected.DoubleClick
         cmdDel.PerformClick()
     End Sub
 
-    Private Sub lstMembers_KeyDown(sender As Object, _
+    Private Sub lstSelected_KeyDown(sender As Object, _
                                    e As System.Windows.Forms.KeyEventArgs) Handles lstSelected.KeyDown
         Select Case e.KeyCode
             Case Keys.Delete

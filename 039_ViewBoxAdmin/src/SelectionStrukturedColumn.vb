@@ -21,21 +21,21 @@ Public Class SelectionStrukturedColumn
 
         For Each sourceNode In nodesClass
             Dim col = TryCast(sourceNode.Tag, Column)
-            Dim tmpNode As New Node() With {.Image = sourceNode.Image, .Tag = sourceNode.Tag}
+            Dim newNode As New Node() With {.Image = sourceNode.Image, .Tag = sourceNode.Tag}
 
             ' A node whose Tag is not a Column gets no text cells and shows only its image.
             If col IsNot Nothing Then
                 Dim cell As New Cell(col.Caption)
-                tmpNode.Cells.Add(cell)
+                newNode.Cells.Add(cell)
                 cell = New Cell(col.AliasName)
-                tmpNode.Cells.Add(cell)
+                newNode.Cells.Add(cell)
             End If
-            atSelectionClassColumns.Nodes.Add(tmpNode)
+            atSelectionClassColumns.Nodes.Add(newNode)
             ' The preselection matches the caller's source node by reference, not the copy added
             ' to the tree.
             If (selectedItem IsNot Nothing) AndAlso (selectedItem Is sourceNode) Then
                 SelectedItems.Add(col)
-                atSelectionClassColumns.SelectedNode = tmpNode
+                atSelectionClassColumns.SelectedNode = newNode
             End If
         Next
         atSelectionClassColumns.ExpandAll()
@@ -49,17 +49,17 @@ Public Class SelectionStrukturedColumn
         Else
             For Each sourceNode In nodesConnectionAlias
                 Dim col = TryCast(sourceNode.Tag, Column)
-                Dim tmpNode As New Node() With {.Image = sourceNode.Image, .Tag = sourceNode.Tag}
+                Dim newNode As New Node() With {.Image = sourceNode.Image, .Tag = sourceNode.Tag}
 
                 If col IsNot Nothing Then
                     Dim cell As New Cell(col.AliasName)
-                    tmpNode.Cells.Add(cell)
+                    newNode.Cells.Add(cell)
                 End If
 
-                atSelectionConnectionsAlias.Nodes.Add(tmpNode)
+                atSelectionConnectionsAlias.Nodes.Add(newNode)
                 If (selectedItem IsNot Nothing) AndAlso (selectedItem Is sourceNode) Then
                     SelectedItems.Add(col)
-                    atSelectionConnectionsAlias.SelectedNode = tmpNode
+                    atSelectionConnectionsAlias.SelectedNode = newNode
                 End If
             Next
 
@@ -126,7 +126,7 @@ Public Class SelectionStrukturedColumn
         SelectedItems.Clear()
     End Sub
 
-    Private Sub SelectionTreeForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub SelectionStrukturedColumn_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         colName.Text = My.Resources.Language.ColumnConfiguration_dgvColumns_colName
         colAlias.Text = My.Resources.Language.ColumnConfiguration_dgvColumns_colAlias
         ColConnectionsAlias.Text = My.Resources.Language.ColumnConfiguration_dgvColumns_colAlias
