@@ -185,7 +185,7 @@ Public Class frmSettings
                 ' would point at a name that no longer exists.
                 If oNode.Setting.Name <> sOldValue Then
 
-                    For Each tagSetting As clsSetting In moSettingsMaster.Settings.Where(Function(oSet As clsSetting) oSet.SQLSetting = sOldValue).Select(Function(oSet As clsSetting) oSet)
+                    For Each tagSetting As clsSetting In moSettingsMaster.Settings.Where(Function(oSet As clsSetting) oSet.SQLSetting = sOldValue)
                         tagSetting.SQLSetting = oNode.Setting.Name
                     Next
 
@@ -207,7 +207,7 @@ Public Class frmSettings
 
             ' A database definition is removed only when no trigger's SQLSetting equals this name;
             ' otherwise the in-use message is shown and nothing is removed.
-            If moSettingsMaster.Settings.Where(Function(oSet As clsSetting) oSet.SQLSetting = oNode.Name).Select(Function(oSet As clsSetting) oSet).Count = 0 Then
+            If moSettingsMaster.Settings.Where(Function(oSet As clsSetting) oSet.SQLSetting = oNode.Name).Count = 0 Then
                 If MsgBox(moLanguageResource.GetString(basLanguage.sLANGUAGE_MESSAGE_DATABASEDEFINITION_DELETE, moCulture), vbOKCancel) = MsgBoxResult.Ok Then
                     moSettingsMaster.Databases.Remove(oNode.Setting)
                     RefreshNodes()
