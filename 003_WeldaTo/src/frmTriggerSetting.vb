@@ -283,8 +283,8 @@ Public Class frmTriggerSetting
             moSetting.MenueText = txtMenuename.Text
             ' Only ticked rows are stored. An empty selection gives an empty list, not Nothing.
             If mfUsersLoaded Then
-                moSetting.DefinedGroupIDs = (From oDummy In mlstGroups Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
-                moSetting.DefinedUserIDs = (From oDummy In mlstUsers Where oDummy.Flag Select CInt(oDummy.ValueMember)).ToList()
+                moSetting.DefinedGroupIDs = (From oCMB In mlstGroups Where oCMB.Flag Select CInt(oCMB.ValueMember)).ToList()
+                moSetting.DefinedUserIDs = (From oCMB In mlstUsers Where oCMB.Flag Select CInt(oCMB.ValueMember)).ToList()
             End If
             moSetting.WriteMachineName = chkWriteMachineName.Checked
             moSetting.Priority = Convert.ToInt64(numPriority.Value)
