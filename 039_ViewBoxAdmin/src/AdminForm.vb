@@ -776,9 +776,9 @@ Public Class AdminForm
             Case TypeOf item Is StructuredClass
                 If MsgBox(Language.Msg_DeleteStructuredClass,
                           MsgBoxStyle.Question Or MsgBoxStyle.YesNo, Language.Global_Title) = MsgBoxResult.Yes Then
-                    Dim concls = TryCast(item, StructuredClass)
+                    Dim stc = TryCast(item, StructuredClass)
                     Dim cls = TryCast(_editedItem, [Class])
-                    cls.StructuredClasses.Remove(concls)
+                    cls.StructuredClasses.Remove(stc)
                     AddList(cls, AddListEnum.Change)
 
                     ' delete node
@@ -1588,8 +1588,6 @@ Public Class AdminForm
         ' Any Property in PropertyGrid was changed: Add CHANGE (Properties will not be deleted in PropertyGrid)
         '  Falls MainNodes-TAG bearbeitet wird, muss im Baum der Name und Picture immer aktualisiert werden
 
-        Dim eNew = e
-
         AddList(_editedItem, AddListEnum.Change)
 
         If atSources.SelectedNode IsNot Nothing Then
@@ -1599,25 +1597,25 @@ Public Class AdminForm
                     ' --- Actions ---
                     Case TypeOf atSources.SelectedNode.Tag Is Action
                         ' Name is editable
-                        If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                        If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
                     ' --- Classes ---
                     Case TypeOf atSources.SelectedNode.Tag Is [Class]
                         Dim cls = TryCast(atSources.SelectedNode.Tag, [Class])
-                        Select Case eNew.ChangedItem.PropertyDescriptor.Name.ToLower
+                        Select Case e.ChangedItem.PropertyDescriptor.Name.ToLower
                             ' Name
                             Case "Name".ToLower
                                 If ClassList.List.Where(Function(c As [Class]) _
-                                    c.Name.Equals(TryCast(eNew.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) And c IsNot cls).Count > 0 Then
+                                    c.Name.Equals(TryCast(e.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) And c IsNot cls).Count > 0 Then
                                     ' Name exists already
                                     MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                                     ' restore old value 
-                                    eNew.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, eNew.OldValue)
+                                    e.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, e.OldValue)
                                     PropertyGrid1.Refresh()
                                     Exit Sub
                                 Else
-                                    atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                                    atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
                                     SetDescription(cls.Name, cls.Description)
                                 End If
 
@@ -1633,11 +1631,11 @@ Public Class AdminForm
                     ' --- Datasource ---
                     Case TypeOf atSources.SelectedNode.Tag Is Datasource
                         ' Name is editable
-                        If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                        If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
                     ' --- StructuredClasses ---
                     Case TypeOf atSources.SelectedNode.Tag Is StructuredClass
-                        If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                        If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
                 End Select
 
@@ -1653,28 +1651,28 @@ Public Class AdminForm
                     ' --- Actions ---
                     Case TypeOf ivbSelected Is Action
                         ' only current node will be be changed
-                        If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Icon".ToLower Then
+                        If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Icon".ToLower Then
                             atSources.SelectedNode.Image = TryCast(ivbSelected, Action).GetPicture(16, 16)
                         End If
 
                     ' --- Icon ---
                     Case TypeOf ivbSelected Is Icon
-                        Select Case eNew.ChangedItem.PropertyDescriptor.Name.ToLower
+                        Select Case e.ChangedItem.PropertyDescriptor.Name.ToLower
                             Case "Identification".ToLower
                                 ' check if name exists, do not change automatically by selection
-                                If Not String.IsNullOrEmpty(CStr(eNew.ChangedItem.Value)) AndAlso
+                                If Not String.IsNullOrEmpty(CStr(e.ChangedItem.Value)) AndAlso
                                     IconList.List.Where(Function(c As Icon) _
-                                                        c.Identification.Equals(TryCast(eNew.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) And c IsNot ivbSelected).Count > 0 Then
+                                                        c.Identification.Equals(TryCast(e.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) And c IsNot ivbSelected).Count > 0 Then
                                     ' Name exists already
                                     MsgBox(Language.Msg_IdentificationAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                                     ' restore old value 
-                                    eNew.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, eNew.OldValue)
+                                    e.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, e.OldValue)
                                     PropertyGrid1.Refresh()
                                 End If
 
                             Case "Name".ToLower
-                                atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                                atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
                             Case "Image".ToLower
                                 Dim icon As Icon = TryCast(ivbSelected, Icon)
@@ -1685,7 +1683,7 @@ Public Class AdminForm
 
                 If ivbSelected IsNot Nothing Then
                     ' --- Objekt Node
-                    Select Case eNew.ChangedItem.PropertyDescriptor.Name.ToLower
+                    Select Case e.ChangedItem.PropertyDescriptor.Name.ToLower
                         Case "Name".ToLower
                             ' check if name exists:
                             Dim nameExists = False
@@ -1695,12 +1693,12 @@ Public Class AdminForm
                                 Case TypeOf ivbSelected Is Action
                                     nameExists = ActionList.List _
                                         .Where(Function(c As Action) _
-                                            c.Name.Equals(TryCast(eNew.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) AndAlso c IsNot ivbSelected).Any
+                                            c.Name.Equals(TryCast(e.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) AndAlso c IsNot ivbSelected).Any
 
                                 Case TypeOf ivbSelected Is IDatasource
                                     nameExists = DatasourceList.List _
                                         .Where(Function(c As IDatasource) _
-                                            c.Name.Equals(TryCast(eNew.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) AndAlso c IsNot ivbSelected).Any
+                                            c.Name.Equals(TryCast(e.ChangedItem.Value, String), StringComparison.OrdinalIgnoreCase) AndAlso c IsNot ivbSelected).Any
                             End Select
 
                             If nameExists Then
@@ -1708,10 +1706,10 @@ Public Class AdminForm
                                 MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                                 ' restore old value 
-                                eNew.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, eNew.OldValue)
+                                e.ChangedItem.PropertyDescriptor.SetValue(PropertyGrid1.SelectedObject, e.OldValue)
                                 PropertyGrid1.Refresh()
                             Else
-                                atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                                atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
                                 ' search in full class for all children to change name
                                 ' well only name and picture
                                 SearchInSubnodesAndChange(NodeClasses, ivbSelected, True, False)
@@ -1916,17 +1914,16 @@ Public Class AdminForm
         ' Detect changes of User/Group in MembersConfiguration
         ' check if Name changed, root node of tree must rename same
 
-        Dim eNew = e
         Dim ivbSelected As IViewBox = TryCast(atSources.SelectedNode.Tag, IViewBox)
 
         AddList(_editedItem, AddListEnum.Change)
 
         If atSources.SelectedNode IsNot Nothing Then
-            If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+            If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
             If ivbSelected IsNot Nothing Then
                 ' --- Objekt Node
-                Select Case eNew.ChangedItem.PropertyDescriptor.Name.ToLower
+                Select Case e.ChangedItem.PropertyDescriptor.Name.ToLower
                     Case "Name".ToLower
                         ' check if name exists:
                         Dim nameExists = False
@@ -1936,14 +1933,14 @@ Public Class AdminForm
                             Case TypeOf ivbSelected Is User
                                 nameExists = UserList.List _
                                     .Where(Function(c As User) _
-                                               c.Name.Equals(TryCast(eNew.ChangedItem.Value, String),
+                                               c.Name.Equals(TryCast(e.ChangedItem.Value, String),
                                                              StringComparison.OrdinalIgnoreCase) _
                                                And c IsNot ivbSelected).Count > 0
 
                             Case TypeOf ivbSelected Is Group
                                 nameExists = GroupList.List _
                                     .Where(Function(c As Group) _
-                                               c.Name.Equals(TryCast(eNew.ChangedItem.Value, String),
+                                               c.Name.Equals(TryCast(e.ChangedItem.Value, String),
                                                              StringComparison.OrdinalIgnoreCase) _
                                                And c IsNot ivbSelected).Count > 0
                         End Select
@@ -1953,11 +1950,11 @@ Public Class AdminForm
                             MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                             ' restore old value 
-                            eNew.ChangedItem.PropertyDescriptor.SetValue(MembersConfiguration1.SelectedObject, eNew.OldValue)
-                            atSources.SelectedNode.Text = CStr(eNew.OldValue)
+                            e.ChangedItem.PropertyDescriptor.SetValue(MembersConfiguration1.SelectedObject, e.OldValue)
+                            atSources.SelectedNode.Text = CStr(e.OldValue)
                             MembersConfiguration1.Refresh()
                         Else
-                            atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                            atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
                             SetDescription(ivbSelected.Name, ivbSelected.Description)
                         End If
 
@@ -2044,33 +2041,32 @@ Public Class AdminForm
         ' Detect changes if Structured-Class in StructuredConfiguration
         ' check if Name changed, root node of tree must rename same
 
-        Dim eNew = e
         Dim ivbSelected As IViewBox = TryCast(atSources.SelectedNode.Tag, IViewBox)
 
         AddList(_editedItem, AddListEnum.Change)
 
         If atSources.SelectedNode IsNot Nothing Then
-            If eNew.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+            If e.ChangedItem.PropertyDescriptor.Name.ToLower = "Name".ToLower Then atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
 
             If ivbSelected IsNot Nothing Then
                 ' --- Objekt Node
-                Select Case eNew.ChangedItem.PropertyDescriptor.Name.ToLower
+                Select Case e.ChangedItem.PropertyDescriptor.Name.ToLower
                     Case "Name".ToLower
                         ' check if name exists:
                         If TryCast(_editedItem, [Class]).StructuredClasses.Where(
                                     Function(stc As StructuredClass) _
-                                        stc.Name.Equals(TryCast(eNew.ChangedItem.Value, String),
+                                        stc.Name.Equals(TryCast(e.ChangedItem.Value, String),
                                                         StringComparison.OrdinalIgnoreCase) _
                                         And stc IsNot ivbSelected).Any Then
                             ' Name exists already
                             MsgBox(Language.Msg_NameAllreadyExists, MsgBoxStyle.Information, Language.Global_Title)
 
                             ' restore old value 
-                            eNew.ChangedItem.PropertyDescriptor.SetValue(StructuredConfiguration1.SelectedObject, eNew.OldValue)
-                            atSources.SelectedNode.Text = CStr(eNew.OldValue)
+                            e.ChangedItem.PropertyDescriptor.SetValue(StructuredConfiguration1.SelectedObject, e.OldValue)
+                            atSources.SelectedNode.Text = CStr(e.OldValue)
                             StructuredConfiguration1.Refresh()
                         Else
-                            atSources.SelectedNode.Text = CStr(eNew.ChangedItem.Value)
+                            atSources.SelectedNode.Text = CStr(e.ChangedItem.Value)
                             SetDescription(ivbSelected.Name, ivbSelected.Description)
                         End If
 
@@ -2163,9 +2159,9 @@ Public Class AdminForm
             For Each n As Node In nodes
                 If n.Tag Is Nothing OrElse TypeOf n.Tag Is String Then
                     ' subnode, look for others
-                    Dim tmpList = ListChangedMainNodes(n)
-                    If tmpList.Count > 0 Then
-                        listNodes.AddRange(tmpList)
+                    Dim changedSubNodes = ListChangedMainNodes(n)
+                    If changedSubNodes.Count > 0 Then
+                        listNodes.AddRange(changedSubNodes)
                     End If
                 Else
                     If TypeOf n.Tag Is IViewBox AndAlso _changedList.Contains(CType(n.Tag, IViewBox)) Then
