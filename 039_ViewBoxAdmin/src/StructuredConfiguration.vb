@@ -658,7 +658,7 @@ Public Class StructuredConfiguration
                 If Not sci.IsMainClass Then
                     ' Non-main classes also offer ten generic attribute slots, DPSAttribute1 to
                     ' DPSAttribute10.
-                    For i As Integer = 1 To 10
+                    For i As Integer = 1 To ConnectedClass.AttributeCount
                         res.Add(New ColItem(String.Format("{0}{1}", "DPSAttribute", i), String.Format("Attribut {0}", i)))
                     Next
                 End If
@@ -870,12 +870,12 @@ Public Class StructuredConfiguration
                 _rowTop = rowIndex
                 ' Above the row, the line is drawn twice: at the top of this row and at the bottom
                 ' of the row before it, so it shows across the border between them.
-                Dim nextRow As Integer = rowIndex - 1
+                Dim previousRow As Integer = rowIndex - 1
 
                 _rowIndexOfItemUnderMouseToDrop = rowIndex
-                If nextRow >= 0 Then
-                    _rowBottom = nextRow
-                    If (Not Me.DgvClasses1.Rows(nextRow).Displayed) Then
+                If previousRow >= 0 Then
+                    _rowBottom = previousRow
+                    If (Not Me.DgvClasses1.Rows(previousRow).Displayed) Then
                         ' When the neighbouring row is scrolled out of view, the grid scrolls one
                         ' row so dragging at an edge keeps moving the view.
                         Me.DgvClasses1.FirstDisplayedScrollingRowIndex = (Me.DgvClasses1.FirstDisplayedScrollingRowIndex - 1)
