@@ -42,15 +42,15 @@ Class CustomPropertyGrid
         Public Sub Fill(cls As Object, Optional rm As Resources.ResourceManager = Nothing)
             Try
                 Dim entryassembly As System.Reflection.Assembly = cls.GetType.Assembly
-                Dim rm2 = New Resources.ResourceManager(cls.GetType.Namespace + ".Language", entryassembly)
+                Dim languageRm = New Resources.ResourceManager(cls.GetType.Namespace + ".Language", entryassembly)
                 ' This call only probes for the resource set. With tryParents True,
                 ' ResourceManager throws MissingManifestResourceException when no
                 ' "<namespace>.Language" resources exist, so the Catch falls back to rm.
-                rm2.GetResourceSet(System.Globalization.CultureInfo.CurrentCulture, True, True)
+                languageRm.GetResourceSet(System.Globalization.CultureInfo.CurrentCulture, True, True)
                 ' _locRm is Shared, so every grid and every CustomClass uses the resource manager
                 ' of the most recent Fill. That includes the nested Fill calls made for list items
                 ' in CustomProperty.New.
-                _locRm = rm2
+                _locRm = languageRm
             Catch ex As Exception
                 ' rm may be Nothing, and then GetString returns every key unchanged.
                 _locRm = rm
@@ -172,9 +172,7 @@ Class CustomPropertyGrid
                 props(i) = New CustomPropertyDescriptor(Me.Item(i), attributes)
             Next
 
-            Dim propcol As New PropertyDescriptorCollection(props)
-
-            Return propcol
+            Return New PropertyDescriptorCollection(props)
         End Function
 
         ''' <summary>
@@ -655,8 +653,7 @@ Class CustomPropertyGrid
 
         Public ReadOnly Property GetProperty As CustomPropertyGrid.CustomProperty
             Get
-                Dim ret = [_property]
-                Return ret
+                Return _property
             End Get
         End Property
     End Class
@@ -1043,7 +1040,7 @@ Class CustomPropertyGrid
                         If TypeOf objValue Is Datasource Then
                             _lstConditions.Items.AddRange((TryCast(objValue, Datasource)).Views.ToArray)
                         Else
-                            _lstConditions.Items.AddRange(CType(ViewBoxSettings.Datasource, DatabaseSql).Views.ToArray)
+                            _lstConditions.Items.AddRange(ViewBoxSettings.Datasource.Views.ToArray)
                         End If
 
                     Catch ex As Exception
