@@ -10,22 +10,22 @@ Partial Public Class PartEventHandler
 
     Public Overrides Sub AttachEvents()
         If IsAttached Then Return
-        Dim h0 As DocFileNotifyEventHandler = AddressOf PartDoc_AutoSaved
-        AddHandler Raiser.AutoSaveNotify, h0
-        Dim h1 As DocDestroyNotify2EventHandler = AddressOf PartDoc_DestroyNotification
-        AddHandler Raiser.DestroyNotify2, h1
-        Dim h2 As DocFileNotifyEventHandler = AddressOf PartDoc_SaveAsNotification
-        AddHandler Raiser.FileSaveAsNotify2, h2
-        Dim h3 As DocFileNotifyEventHandler = AddressOf PartDoc_SaveNotification
-        AddHandler Raiser.FileSaveNotify, h3
-        Dim h4 As DocFileSavePostNotifyEventHandler = AddressOf PartDoc_Saved
-        AddHandler Raiser.FileSavePostNotify, h4
+        Dim autoSaveHandler As DocFileNotifyEventHandler = AddressOf PartDoc_AutoSaved
+        AddHandler Raiser.AutoSaveNotify, autoSaveHandler
+        Dim destroyHandler As DocDestroyNotify2EventHandler = AddressOf PartDoc_DestroyNotification
+        AddHandler Raiser.DestroyNotify2, destroyHandler
+        Dim saveAsHandler As DocFileNotifyEventHandler = AddressOf PartDoc_SaveAsNotification
+        AddHandler Raiser.FileSaveAsNotify2, saveAsHandler
+        Dim saveHandler As DocFileNotifyEventHandler = AddressOf PartDoc_SaveNotification
+        AddHandler Raiser.FileSaveNotify, saveHandler
+        Dim savePostHandler As DocFileSavePostNotifyEventHandler = AddressOf PartDoc_Saved
+        AddHandler Raiser.FileSavePostNotify, savePostHandler
         _detach = Sub()
-                      RemoveHandler Raiser.AutoSaveNotify, h0
-                      RemoveHandler Raiser.DestroyNotify2, h1
-                      RemoveHandler Raiser.FileSaveAsNotify2, h2
-                      RemoveHandler Raiser.FileSaveNotify, h3
-                      RemoveHandler Raiser.FileSavePostNotify, h4
+                      RemoveHandler Raiser.AutoSaveNotify, autoSaveHandler
+                      RemoveHandler Raiser.DestroyNotify2, destroyHandler
+                      RemoveHandler Raiser.FileSaveAsNotify2, saveAsHandler
+                      RemoveHandler Raiser.FileSaveNotify, saveHandler
+                      RemoveHandler Raiser.FileSavePostNotify, savePostHandler
                   End Sub
         IsAttached = True
     End Sub
@@ -44,22 +44,22 @@ Partial Public Class DrawingEventHandler
 
     Public Overrides Sub AttachEvents()
         If IsAttached Then Return
-        Dim h0 As DocFileNotifyEventHandler = AddressOf DrawingDoc_AutoSaved
-        AddHandler Raiser.AutoSaveNotify, h0
-        Dim h1 As DocDestroyNotify2EventHandler = AddressOf DrawingDoc_DestroyNotification
-        AddHandler Raiser.DestroyNotify2, h1
-        Dim h2 As DocFileNotifyEventHandler = AddressOf DrawingDoc_SaveAsNotification
-        AddHandler Raiser.FileSaveAsNotify2, h2
-        Dim h3 As DocFileNotifyEventHandler = AddressOf DrawingDoc_SaveNotification
-        AddHandler Raiser.FileSaveNotify, h3
-        Dim h4 As DocFileSavePostNotifyEventHandler = AddressOf DrawingDoc_Saved
-        AddHandler Raiser.FileSavePostNotify, h4
+        Dim autoSaveHandler As DocFileNotifyEventHandler = AddressOf DrawingDoc_AutoSaved
+        AddHandler Raiser.AutoSaveNotify, autoSaveHandler
+        Dim destroyHandler As DocDestroyNotify2EventHandler = AddressOf DrawingDoc_DestroyNotification
+        AddHandler Raiser.DestroyNotify2, destroyHandler
+        Dim saveAsHandler As DocFileNotifyEventHandler = AddressOf DrawingDoc_SaveAsNotification
+        AddHandler Raiser.FileSaveAsNotify2, saveAsHandler
+        Dim saveHandler As DocFileNotifyEventHandler = AddressOf DrawingDoc_SaveNotification
+        AddHandler Raiser.FileSaveNotify, saveHandler
+        Dim savePostHandler As DocFileSavePostNotifyEventHandler = AddressOf DrawingDoc_Saved
+        AddHandler Raiser.FileSavePostNotify, savePostHandler
         _detach = Sub()
-                      RemoveHandler Raiser.AutoSaveNotify, h0
-                      RemoveHandler Raiser.DestroyNotify2, h1
-                      RemoveHandler Raiser.FileSaveAsNotify2, h2
-                      RemoveHandler Raiser.FileSaveNotify, h3
-                      RemoveHandler Raiser.FileSavePostNotify, h4
+                      RemoveHandler Raiser.AutoSaveNotify, autoSaveHandler
+                      RemoveHandler Raiser.DestroyNotify2, destroyHandler
+                      RemoveHandler Raiser.FileSaveAsNotify2, saveAsHandler
+                      RemoveHandler Raiser.FileSaveNotify, saveHandler
+                      RemoveHandler Raiser.FileSavePostNotify, savePostHandler
                   End Sub
         IsAttached = True
     End Sub
@@ -78,22 +78,22 @@ Partial Public Class AssemblyEventHandler
 
     Public Overrides Sub AttachEvents()
         If IsAttached Then Return
-        Dim h0 As DocFileNotifyEventHandler = AddressOf AssemblyDoc_AutoSaved
-        AddHandler Raiser.AutoSaveNotify, h0
-        Dim h1 As DocDestroyNotify2EventHandler = AddressOf AssemblyDoc_DestroyNotification
-        AddHandler Raiser.DestroyNotify2, h1
-        Dim h2 As DocFileNotifyEventHandler = AddressOf AssemblyDoc_SaveAsNotification
-        AddHandler Raiser.FileSaveAsNotify2, h2
-        Dim h3 As DocFileNotifyEventHandler = AddressOf AssemblyDoc_SaveNotification
-        AddHandler Raiser.FileSaveNotify, h3
-        Dim h4 As DocFileSavePostNotifyEventHandler = AddressOf AssemblyDoc_Saved
-        AddHandler Raiser.FileSavePostNotify, h4
+        Dim autoSaveHandler As DocFileNotifyEventHandler = AddressOf AssemblyDoc_AutoSaved
+        AddHandler Raiser.AutoSaveNotify, autoSaveHandler
+        Dim destroyHandler As DocDestroyNotify2EventHandler = AddressOf AssemblyDoc_DestroyNotification
+        AddHandler Raiser.DestroyNotify2, destroyHandler
+        Dim saveAsHandler As DocFileNotifyEventHandler = AddressOf AssemblyDoc_SaveAsNotification
+        AddHandler Raiser.FileSaveAsNotify2, saveAsHandler
+        Dim saveHandler As DocFileNotifyEventHandler = AddressOf AssemblyDoc_SaveNotification
+        AddHandler Raiser.FileSaveNotify, saveHandler
+        Dim savePostHandler As DocFileSavePostNotifyEventHandler = AddressOf AssemblyDoc_Saved
+        AddHandler Raiser.FileSavePostNotify, savePostHandler
         _detach = Sub()
-                      RemoveHandler Raiser.AutoSaveNotify, h0
-                      RemoveHandler Raiser.DestroyNotify2, h1
-                      RemoveHandler Raiser.FileSaveAsNotify2, h2
-                      RemoveHandler Raiser.FileSaveNotify, h3
-                      RemoveHandler Raiser.FileSavePostNotify, h4
+                      RemoveHandler Raiser.AutoSaveNotify, autoSaveHandler
+                      RemoveHandler Raiser.DestroyNotify2, destroyHandler
+                      RemoveHandler Raiser.FileSaveAsNotify2, saveAsHandler
+                      RemoveHandler Raiser.FileSaveNotify, saveHandler
+                      RemoveHandler Raiser.FileSavePostNotify, savePostHandler
                   End Sub
         IsAttached = True
     End Sub
@@ -112,13 +112,13 @@ Partial Public Class SolidWorksEventHandler
 
     Public Overrides Sub AttachEvents()
         If IsAttached Then Return
-        Dim h0 As DSldWorksEvents_FileNewNotify2EventHandler = AddressOf SldWorks_NewFileCreated
-        AddHandler Raiser.FileNewNotify2, h0
-        Dim h1 As DSldWorksEvents_FileOpenPostNotifyEventHandler = AddressOf SldWorks_ExistingFileOpened
-        AddHandler Raiser.FileOpenPostNotify, h1
+        Dim fileNewHandler As DSldWorksEvents_FileNewNotify2EventHandler = AddressOf SldWorks_NewFileCreated
+        AddHandler Raiser.FileNewNotify2, fileNewHandler
+        Dim fileOpenPostHandler As DSldWorksEvents_FileOpenPostNotifyEventHandler = AddressOf SldWorks_ExistingFileOpened
+        AddHandler Raiser.FileOpenPostNotify, fileOpenPostHandler
         _detach = Sub()
-                      RemoveHandler Raiser.FileNewNotify2, h0
-                      RemoveHandler Raiser.FileOpenPostNotify, h1
+                      RemoveHandler Raiser.FileNewNotify2, fileNewHandler
+                      RemoveHandler Raiser.FileOpenPostNotify, fileOpenPostHandler
                   End Sub
         IsAttached = True
     End Sub
