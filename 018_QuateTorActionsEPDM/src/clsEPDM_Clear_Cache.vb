@@ -49,7 +49,7 @@ Public Class clsEPDM_Clear_Cache
 	Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
 		Dim bIsFolder As Boolean = True
 		Dim Vault As EdmVault5
-		Dim Utility1 As IEdmClearLocalCache
+		Dim ClearLocalCache As IEdmClearLocalCache
 		' These locals hide the properties of the same names. Inside Run, bare names are the
 		' resolved values and Me. reaches the settings.
 		Dim Path As String
@@ -79,23 +79,23 @@ Public Class clsEPDM_Clear_Cache
 			If FileOrFolder = bIsFolder AndAlso FolderID = 0 Then Throw New System.ApplicationException(My.Resources.Language.TOOL_FOLDER_CLEAR_CACHE_FOLDER_DIDNT_EXIST & " (" & Path & ")")
 
 
-			Utility1 = Vault.CreateUtility(EdmUtility.EdmUtil_ClearLocalCache)
+			ClearLocalCache = Vault.CreateUtility(EdmUtility.EdmUtil_ClearLocalCache)
 
 			If FileOrFolder = False Then
 				Dim myFile As IEdmFile5 = Vault.GetObject(EdmObjectType.EdmObject_File, FileID)
 				' The file is added by its local path within the folder found from Path.
-				Utility1.AddFileByPath(myFile.GetLocalPath(FolderID))
+				ClearLocalCache.AddFileByPath(myFile.GetLocalPath(FolderID))
 			Else
 				' Always true here, since bIsFolder is True and this branch runs only when
 				' FileOrFolder is True.
 				If FileOrFolder = bIsFolder Then
-					Utility1.AddFolder(FolderID, Recursiv)
+					ClearLocalCache.AddFolder(FolderID, Recursiv)
 				End If
 			End If
 
 			' Nothing is cleared until this commit. Only the one file or folder added above is
 			' processed.
-			Call Utility1.CommitClear(Nothing)
+			Call ClearLocalCache.CommitClear(Nothing)
 
 		Catch ex As Exception
 			Throw New System.ApplicationException(ex.Message)
