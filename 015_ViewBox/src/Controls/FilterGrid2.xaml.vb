@@ -34,7 +34,7 @@ Namespace Controls
         ''' <remarks></remarks>
         Public Sub New()
             InitializeComponent()
-            GlobalEventHubs.EventHub.Subscribe(Of GlobalEventHubs.ClearFilter)(CType(Me, ISubscriber(Of GlobalEventHubs.ClearFilter)))
+            GlobalEventHubs.EventHub.Subscribe(Of GlobalEventHubs.ClearFilter)(Me)
         End Sub
 
         '*** Start CanUserAddRows Property
@@ -888,8 +888,8 @@ Namespace Controls
                     If tableColumn.ExtendedProperties("Visible") = False Then
                         e.Cancel = True
                     ElseIf tableColumn.ExtendedProperties("Icon") = True Then
-                        Dim column2 = New DataGridImageColumn() With {.Header = tableColumn.Caption, .CellTemplate = TryCast(TryFindResource("ImageCell"), DataTemplate), .SortMemberPath = e.Column.SortMemberPath}
-                        e.Column = column2
+                        Dim imageColumn = New DataGridImageColumn() With {.Header = tableColumn.Caption, .CellTemplate = TryCast(TryFindResource("ImageCell"), DataTemplate), .SortMemberPath = e.Column.SortMemberPath}
+                        e.Column = imageColumn
                     Else
                         boundColumn.Header = tableColumn.Caption
                     End If

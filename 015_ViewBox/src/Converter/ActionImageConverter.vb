@@ -21,14 +21,14 @@ Namespace Converter
                 ' Save(Stream, ImageFormat).
                 value.Save(imageMemoryStream, System.Drawing.Imaging.ImageFormat.Png)
                 imageMemoryStream.Position = 0
-                Dim bmpImg2 As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
-                bmpImg2.BeginInit()
-                bmpImg2.StreamSource = imageMemoryStream
+                Dim bitmapImage As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
+                bitmapImage.BeginInit()
+                bitmapImage.StreamSource = imageMemoryStream
                 ' OnLoad decodes during EndInit, so the bitmap stays valid after the stream is
                 ' disposed.
-                bmpImg2.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
-                bmpImg2.EndInit()
-                Return bmpImg2
+                bitmapImage.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+                bitmapImage.EndInit()
+                Return bitmapImage
             End Using
         End Function
 

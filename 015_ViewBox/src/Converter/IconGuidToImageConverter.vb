@@ -23,18 +23,18 @@ Public Class IconGuidToImageConverter
         If iconItem Is Nothing Then Return Nothing
 
         Dim bmp As System.Drawing.Bitmap = iconItem.Picture(16, 16)
-        Dim bmpImg2 As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
+        Dim bitmapImage As System.Windows.Media.Imaging.BitmapImage = New System.Windows.Media.Imaging.BitmapImage()
         Using imageMemoryStream As IO.MemoryStream = New IO.MemoryStream()
             bmp.Save(imageMemoryStream, System.Drawing.Imaging.ImageFormat.Png)
             imageMemoryStream.Position = 0
-            bmpImg2.BeginInit()
-            bmpImg2.StreamSource = imageMemoryStream
+            bitmapImage.BeginInit()
+            bitmapImage.StreamSource = imageMemoryStream
             ' OnLoad reads the PNG during EndInit, so the image outlives the disposed stream.
-            bmpImg2.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
-            bmpImg2.EndInit()
+            bitmapImage.CacheOption = System.Windows.Media.Imaging.BitmapCacheOption.OnLoad
+            bitmapImage.EndInit()
         End Using
 
-        Return bmpImg2
+        Return bitmapImage
     End Function
 
     ''' <summary>

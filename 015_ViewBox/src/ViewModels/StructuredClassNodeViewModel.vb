@@ -210,8 +210,8 @@ Namespace ViewModels
           ccvm.Add(internalDetail)
 
           For Each cc As ConnectedClass In [Class].ConnectedClasses
-            Dim ccvm1 = New ConnectedClassViewModel(cc, [Class], _mwViewModel, False, Main, Me)
-            ccvm.Add(ccvm1)
+            Dim connectedViewModel = New ConnectedClassViewModel(cc, [Class], _mwViewModel, False, Main, Me)
+            ccvm.Add(connectedViewModel)
           Next
           _connectedClasses = ccvm
         End If

@@ -314,8 +314,8 @@ Partial Public Class StructuredClassViewModel
                                 End Select
 
                                 If hasdata = True Then
-                                    Dim nvm2 As StructuredClassNodeViewModel = StructuredClassNodeViewModel.CreateNodeFromData(Me, _mwViewModel, usc, cc, dr2)
-                                    nvm.Connected.Add(nvm2)
+                                    Dim childNode As StructuredClassNodeViewModel = StructuredClassNodeViewModel.CreateNodeFromData(Me, _mwViewModel, usc, cc, dr2)
+                                    nvm.Connected.Add(childNode)
                                     haschild = True ' wenn Daten in der Connection sind, dann auch "Linie" anzeigen
                                 End If
                             Next
