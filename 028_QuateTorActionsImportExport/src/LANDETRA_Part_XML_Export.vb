@@ -109,13 +109,13 @@ Public Class LANDETRA_Part_XML_Export
         Dim part_v1 As New LANDETRA_Part.xmlPart
         'Metadaten kopieren
         For Each columnName In metaDataNames
-          Dim CategoryObj As New LANDETRA_Part.xmlPartProperty
-          CategoryObj.propertyIndex = columnName
-          Dim pi As Reflection.PropertyInfo = CategoryObj.GetType.GetProperty("Value")
+          Dim partProperty As New LANDETRA_Part.xmlPartProperty
+          partProperty.propertyIndex = columnName
+          Dim pi As Reflection.PropertyInfo = partProperty.GetType.GetProperty("Value")
           Dim t As Type = GetTypeOfProperty(pi)
           ' The value is converted to the type of the Value property, then stored as text.
-          CategoryObj.Value = Convert.ChangeType(part(columnName), t).ToString
-          part_v1.PartProperty.Add(CategoryObj)
+          partProperty.Value = Convert.ChangeType(part(columnName), t).ToString
+          part_v1.PartProperty.Add(partProperty)
         Next
         xml.Part.Add(part_v1)
       Case xmlVersion_e.v2_2022
@@ -123,12 +123,12 @@ Public Class LANDETRA_Part_XML_Export
 
         'Metadaten kopieren
         For Each columnName In metaDataNames
-          Dim CategoryObj As New LANDETRA_Part_V2.PartsPartPartProperty
-          CategoryObj.PropertyIndex = columnName
-          Dim pi As Reflection.PropertyInfo = CategoryObj.GetType.GetProperty("Value")
+          Dim partProperty As New LANDETRA_Part_V2.PartsPartPartProperty
+          partProperty.PropertyIndex = columnName
+          Dim pi As Reflection.PropertyInfo = partProperty.GetType.GetProperty("Value")
           Dim t As Type = GetTypeOfProperty(pi)
-          CategoryObj.Value = Convert.ChangeType(part(columnName), t).ToString
-          part_v2.Properties.Add(CategoryObj)
+          partProperty.Value = Convert.ChangeType(part(columnName), t).ToString
+          part_v2.Properties.Add(partProperty)
         Next
 
         parts.Part.Add(part_v2)
