@@ -38,7 +38,7 @@ Public Class SolrotiaComboBox
             If ComboBox1.Focused _
                 OrElse Not String.IsNullOrEmpty(_text) Then
                 ComboBox1.Text = value
-                TextBoxSetColor()
+                ComboBoxSetColor()
             ElseIf String.IsNullOrEmpty(_text) Then
                 If MultipleValues Then
                     ComboBoxSetText()
@@ -58,7 +58,7 @@ Public Class SolrotiaComboBox
                 ComboBox1.ForeColor = value
             ElseIf String.IsNullOrEmpty(_text) Then
                 If MultipleValues Then
-                    TextBoxSetColor()
+                    ComboBoxSetColor()
                 Else
                     ComboBox1.ForeColor = value
                 End If
@@ -128,7 +128,7 @@ Public Class SolrotiaComboBox
     '--------------
     '---methods---
     '--------------
-    Private Sub SolrotiaTextBox_Enter(sender As Object, e As EventArgs) Handles Me.Enter
+    Private Sub SolrotiaComboBox_Enter(sender As Object, e As EventArgs) Handles Me.Enter
         ComboBox1.Text = _text
         ComboBox1.ForeColor = _foreColor
         ' Back to DropDownList on entry, so the user can only pick listed items and the
@@ -136,7 +136,7 @@ Public Class SolrotiaComboBox
         ComboBox1.DropDownStyle = ComboBoxStyle.DropDownList
         ComboBox1.Focus()
     End Sub
-    Private Sub SolrotiaTextBox_Leave(sender As Object, e As EventArgs) Handles Me.Leave
+    Private Sub SolrotiaComboBox_Leave(sender As Object, e As EventArgs) Handles Me.Leave
         _timerChangeDropDown.Interval = 10
         _timerChangeDropDown.Start()
     End Sub
@@ -165,12 +165,12 @@ Public Class SolrotiaComboBox
         Else
             ComboBox1.Text = _text
         End If
-        TextBoxSetColor()
+        ComboBoxSetColor()
     End Sub
     ''' <summary>
     ''' Grey only when the value is empty and MultipleValues is set; otherwise the caller's colour.
     ''' </summary>
-    Private Sub TextBoxSetColor()
+    Private Sub ComboBoxSetColor()
         If String.IsNullOrEmpty(_text) Then
             If MultipleValues Then
                 ComboBox1.ForeColor = Color.Gray
