@@ -211,18 +211,18 @@ Public Class QuateTorServerSettings
         Public Shared Function Encrypt(stringToEncrypt As String, key As String) As String
             Aes.Key = Md5Hash(key)
             Aes.Mode = Security.Cryptography.CipherMode.ECB
-            Dim DESEncrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
+            Dim encryptor As System.Security.Cryptography.ICryptoTransform = Aes.CreateEncryptor
             Dim Buffer As Byte() = System.Text.Encoding.UTF8.GetBytes(stringToEncrypt)
-            Return Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            Return Convert.ToBase64String(encryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
         End Function
 
         Public Shared Function Decrypt(encryptedString As String, key As String) As String
             Try
                 Aes.Key = Md5Hash(key)
                 Aes.Mode = Security.Cryptography.CipherMode.ECB
-                Dim DESDecrypter As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
+                Dim decryptor As System.Security.Cryptography.ICryptoTransform = Aes.CreateDecryptor
                 Dim Buffer As Byte() = Convert.FromBase64String(encryptedString)
-                Return System.Text.Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+                Return System.Text.Encoding.UTF8.GetString(decryptor.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Catch
                 Return String.Empty
             End Try
