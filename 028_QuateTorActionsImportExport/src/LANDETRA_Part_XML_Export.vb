@@ -102,7 +102,7 @@ Public Class LANDETRA_Part_XML_Export
 
     Dim part As DataRow
     'Einzelteil-Informationen herausfiltern
-    part = resultMetaData.Select("DPSGUID = '" + DPSGUID.ToString.Replace("'", "''") + "'")(0)
+    part = resultMetaData.Select("DPSGUID = '" + DPSGUID.Replace("'", "''") + "'")(0)
 
     Select Case Version
       Case xmlVersion_e.v1_Before2022
