@@ -272,11 +272,11 @@ Public Class frmSettings
 #End Region
 
 
-    Private Sub cmdEditDatabase_Click(ByVal sender As System.Object, ByVal e As Aga.Controls.Tree.TreeNodeAdvMouseEventArgs) Handles tgvDBServer.NodeMouseDoubleClick
+    Private Sub tgvDBServer_NodeMouseDoubleClick(ByVal sender As System.Object, ByVal e As Aga.Controls.Tree.TreeNodeAdvMouseEventArgs) Handles tgvDBServer.NodeMouseDoubleClick
 
     End Sub
 
-    Private Sub cmdEdit_Click(ByVal sender As System.Object, ByVal e As Aga.Controls.Tree.TreeNodeAdvMouseEventArgs) Handles tvaSettings.NodeMouseDoubleClick
+    Private Sub tvaSettings_NodeMouseDoubleClick(ByVal sender As System.Object, ByVal e As Aga.Controls.Tree.TreeNodeAdvMouseEventArgs) Handles tvaSettings.NodeMouseDoubleClick
 
     End Sub
 End Class
