@@ -135,9 +135,9 @@ Public Class SearchFiles
             ' only uppercase " AND " and " OR " with their spaces count.
             Dim lSearchOperators = New List(Of String) From {"=", ">", "<", "!", "&", "|", " AND ", " OR ", "(", ")", Chr(34), "*", "?"}
             If StringContains(sFileName, lSearchOperators) Then
-                oSearch.SetToken(EdmSearchToken.EdmSTok_Name, $"{sFileName}")
+                oSearch.SetToken(CType(3, EdmSearchToken), $"{sFileName}")
             Else
-                oSearch.SetToken(EdmSearchToken.EdmSTok_Name, $"={sFileName}")
+                oSearch.SetToken(CType(3, EdmSearchToken), $"={sFileName}")
             End If
 
             Dim oResult As IEdmSearchResult5 = oSearch.GetFirstResult()
