@@ -237,13 +237,13 @@ Namespace ERP
                 Dim defaultvalue As String = StdXml.ReadNodeAttribute(sNode, "STANDARDWERT", "")
                 Dim format As String = StdXml.ReadNodeAttribute(sNode, "FORMAT", "")
                 Dim options As String = StdXml.ReadNodeAttribute(sNode, "OPTION", "")
-                Dim nodeName As String = StdXml.ReadNodeAttribute(sNode, "ZEILENTYP", "")
-                Dim nodeID As String = StdXml.ReadNodeAttribute(sNode, "ZEILENTYPID", "")
+                Dim typeName As String = StdXml.ReadNodeAttribute(sNode, "ZEILENTYP", "")
+                Dim typeId As String = StdXml.ReadNodeAttribute(sNode, "ZEILENTYPID", "")
                 Dim name As String = StdXml.ReadNodeAttribute(sNode, "NAME", "")
                 Dim pVersion As String = StdXml.ReadNodeAttribute(sNode, "VERSION", "")
 
                 ' Parameters read here are always created with required set to False.
-                Dim t As New XmlParameterOsd(tbl, fld, defaultvalue, format, options, nodeName, nodeID, False, name, pVersion)
+                Dim t As New XmlParameterOsd(tbl, fld, defaultvalue, format, options, typeName, typeId, False, name, pVersion)
                 typ.Parameter.Add(t)
                 ' The running edition is replaced whenever it ranks above the parameter's edition.
                 ' For parameters with editions XL, S and XXL, the value goes XXL to XL to S and
