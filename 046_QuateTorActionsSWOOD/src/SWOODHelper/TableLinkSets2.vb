@@ -13,28 +13,28 @@ Friend Class TableLinkSets2
             ' Entry names have the form "Category.Field". Only the first and last segments are
             ' kept, so a name without a dot yields the same text for both.
             Dim parts() As String = tablelink.Name.Split(New Char() {"."c})
-            Dim set1 As String = parts.First
+            Dim category As String = parts.First
             Dim field As String = parts.Last
 
-            Dim set2 As TableLinkSet2 = Nothing
+            Dim linkSet As TableLinkSet2 = Nothing
             ' Entries whose category matches no case here are dropped silently.
-            Select Case set1
-                Case "Baugruppe" : set2 = Me.Assembly
-                Case "Bauteil" : set2 = Me.Part
-                Case "Beläge" : set2 = Me.Laminate
-                Case "Dokumente" : set2 = Me.Document
-                Case "Kanten" : set2 = Me.Edge
-                Case "Layer" : set2 = Me.Layer
-                Case "Multibody" : set2 = Me.Multibody
-                Case "Oberflächen" : set2 = Me.Surface
-                Case "Produktionsauftrag" : set2 = Me.Project
-                Case "Profile" : set2 = Me.Profile
-                Case "Programme" : set2 = Me.Program
-                Case "Reportoptionen" : set2 = Me.Reportoption
-                Case "Träger" : set2 = Me.Stock
+            Select Case category
+                Case "Baugruppe" : linkSet = Me.Assembly
+                Case "Bauteil" : linkSet = Me.Part
+                Case "Beläge" : linkSet = Me.Laminate
+                Case "Dokumente" : linkSet = Me.Document
+                Case "Kanten" : linkSet = Me.Edge
+                Case "Layer" : linkSet = Me.Layer
+                Case "Multibody" : linkSet = Me.Multibody
+                Case "Oberflächen" : linkSet = Me.Surface
+                Case "Produktionsauftrag" : linkSet = Me.Project
+                Case "Profile" : linkSet = Me.Profile
+                Case "Programme" : linkSet = Me.Program
+                Case "Reportoptionen" : linkSet = Me.Reportoption
+                Case "Träger" : linkSet = Me.Stock
             End Select
-            If Not set2 Is Nothing Then
-                set2.Add(field, tablelink.Table, tablelink.Field)
+            If Not linkSet Is Nothing Then
+                linkSet.Add(field, tablelink.Table, tablelink.Field)
             End If
         Next
         ' Only these four sets must contain a row-origin entry in the MetaData table. The others
