@@ -397,10 +397,10 @@ Public Class SwoodXmlImport2
 
                                     Dim tlsCurrent As TableLinkSets2.TableLinkSet2 = tableLinkSets.GetSet(childNode.Name)
 
-                                    Dim ntHour As New NodeType(nodeType) With {.TableLinkSet = tlsCurrent, .Pos = False}
+                                    Dim ntTableLinkSet As New NodeType(nodeType) With {.TableLinkSet = tlsCurrent, .Pos = False}
                                     ' Linked-set children use this row's DPSGUID as their parent,
                                     ' so they are created only after the row has been added.
-                                    TraverseXml(childNode, ntHour, solrotiaTaskId, erp, tlsCurrent, tableLinkSets, lstIgnore, lstBodyIgnore, dtMetaData, dtParentChild, metaDataRow.Item("DPSGUID").ToString)
+                                    TraverseXml(childNode, ntTableLinkSet, solrotiaTaskId, erp, tlsCurrent, tableLinkSets, lstIgnore, lstBodyIgnore, dtMetaData, dtParentChild, metaDataRow.Item("DPSGUID").ToString)
 
                                 End If
 
