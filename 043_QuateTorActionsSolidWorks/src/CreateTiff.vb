@@ -175,7 +175,7 @@ Public Class CreateTiff
     If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffImageType, TiffImageType) Then Msg &= My.Resources.Language.CreateTiff_Msg_CouldntSetPictureType
 		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffScreenOrPrintCapture, 1) Then Msg = If(Msg, "")
 		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintDPI, Convert.ToInt32(context.Variable.Resolve(TiffImageDPI))) Then Msg &= String.Format(My.Resources.Language.CreateTiff_Msg_CouldntSetDpi, Convert.ToString(context.Variable.Resolve(TiffImageDPI)))
-		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintPaperSize, 12) Then Msg = If(Msg, "")
+		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintPaperSize, swDwgPaperSizes_e.swDwgPapersUserDefined) Then Msg = If(Msg, "")
 		If Not swApp.SetUserPreferenceIntegerValue(swUserPreferenceIntegerValue_e.swTiffPrintScaleFactor, 100) Then Msg = If(Msg, "")
     If Not swApp.SetUserPreferenceDoubleValue(swUserPreferenceDoubleValue_e.swTiffPrintDrawingPaperWidth, PaperWidth) Then Msg = If(Msg, "")
     If Not swApp.SetUserPreferenceDoubleValue(swUserPreferenceDoubleValue_e.swTiffPrintDrawingPaperHeight, PaperHeight) Then Msg = If(Msg, "")

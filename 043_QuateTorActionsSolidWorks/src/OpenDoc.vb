@@ -110,7 +110,7 @@ Public Class OpenDoc
                 Dim message As String
                 ' Code 2 gets the dedicated not-found message, which does not include the
                 ' path. Other codes are reported with the path and the code.
-                If swErrors = 2 Then
+                If swErrors = swFileLoadError_e.swFileNotFoundError Then
                     message = My.Resources.Language.OpenDoc_Msg_FileNotFoundError
                 Else
                     message = String.Format(My.Resources.Language.OpenDoc_Msg_FileCouldntBeOpenedWithError, resolvedPath, swErrors)

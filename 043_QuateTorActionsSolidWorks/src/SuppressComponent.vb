@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
 
 ''' <summary>
 ''' Sets the suppression state of one assembly component, chosen by name in the active document. A
@@ -92,7 +93,7 @@ Public Class SuppressComponent
         End If
 
         ' 2 is swDocASSEMBLY, and components can only be selected in an assembly.
-        If swDoc.GetType <> 2 Then
+        If swDoc.GetType <> swDocumentTypes_e.swDocASSEMBLY Then
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoAssembly)
         End If
 

@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports QuateTor.Interfaces
 Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
 
 ''' <summary>
 ''' Makes a named configuration active in the active part or assembly.
@@ -68,7 +69,7 @@ Public Class SwitchConfiguration
         End If
 
         ' Type codes 0 (none), 3 (drawing) and 4 are rejected. Parts (1) and assemblies (2) pass.
-        If myProfile.GetType = 3 OrElse myProfile.GetType = 0 OrElse myProfile.GetType = 4 Then
+        If myProfile.GetType = swDocumentTypes_e.swDocDRAWING OrElse myProfile.GetType = swDocumentTypes_e.swDocNONE OrElse myProfile.GetType = swDocumentTypes_e.swDocSDM Then
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoPartOrAssembly)
         End If
 
