@@ -36,36 +36,36 @@ Public NotInheritable Class SwxPropertyEditor
     Public Function ReadProperty(propertyData As CustomProperty) As String Implements IPropertyEditor.ReadProperty
         GetConfigurationManager(propertyData)
 
-        Dim resolvedName As String = ""
+        Dim myValue As String = ""
 
-        Dim myResult As String = ""
+        Dim resolvedValue As String = ""
 
         If CustomPropertyExists(propertyData) Then
             ' ReadProperty returns the third output of Get4, the value as stored.
             ' ReadEvaluatedProperty returns the fourth, the evaluated value. UseCached is
             ' False in both.
-            _customPropertyMan.Get4(propertyData.Name, False, resolvedName, myResult)
+            _customPropertyMan.Get4(propertyData.Name, False, myValue, resolvedValue)
         Else
             Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_FilePropertyDoesntExist, propertyData.Name))
         End If
 
-        Return resolvedName
+        Return myValue
     End Function
 
     Public Function ReadEvaluatedProperty(propertyData As CustomProperty) As String Implements IPropertyEditor.ReadEvaluatedProperty
         GetConfigurationManager(propertyData)
 
-        Dim resolvedName As String = String.Empty
+        Dim myValue As String = String.Empty
 
-        Dim myResult As String = String.Empty
+        Dim resolvedValue As String = String.Empty
 
         If CustomPropertyExists(propertyData) Then
-            _customPropertyMan.Get4(propertyData.Name, False, resolvedName, myResult)
+            _customPropertyMan.Get4(propertyData.Name, False, myValue, resolvedValue)
         Else
             Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_FilePropertyDoesntExist, propertyData.Name))
         End If
 
-        Return myResult
+        Return resolvedValue
     End Function
 
     Public Sub RenameProperty(propertyData As CustomProperty) Implements IPropertyEditor.RenameProperty
