@@ -51,20 +51,20 @@ Public Class DeleteProperty
 	Public Property Exclusion As String
 
 	Public Sub Run(context As IRunContext, options As IRunOptions) Implements IAction.Run
-    Dim newvalue = Nothing
-    Dim newName As String
-    Dim newConfig As String
+    Dim exclusionValue = Nothing
+    Dim resolvedName As String
+    Dim resolvedConfig As String
 
     With context.Variable
-			newName = .Resolve(Name)
-			newConfig = .Resolve(Configuration)
+			resolvedName = .Resolve(Name)
+			resolvedConfig = .Resolve(Configuration)
 
       ' A value of exactly the form "%Name%" with two "%" signs is read raw with Get, so a list
       ' variable stays a list; anything else, such as "%a%b%", is resolved to text.
       If Exclusion IsNot Nothing AndAlso Exclusion.StartsWith("%") AndAlso Exclusion.EndsWith("%") AndAlso StringCount(Exclusion, "%"C, True) = 2 Then
-        newvalue = .Get(Exclusion)
+        exclusionValue = .Get(Exclusion)
       Else
-        newvalue = .Resolve(Exclusion)
+        exclusionValue = .Resolve(Exclusion)
       End If
 
 		End With
@@ -80,7 +80,7 @@ Public Class DeleteProperty
 			Throw New ApplicationException(String.Format(My.Resources.Language.Global_Msg_NoSolidWorksInVariable, SolidWorks))
 		End Try
 
-    If newName Is Nothing OrElse newName.Length = 0 Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NameEmptyException)
+    If resolvedName Is Nothing OrElse resolvedName.Length = 0 Then Throw New ApplicationException(My.Resources.Language.Global_Msg_NameEmptyException)
 
     Try
       _swApp = CType(context.Variable.Get(SolidWorks), SldWorks)
@@ -96,21 +96,21 @@ Public Class DeleteProperty
 
     Dim IsExclude As Boolean = False
 
-    Dim ActualName As String = newName
-    Dim ActualConfiguration As String = newConfig
+    Dim ActualName As String = resolvedName
+    Dim ActualConfiguration As String = resolvedConfig
 
     ' "*" means every property; an empty ActualName makes the loops below take the exclusion path
     ' instead of matching one name.
-    If newName = "*" Then
+    If resolvedName = "*" Then
       ActualName = ""
     End If
-    If newConfig = "*" Then
+    If resolvedConfig = "*" Then
       ActualConfiguration = ""
     End If
 
     ' With every configuration chosen, properties are removed per configuration; properties held
     ' at document level are not touched in this branch.
-    If newConfig = "*" Then
+    If resolvedConfig = "*" Then
       Dim configNames() As String = swModel.GetConfigurationNames
       If configNames Is Nothing = False Then
         Dim propertyNames() As String
@@ -125,11 +125,11 @@ Public Class DeleteProperty
                   swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, ActualName, configName))
                 End If
               Else
-                If TypeOf newvalue Is List(Of Object) Then
-                  For index As Integer = 0 To CType(newvalue, List(Of Object)).Count - 1
+                If TypeOf exclusionValue Is List(Of Object) Then
+                  For index As Integer = 0 To CType(exclusionValue, List(Of Object)).Count - 1
                     ' Each exclusion entry is the Like pattern and the property name the text
                     ' tested; Option Compare decides case.
-                    If propertyName Like CStr(newvalue(index)) Then
+                    If propertyName Like CStr(exclusionValue(index)) Then
                       IsExclude = True
                     End If
                   Next
@@ -138,10 +138,10 @@ Public Class DeleteProperty
                   End If
                   ' Reset per property so one excluded property does not protect the next.
                   IsExclude = False
-                ElseIf TypeOf newvalue Is String Then
-                  ' If newvalue is neither a list nor a string, such as Nothing from Get, no
+                ElseIf TypeOf exclusionValue Is String Then
+                  ' If exclusionValue is neither a list nor a string, such as Nothing from Get, no
                   ' property is deleted here.
-                  If Not propertyName Like newvalue Then
+                  If Not propertyName Like exclusionValue Then
                     swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, propertyName, configName))
                   End If
                 End If
@@ -151,15 +151,15 @@ Public Class DeleteProperty
         Next
         Exit Sub
       End If
-    ElseIf newName = "*" Then
+    ElseIf resolvedName = "*" Then
       ' An empty ActualConfiguration reads the document-level properties instead of a
       ' configuration's.
       Dim propertyNames() As String = swModel.Extension.CustomPropertyManager(ActualConfiguration).GetNames
       If propertyNames Is Nothing = False Then
         For Each propertyName As String In propertyNames
-          If TypeOf newvalue Is List(Of Object) Then
-            For index As Integer = 0 To CType(newvalue, List(Of Object)).Count - 1
-              If propertyName Like CStr(newvalue(index)) Then
+          If TypeOf exclusionValue Is List(Of Object) Then
+            For index As Integer = 0 To CType(exclusionValue, List(Of Object)).Count - 1
+              If propertyName Like CStr(exclusionValue(index)) Then
                 IsExclude = True
               End If
             Next
@@ -167,8 +167,8 @@ Public Class DeleteProperty
               swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, propertyName, ActualConfiguration))
             End If
             IsExclude = False
-          ElseIf TypeOf newvalue Is String Then
-            If Not propertyName Like newvalue Then
+          ElseIf TypeOf exclusionValue Is String Then
+            If Not propertyName Like exclusionValue Then
               swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, propertyName, ActualConfiguration))
             End If
           End If
@@ -176,9 +176,9 @@ Public Class DeleteProperty
         Exit Sub
       End If
     Else
-      ' A single named property in one configuration; an empty newConfig addresses the document
+      ' A single named property in one configuration; an empty resolvedConfig addresses the document
       ' level.
-      swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, newName, newConfig))
+      swPropertyEditor.DeleteProperty(New CustomProperty(swModel.GetPathName, resolvedName, resolvedConfig))
     End If
 
   End Sub
