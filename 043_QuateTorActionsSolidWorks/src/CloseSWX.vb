@@ -57,7 +57,7 @@ Public Class CloseSWX
             Dim Prozesse = From t In Process.GetProcesses() Where (t.ProcessName = "SLDWORKS" And t.Id = swProcID)
             ' ExitApp runs on its own thread so that a blocking call cannot stall the wait
             ' below. Its exceptions are swallowed.
-            Dim SldWorks As New Threading.Thread(Sub(swAppl As SldWorks)
+            Dim exitAppThread As New Threading.Thread(Sub(swAppl As SldWorks)
                                                      Try
                                                          swAppl.ExitApp()
                                                      Catch
@@ -66,7 +66,7 @@ Public Class CloseSWX
                                                  End Sub)
 
             Try
-                SldWorks.Start(swApplication)
+                exitAppThread.Start(swApplication)
             Catch ex As Exception
                 context.Log(IRunContext.LogLevel.Warning, $"SldWorks.ExitApp Prozess hat einen Fehler: {ex.Message}")
             End Try
@@ -99,9 +99,9 @@ Public Class CloseSWX
                 End If
             Next
             ' An ExitApp call that is still running after the process is gone is aborted.
-            If SldWorks.ThreadState = Threading.ThreadState.Running Then
+            If exitAppThread.ThreadState = Threading.ThreadState.Running Then
                 context.Log(IRunContext.LogLevel.Warning, "SldWorks.ExitApp Prozess wird zwangsweise beendet.")
-                SldWorks.Abort()
+                exitAppThread.Abort()
             End If
 
         Catch ex As Exception
