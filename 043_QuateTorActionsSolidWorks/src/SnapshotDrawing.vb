@@ -164,16 +164,16 @@ Public Class SnapshotDrawing
                         row("Dateigroesse") = New IO.FileInfo(Doc.GetPathName).Length
                     End If
 
-                    Dim SwRev As String = ""
-                    Dim SwMajorRev As String = ""
-                    Dim SwMinorRev As String = ""
+                    Dim SwBaseVersion As String = ""
+                    Dim SwCurrentVersion As String = ""
+                    Dim SwHotFixes As String = ""
                     Dim parts As String() = Nothing
                     ' A failure in either call is ignored. If RevisionNumber fails, parts stays
                     ' Nothing and the version columns are not set. The build strings then stay
                     ' empty.
                     Try
                         parts = Split(Sw.RevisionNumber(), ".")
-                        Sw.GetBuildNumbers2(SwRev, SwMajorRev, SwMinorRev)
+                        Sw.GetBuildNumbers2(SwBaseVersion, SwCurrentVersion, SwHotFixes)
                     Catch ex As Exception
 
                     End Try
@@ -183,8 +183,8 @@ Public Class SnapshotDrawing
                         row("SW_Version") = CInt(parts(0)) + 1992
                         row("SW_SP") = Double.Parse($"{parts(1)}.{parts(2)}", Globalization.CultureInfo.InvariantCulture)
                     End If
-                    row("SW_CurrentVersion") = SwMajorRev
-                    row("SW_HotFixes") = SwMinorRev
+                    row("SW_CurrentVersion") = SwCurrentVersion
+                    row("SW_HotFixes") = SwHotFixes
 
                     row = Nothing
 
