@@ -49,7 +49,7 @@ Public Class SwitchConfiguration
         End If
 
         Dim swApp As SldWorks
-        Dim myProfile As ModelDoc2
+        Dim swDoc As ModelDoc2
         ' Get has already returned a value here. This catch turns an object that is not a SldWorks
         ' instance into a readable error.
         Try
@@ -62,21 +62,21 @@ Public Class SwitchConfiguration
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoVariable)
         End If
 
-        myProfile = swApp.ActiveDoc
+        swDoc = swApp.ActiveDoc
 
-        If (myProfile Is Nothing) Then
+        If (swDoc Is Nothing) Then
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoDocumentOpenToEdit)
         End If
 
         ' Type codes 0 (none), 3 (drawing) and 4 are rejected. Parts (1) and assemblies (2) pass.
-        If myProfile.GetType = swDocumentTypes_e.swDocDRAWING OrElse myProfile.GetType = swDocumentTypes_e.swDocNONE OrElse myProfile.GetType = swDocumentTypes_e.swDocSDM Then
+        If swDoc.GetType = swDocumentTypes_e.swDocDRAWING OrElse swDoc.GetType = swDocumentTypes_e.swDocNONE OrElse swDoc.GetType = swDocumentTypes_e.swDocSDM Then
             Throw New ApplicationException(My.Resources.Language.Global_Msg_NoPartOrAssembly)
         End If
 
         ' The name is checked first so that an unknown configuration raises a clear error. The
         ' result of ShowConfiguration2 is never inspected.
-        If myProfile.GetConfigurationByName(context.Variable.Resolve(Configuration)) IsNot Nothing Then
-            myProfile.ShowConfiguration2(context.Variable.Resolve(Configuration))
+        If swDoc.GetConfigurationByName(context.Variable.Resolve(Configuration)) IsNot Nothing Then
+            swDoc.ShowConfiguration2(context.Variable.Resolve(Configuration))
         Else
             Throw New ApplicationException(My.Resources.Language.SwitchConfiguration_Msg_NoValidConfigName)
         End If
