@@ -842,10 +842,10 @@ Namespace SWOODHelper
 				' orders 1, 2, 5 become 3, 2, 1. An empty reference takes the article.
 				Dim tmpOrderByList As List(Of StdXml2.MetaDataParentChild2) = (From item As StdXml2.MetaDataParentChild2 In rowsComplete Where item(xmlConfig.AdditionalLines.Zeilentyp, "").ToString.Equals(xmlConfig.Zeilentyp.TeiledatenKanten, StringComparison.OrdinalIgnoreCase) AndAlso item.DpsGuidParent.Equals(row1.DpsGuid) Select item Order By Val(item(xmlConfig.AdditionalLines.Kanten_Reihenfolge, ""))).ToList()
 				If tmpOrderByList.Count > 0 Then
-					Dim TmpInt As Integer = tmpOrderByList.Count
+					Dim orderNumber As Integer = tmpOrderByList.Count
 					For Each rowKante In tmpOrderByList
-						rowKante(xmlConfig.AdditionalLines.Kanten_Reihenfolge, "") = TmpInt.ToString
-						TmpInt = TmpInt - 1
+						rowKante(xmlConfig.AdditionalLines.Kanten_Reihenfolge, "") = orderNumber.ToString
+						orderNumber = orderNumber - 1
 						If String.IsNullOrEmpty(rowKante(xmlConfig.AdditionalLines.Kanten_Referenz, "")) Then
 							rowKante(xmlConfig.AdditionalLines.Kanten_Referenz, "") = rowKante(xmlConfig.AdditionalLines.Artikel, "")
 						End If
