@@ -22,13 +22,13 @@ Module Enumerations
 		If attr.Length > 0 Then
 			' GetString without a culture argument resolves against the current UI culture and
 			' returns Nothing for a key it cannot find.
-			Dim rm = Language.ResourceManager.GetString(attr(0).Description)
+			Dim text = Language.ResourceManager.GetString(attr(0).Description)
 			' Falling back to the key itself means a missing translation shows the key instead of
 			' an empty message.
-			If String.IsNullOrEmpty(rm) Then
-				rm = attr(0).Description
+			If String.IsNullOrEmpty(text) Then
+				text = attr(0).Description
 			End If
-			Return rm
+			Return text
 		Else
 			Return enumConstant.ToString()
 		End If
