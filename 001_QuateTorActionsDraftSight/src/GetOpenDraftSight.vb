@@ -45,10 +45,10 @@ Public Class GetOpenDraftSight
                 refDraftSight = TryCast(GetObject("", CClassName), Global.DraftSight.Interop.dsAutomation.Application)
                 context.Variable.Set(Me.DraftSight, refDraftSight)
             End If
-        Catch ex As Exception
-            ' Every exception in the Try is replaced here, including the one thrown above for
-            ' no running process. This one HRESULT maps to the DSPro message; everything else
-            ' maps to the no-DraftSight-on-system message.
+        Catch ex As Exception When Not TypeOf ex Is ApplicationException
+            ' The exception thrown above for no running process passes unchanged; of the others,
+            ' this one HRESULT maps to the DSPro message and everything else maps to the
+            ' no-DraftSight-on-system message.
             If (Runtime.InteropServices.Marshal.GetHRForException(ex) = -2146959355) Then
                 Throw New System.ApplicationException(My.Resources.Language.DraftSight_OpenDS_Msg_DSProNotAvailable)
             Else

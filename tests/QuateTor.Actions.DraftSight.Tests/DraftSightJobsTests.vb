@@ -59,7 +59,7 @@ Public Class DraftSightJobsTests
 
     <Fact>
     Public Sub GetOpenDraftSightNeedsRunningProgram()
-        Assert.Equal("Auf diesem System ist kein DraftSight vorhanden.", New JobRun(DS("GetOpenDraftSight")).Error)
+        Assert.Equal("Es wurde kein laufendes DraftSight gefunden.", New JobRun(DS("GetOpenDraftSight")).Error)
         Dim exe = Path.Combine(TempDir(), "DraftSight")
         File.Copy("/bin/sleep", exe)
         Dim p = Process.Start(New ProcessStartInfo("/bin/chmod", "+x " & exe)) : p.WaitForExit()
