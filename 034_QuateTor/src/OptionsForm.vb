@@ -558,7 +558,9 @@ Public Class OptionsForm
 
         Dim dgv = TryCast(sender, DataGridView)
         ' A click on the row header switches to full-row selection. A cell click enters edit mode
-        ' at once. Checkbox columns are left alone so a click toggles them.
+        ' at once. Checkbox columns are left alone so a click toggles them. A click on a column header
+        ' (row -1) is left to the grid.
+        If e.RowIndex = -1 Then Exit Sub
         If e.ColumnIndex = -1 Then
             dgv.EditMode = DataGridViewEditMode.EditOnKeystrokeOrF2
             dgv.EndEdit()

@@ -161,6 +161,21 @@ Public Class ServerTests
         Assert.Equal("Pässwört", New QuateTor.QuateTorServerSettings(Instance).Password)
     End Sub
 
+    ''' <summary>A click on the name or value header of the variables grid, handled as the .NET grid reports it (row -1;
+    ''' Mono's grid reports no cell click for a header), leaves the dialog working.</summary>
+    <Fact>
+    Public Sub OptionsFormVariablesHeaderClickDoesNotThrow()
+        Using form As New QuateTor.OptionsForm(New QuateTor.QuateTorServerSettings(Instance), Environment.MachineName)
+            form.Show()
+            Dim tree = CType(form.GetType().GetProperty("tvOptions", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), TreeView)
+            tree.SelectedNode = tree.Nodes("nodeRuntime").Nodes("nodeRuntimeLocal")
+            Dim grid = CType(form.GetType().GetProperty("dgvVariables", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), DataGridView)
+            Dim click = form.GetType().GetMethod("dgvVariables_CellClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+            click.Invoke(form, {grid, New DataGridViewCellEventArgs(0, -1)})
+            click.Invoke(form, {grid, New DataGridViewCellEventArgs(1, -1)})
+        End Using
+    End Sub
+
     ''' <summary>Window mode: the start offers the trial, which has run out, then the register dialog; the
     ''' Register menu command opens it again. Each time the key typed in is refused and no licence is stored.</summary>
     <Fact>
