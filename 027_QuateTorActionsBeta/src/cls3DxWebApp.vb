@@ -170,12 +170,12 @@ Public Class cls3DxWebApp
                     ' ticket.
                     ms3DSpaceTicket = String.Empty
                     msPassportTicket = String.Empty
-                    LogOff = False
+                    LogOff = True
                     Exit Function
                 Else
                     msLastestHttpResponse = moRest.HTTPResponse
                     msLastestError = sResponse
-                    LogOff = mfIsLoggedIn
+                    LogOff = Not mfIsLoggedIn
                     Exit Function
                 End If
             End If

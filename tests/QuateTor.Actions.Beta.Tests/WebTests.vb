@@ -101,6 +101,33 @@ Public Class WebTests
         End Using
     End Sub
 
+    ''' <summary>The passport above with a logout, and a 3DSpace under /space that gives a check-in ticket only for
+    ''' the CSRF token it handed out, and a file store under /fcs.</summary>
+    Private Shared Function Space(req As HttpListenerRequest, resp As HttpListenerResponse) As String
+        Dim host = req.Url.GetLeftPart(UriPartial.Authority)
+        If req.Url.AbsolutePath.EndsWith("/logout") Then Return ""
+        If req.QueryString("service") = host & "/space/resources/v1/application/CSRF?tenant=T1" AndAlso req.Cookies("CASTGC")?.Value = "TGC-1" Then
+            Return "{""csrf"":{""name"":""ENO_CSRF_TOKEN"",""value"":""CSRF-9""}}"
+        End If
+        If req.Url.AbsolutePath = "/space/resources/v1/modeler/documents/D1/files/CheckinTicket" AndAlso req.Headers("ENO_CSRF_TOKEN") = "CSRF-9" Then
+            Return "{""data"":[{""dataelements"":{""ticketURL"":""" & host & "/fcs"",""ticketparamname"":""t"",""ticket"":""TK""}}]}"
+        End If
+        If req.Url.AbsolutePath = "/fcs" AndAlso req.QueryString("t") = "TK" Then Return "checked in"
+        Return Passport(req, resp)
+    End Function
+
+    <Fact>
+    Public Sub LogOffAnswersTrueWhenSignedOff()
+        Using web As New WebServer(AddressOf Space)
+            Dim app As New cls3DxWebApp(web.Url & "passport/", web.Url & "space", "T1")
+            Assert.True(app.Login("alice", "p&ss+1"))
+            Assert.True(app.Login3DSpace())
+            Assert.True(app.LogOff())
+            Assert.False(app.IsLoggedIn)
+            Assert.False(app.Has3DSpaceTicket)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RestClientPrintsReplyOrStatus()
         Using web As New WebServer(Function(req, resp)
