@@ -512,6 +512,8 @@ Public Class cls3DxWebApp
             Dim dt As DataTable
 
             If Login3DSpace(False) = True Then
+                ' The token is read after Login3DSpace, which may just have fetched it.
+                oHeader.Value = ms3DSpaceTicket
                 stReqOpt = New clsWebRequest.stRequestOptions
                 stReqOpt.URL = URL3DSpace + "/resources/v1/modeler/documents/" + sDocID + "/files/CheckinTicket"
                 stReqOpt.Method = clsWebRequest.eMethod.PUT

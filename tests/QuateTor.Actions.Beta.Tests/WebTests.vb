@@ -128,6 +128,18 @@ Public Class WebTests
         End Using
     End Sub
 
+    ''' <summary>Right after the passport login no 3DSpace ticket exists yet: the upload fetches it and sends it.</summary>
+    <Fact>
+    Public Sub UploadFileRightAfterLoginSendsTheFetchedToken()
+        Dim doc = Path.Combine(TempDir(), "Offer.txt")
+        File.WriteAllText(doc, "offer")
+        Using web As New WebServer(AddressOf Space)
+            Dim app As New cls3DxWebApp(web.Url & "passport/", web.Url & "space", "T1")
+            Assert.True(app.Login("alice", "p&ss+1"))
+            Assert.Equal("checked in", app.UploadFile("D1", doc))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RestClientPrintsReplyOrStatus()
         Using web As New WebServer(Function(req, resp)
