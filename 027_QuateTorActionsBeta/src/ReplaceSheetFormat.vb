@@ -275,7 +275,7 @@ Public Class ReplaceSheetFormat
             Dim DummySheetFormatInFolder As String
             ' The dummy format is looked up in a SOLIDWORKS subfolder beside this assembly, not
             ' beside the drawing.
-            currentLocation = Path.GetDirectoryName(Path.GetFullPath(New Uri(Assembly.GetExecutingAssembly().CodeBase).AbsolutePath))
+            currentLocation = Path.GetDirectoryName(Path.GetFullPath(New Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath))
             DummySheetFormatInFolder = Path.Combine(currentLocation, "SOLIDWORKS\" + "dummy.slddrt")
 
             ' same Format in that case nested
