@@ -121,4 +121,11 @@ Public Class PropertyGridTests
         IO.File.Delete(book)
     End Sub
 
+    ''' <summary>Nothing converted for a String property stays Nothing, as for Integer?.</summary>
+    <Fact>
+    Public Sub NothingConvertsToNothingForAStringProperty()
+        Assert.Null(ConvertProp.ConvertToPropType(Nothing, GetType(String)))
+        Assert.Null(ConvertProp.ConvertToPropType(Nothing, GetType(Integer?)))
+    End Sub
+
 End Class
