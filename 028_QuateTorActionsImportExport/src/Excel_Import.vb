@@ -69,9 +69,9 @@ Public Sub Run(context As IRunContext, options As IRunOptions) Implements IActio
         Dim cn = New SqlUtil(sqlSrv, sqlDb, sqlUsr, sqlPwd, IntegratedSecurity)
         ' A batch id already present in either target table stops the import before any rows are
         ' written.
-        Dim metadatadt As DataTable = cn.Read("Select Top(1) * FROM " & metaDataTbl & " where [GUID]='" & uniquebatchImportGuid & "'", False)
+        Dim metadatadt As DataTable = cn.Read("Select Top(1) * FROM [" & metaDataTbl.Replace("]", "]]") & "] where [GUID]='" & uniquebatchImportGuid & "'", False)
         If metadatadt.Rows.Count > 0 Then Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
-        Dim parentChilddt As DataTable = cn.Read("select Top(1) * FROM " & parentChildTbl & " where [GUID]='" & uniquebatchImportGuid & "'", False)
+        Dim parentChilddt As DataTable = cn.Read("select Top(1) * FROM [" & parentChildTbl.Replace("]", "]]") & "] where [GUID]='" & uniquebatchImportGuid & "'", False)
         If parentChilddt.Rows.Count > 0 Then Throw New ApplicationException(My.Resources.Language.EPDM_XML_IMPORT_SOLROTIATaksID_ALLREADY_USED)
 
 

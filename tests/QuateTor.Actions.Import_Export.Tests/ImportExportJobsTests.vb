@@ -249,6 +249,26 @@ Public Class ImportExportJobsTests
     End Sub
 
     ''' <summary>
+    ''' The older Excel action into target tables whose names need brackets (a blank in one of them).
+    ''' </summary>
+    <Theory>
+    <InlineData("B Items", "BLinks")>
+    <InlineData("CItems", "C Links")>
+    Public Sub ExcelImportIntoTablesNamedWithBlanks(items As String, links As String)
+        Dim dir = TempDir(), book As New NPOI.XSSF.UserModel.XSSFWorkbook()
+        Dim sheet = book.CreateSheet("Frame")
+        sheet.CreateRow(0).CreateCell(0).SetCellValue("Number")
+        sheet.CreateRow(1).CreateCell(0).SetCellValue("P-10")
+        Using fs = File.Create(Path.Combine(dir, "parts.xlsx")) : book.Write(fs) : End Using
+        Dim run As New DbJob(dir, DatasourceStep(),
+            Query("N", "CREATE TABLE [" & items & "] (GUID nvarchar(255), DPSGUID nvarchar(255), Number nvarchar(max)); CREATE TABLE [" & links & "] (GUID nvarchar(255), DPSGUIDParent nvarchar(255), DPSGUIDChild nvarchar(255))"),
+            Ie("Excel_Import", Sql("ExcelFile", Path.Combine(dir, "parts.xlsx"), "MetaDataTable", items, "ParentChild", links, "Guid", "%BATCH%")),
+            Query("X", "SELECT i.Number, l.DPSGUIDParent FROM [" & items & "] i JOIN [" & links & "] l ON l.DPSGUIDChild = i.DPSGUID WHERE i.GUID = '%BATCH%'"))
+        Assert.Null(run.Error)
+        Assert.Equal({"P-10 Frame"}, Rows(run, "X"))
+    End Sub
+
+    ''' <summary>
     ''' The alias-set editor shows a set file with its attribute labels and, confirmed, writes the
     ''' sets back without the label column.
     ''' </summary>
