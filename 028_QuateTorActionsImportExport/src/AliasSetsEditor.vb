@@ -264,9 +264,9 @@ Public Class AliasSetsEditor
             If Not String.IsNullOrEmpty(_jobPath) Then
                 fullPath = Path.GetFullPath(Path.Combine(_jobPath, filePath.TrimStart("\"c)))
             End If
-        ElseIf Not File.Exists(filePath) AndAlso Not Directory.Exists(filePath) Then
-            ' A rooted path that does not exist falls back to the same file name in the folder
-            ' Path.GetDirectoryName(_jobPath) returns, and only if that file exists.
+        ElseIf Not String.IsNullOrEmpty(_jobPath) AndAlso Not File.Exists(filePath) AndAlso Not Directory.Exists(filePath) Then
+            ' With a job path given, a rooted path that does not exist falls back to the same file
+            ' name in the folder Path.GetDirectoryName(_jobPath) returns, and only if that file exists.
             Dim expectedFullPath As String = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(_jobPath), Path.GetFileName(filePath)))
             If File.Exists(expectedFullPath) Then
                 fullPath = expectedFullPath
