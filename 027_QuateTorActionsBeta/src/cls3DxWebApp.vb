@@ -126,9 +126,11 @@ Public Class cls3DxWebApp
             msPassportTicket = oJSON.GetValue("lt", "")
             Dim sFullUsername As String = System.Web.HttpUtility.UrlEncode(sUsername)
             Dim sFullPassword As String = System.Web.HttpUtility.UrlEncode(sPassword)
-            ' The ticket, username and password go in the query string, each URL-encoded so that
+            ' The ticket, username and password go in the form body, each URL-encoded so that
             ' characters such as & or + in a password do not split the parameters.
-            stReqOpt.URL = msURL3DPASSPORT + "login?lt=" + System.Web.HttpUtility.UrlEncode(msPassportTicket) + "&username=" + sFullUsername + "&password=" + sFullPassword
+            stReqOpt.URL = msURL3DPASSPORT + "login"
+            stReqOpt.PayLoad = "lt=" + System.Web.HttpUtility.UrlEncode(msPassportTicket) + "&username=" + sFullUsername + "&password=" + sFullPassword
+            stReqOpt.ContentType = clsWebRequest.eContentType.form
             stReqOpt.Method = clsWebRequest.eMethod.POST
             ' A 302 Found counts as success as well as 200, since a passport login may answer with
             ' a redirect.

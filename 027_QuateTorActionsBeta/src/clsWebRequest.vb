@@ -22,6 +22,7 @@ Public Class clsWebRequest
     Public Enum eContentType
         <System.ComponentModel.Description("json")> json = 10
         <System.ComponentModel.Description("xml")> xml = 20
+        <System.ComponentModel.Description("form")> form = 30
     End Enum
 
     Public Enum eMethod
@@ -166,6 +167,8 @@ Public Class clsWebRequest
             Select Case mstRequestOptions.ContentType
                 Case eContentType.xml
                     sContentType = "text/xml" 'say it is XML
+                Case eContentType.form
+                    sContentType = "application/x-www-form-urlencoded"
                 Case Else
                     sContentType = "application/json" 'say it is JSON
             End Select

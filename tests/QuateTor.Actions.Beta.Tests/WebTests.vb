@@ -53,7 +53,8 @@ Public Class WebTests
     Private Shared Function Passport(req As HttpListenerRequest, resp As HttpListenerResponse) As String
         If req.QueryString("action") = "get_auth_params" Then Return "{""lt"":""LT-7""}"
         If req.HttpMethod = "POST" Then
-            If req.QueryString("lt") = "LT-7" AndAlso req.QueryString("username") = "alice" AndAlso req.QueryString("password") = "p&ss+1" Then
+            Dim form = Web.HttpUtility.ParseQueryString(New StreamReader(req.InputStream).ReadToEnd())
+            If form("lt") = "LT-7" AndAlso form("username") = "alice" AndAlso form("password") = "p&ss+1" Then
                 resp.AppendCookie(New Cookie("CASTGC", "TGC-1", "/"))
                 Return ""
             End If
@@ -84,6 +85,7 @@ Public Class WebTests
             Assert.True(app.IsLoggedIn)
             Assert.Equal("CSRF-9", app.Ticket_3DSpace)
             Assert.Equal(3, web.Requests.Count)
+            Assert.All(web.Requests, Sub(r) Assert.DoesNotContain("password", r))
 
             ' a refused password: the session is stored, signed in nowhere
             run = New BetaJob(connect("wrong"))
