@@ -268,10 +268,14 @@ Public Class AbasBomExport
                                   aliasSetParentChild As AliasSetsUtil.AliasSet,
                                   xml As SolidWorksExchange,
                                   lstNamesOfProperties As List(Of String),
-                                  Optional parentBomObject As QuateTor.Actions.Import_Export.ABAS.BOM.Object = Nothing)
+                                  Optional parentBomObject As QuateTor.Actions.Import_Export.ABAS.BOM.Object = Nothing,
+                                  Optional path As List(Of String) = Nothing)
 
     ' The parent is added before its children, so objects appear depth-first with each parent
     ' ahead of its subtree. A part used under several parents is written once per occurrence.
+    ' path holds the objects above guid; one that is already on it closes a loop in the links.
+    If path Is Nothing Then path = New List(Of String)
+    If path.Contains(guid) Then Throw New ApplicationException(My.Resources.Language.TruTopsFabMasterDataExport_Msg_NoMainAssembly)
     Dim bomObject = CreateXmlObject(guid,
                                dtMetaData,
                                dtParentChild,
@@ -297,7 +301,8 @@ Public Class AbasBomExport
                           aliasSetParentChild,
                           xml,
                           lstNamesOfProperties,
-                          bomObject)
+                          bomObject,
+                          path.Concat({guid}).ToList)
     Next
   End Sub
 

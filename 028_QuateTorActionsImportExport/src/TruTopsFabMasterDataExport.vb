@@ -260,16 +260,20 @@ Public Class TruTopsFabMasterDataExport
 
     ''' <summary>
     ''' Writes the part for guid and then recurses into each child in link-row order, so an
-    ''' assembly always comes before its children in Parts. No set of visited nodes is kept, so
-    ''' the links must be acyclic below the main assembly. A child linked under two parents is
-    ''' written once for each parent.
+    ''' assembly always comes before its children in Parts. path holds the nodes above guid; a
+    ''' node that is already on it closes a loop in the links, and the run fails as for a loop
+    ''' without a main assembly. A child linked under two parents is written once for each parent.
     ''' </summary>
     Private Sub TraverseParentChild(ByVal guid As String, _
                                     ByVal dtMetaData As DataTable, _
                                     ByVal dtParentChild As DataTable, _
                                     ByVal aliasMetaData As AliasSetsUtil.AliasSet, _
                                     ByVal aliasParentChild As AliasSetsUtil.AliasSet, _
-                                    ByVal xml As PPSImport)
+                                    ByVal xml As PPSImport, _
+                                    Optional ByVal path As List(Of String) = Nothing)
+
+        If path Is Nothing Then path = New List(Of String)
+        If path.Contains(guid) Then Throw New ApplicationException(My.Resources.Language.TruTopsFabMasterDataExport_Msg_NoMainAssembly)
 
         Dim dtv As DataView
         dtv = New DataView(dtParentChild)
@@ -284,7 +288,7 @@ Public Class TruTopsFabMasterDataExport
         ' still appear as resources of its working step.
         If CreateChildNodesInAssemblyXML Then
             For Each r As DataRow In lst
-                TraverseParentChild(r("DPSGUIDChild"), dtMetaData, dtParentChild, aliasMetaData, aliasParentChild, xml)
+                TraverseParentChild(r("DPSGUIDChild"), dtMetaData, dtParentChild, aliasMetaData, aliasParentChild, xml, path.Concat({guid}).ToList)
             Next
         End If
 

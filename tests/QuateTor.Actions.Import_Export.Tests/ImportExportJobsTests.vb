@@ -285,4 +285,21 @@ Public Class ImportExportJobsTests
         Assert.Equal({"PDM,Infor", "Number,Keys.Item", "Name,KTxt"}, IO.File.ReadAllLines(file).Where(Function(l) l <> ""))
     End Sub
 
+    ''' <summary>
+    ''' Links that loop below the one main assembly (A, B, C, B) stop the TruTops and ABAS BOM
+    ''' exports with their error.
+    ''' </summary>
+    <Fact>
+    Public Sub TruTopsExportRefusesLinkLoop()
+        Dim dir = TempDir()
+        Dim run As New DbJob(dir, DatasourceStep(),
+            Query("N", "INSERT INTO MetaData (GUID, DPSGUID, Attribute01) VALUES ('L1', 'A', 'A-1'), ('L1', 'B', 'B-1'), ('L1', 'C', 'C-1'); " &
+                       "INSERT INTO ParentChild (GUID, DPSGUIDParent, DPSGUIDChild) VALUES ('L1', 'A', 'B'), ('L1', 'B', 'C'), ('L1', 'C', 'B')"),
+            Ie("TruTopsFabMasterDataExport", "Datasource", "%DS%", "DpsTaskId", "L1", "MetaDataAlias", "PartNo", "ParentChildAlias", "ArticleNo", "XmlFile", Path.Combine(dir, "t.xml")))
+        Assert.Equal("Error: There is no main assembly.", run.Error.Message)
+        ' The ABAS BOM export walks the links the same way.
+        Dim abas As New DbJob(dir, DatasourceStep(), Ie("AbasBomExport", "Datasource", "%DS%", "SolrotiaTaskId", "L1", "MetaDataAlias", "ErpId", "ParentChildAlias", "anzahl", "Filename", "Attribute01", "XmlDirectory", dir))
+        Assert.Equal("Error: There is no main assembly.", abas.Error.Message)
+    End Sub
+
 End Class
