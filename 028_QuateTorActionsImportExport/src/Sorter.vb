@@ -151,8 +151,8 @@ Public Class Sorter
       Try
         context.Log(IRunContext.LogLevel.Info, "Read MetaData")
         ' Drawings and parentless documents already have a level, so they are absent from mdTable
-        ' and are not written back. Their pairs as parent are never marked, since only rows
-        ' levelled in the loop release pairs.
+        ' and are not written back. Only rows levelled in the loop release pairs, so pairs under
+        ' them are not read below.
         query = String.Format("SELECT * FROM {0} WHERE {1} IS NULL", metadataTable, "Level")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
@@ -170,9 +170,11 @@ Public Class Sorter
       Dim pcTable As Data.DataTable
       Try
         context.Log(IRunContext.LogLevel.Info, "Read ParentChild")
-        query = String.Format("SELECT {1},{2} FROM {0}", parentChildTable, "DPSGUIDParent", "DPSGUIDChild")
+        ' Only pairs whose parent is in mdTable are read, so the children of a drawing start as top
+        ' documents.
+        query = String.Format("SELECT {1},{2} FROM {0} WHERE {1} IN (SELECT {3} FROM {4} WHERE {5} IS NULL AND {4}.{6}={0}.{6})", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "DPSGUID", metadataTable, "Level", "GUID")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
-          query &= String.Format(" WHERE {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
+          query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If
         ' FindChild and GetParents binary-search the child column, so this order must match the
         ' order VB's < operator gives for these strings.

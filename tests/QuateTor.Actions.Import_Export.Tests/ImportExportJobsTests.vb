@@ -302,4 +302,18 @@ Public Class ImportExportJobsTests
         Assert.Equal("Error: There is no main assembly.", abas.Error.Message)
     End Sub
 
+    ''' <summary>A drawing (level 0) above an assembly: the assembly is sorted as a top document, its part below it.</summary>
+    <Fact>
+    Public Sub SorterPassesOverDrawingParent()
+        Dim job = Load(TempDir(), DatasourceStep(),
+            Query("N", "INSERT INTO MetaData (GUID, DPSGUID, SOLROTIAKeyId) VALUES ('S2', 'D', 'frame.slddrw'), ('S2', 'A', 'frame.sldasm'), ('S2', 'P', 'bolt.sldprt'); " &
+                       "INSERT INTO ParentChild (GUID, DPSGUIDParent, DPSGUIDChild) VALUES ('S2', 'D', 'A'), ('S2', 'A', 'P')"),
+            Ie("Sorter", "SqlServer", Server, "SqlDatabase", DbJob.Database, "SqlUser", "sa", "SqlPassword", "x", "SolrotiaTaskId", "S2"),
+            Query("L", "SELECT SOLROTIAKeyId, Level FROM MetaData WHERE GUID = 'S2' ORDER BY Level"))
+        ' A sort that does not end is cancelled after a minute, and leaves the levels unwritten.
+        Dim run = Task.Run(Function() New JobRun(job))
+        If Not run.Wait(60000) Then job.Runner.Cancel = True
+        Assert.Equal({"frame.slddrw 0", "frame.sldasm 1", "bolt.sldprt 2"}, CType(run.Result.Var("L"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+    End Sub
+
 End Class
