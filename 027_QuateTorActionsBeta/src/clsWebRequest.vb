@@ -125,9 +125,10 @@ Public Class clsWebRequest
 
             Dim oTask As Task = UploadAsync(sURL, sFile, sTicketParameter, sTicket, sPayload, lstHeader, moHttpClient)
 
-            While oTask.IsCompleted = False Or oTask.IsFaulted = True
+            While oTask.IsCompleted = False
                 System.Threading.Thread.Sleep(10)
             End While
+            If oTask.IsFaulted Then Throw oTask.Exception.InnerException
 
             oResponse = msResponse
             Return True
@@ -144,9 +145,10 @@ Public Class clsWebRequest
 
             Dim oTask As Task = DownloadAsync(sURL, sFile, moHttpClient, lstHeader)
 
-            While oTask.IsCompleted = False Or oTask.IsFaulted = True
+            While oTask.IsCompleted = False
                 System.Threading.Thread.Sleep(10)
             End While
+            If oTask.IsFaulted Then Throw oTask.Exception.InnerException
 
             oResponse = msResponse
             Return True

@@ -142,6 +142,23 @@ Public Class WebTests
         End Using
     End Sub
 
+    ''' <summary>A file store that refuses the file: the upload fails instead of waiting for ever.</summary>
+    <Fact>
+    Public Sub UploadFileRefusedByTheStoreFails()
+        Dim doc = Path.Combine(TempDir(), "Offer.txt")
+        File.WriteAllText(doc, "offer")
+        Using web As New WebServer(Function(req, resp)
+                                       If req.Url.AbsolutePath <> "/fcs" Then Return Space(req, resp)
+                                       resp.StatusCode = 507
+                                       Return ""
+                                   End Function)
+            Dim app As New cls3DxWebApp(web.Url & "passport/", web.Url & "space", "T1")
+            Assert.True(app.Login("alice", "p&ss+1"))
+            Dim upload = Threading.Tasks.Task.Run(Function() app.UploadFile("D1", doc))
+            Assert.Throws(Of AggregateException)(Sub() upload.Wait(30000))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RestClientPrintsReplyOrStatus()
         Using web As New WebServer(Function(req, resp)
