@@ -130,9 +130,10 @@ Public Class WebTests
         End Using
     End Sub
 
-    ''' <summary>Right after the passport login no 3DSpace ticket exists yet: the upload fetches it and sends it.</summary>
+    ''' <summary>Right after the passport login no 3DSpace ticket exists yet: the upload fetches it and sends it.
+    ''' A file store that refuses the file makes the upload fail instead of waiting for ever.</summary>
     <Fact>
-    Public Sub UploadFileRightAfterLoginSendsTheFetchedToken()
+    Public Sub UploadFileRightAfterLoginSendsTheFetchedTokenOrFailsWhenRefused()
         Dim doc = Path.Combine(TempDir(), "Offer.txt")
         File.WriteAllText(doc, "offer")
         Using web As New WebServer(AddressOf Space)
@@ -140,13 +141,7 @@ Public Class WebTests
             Assert.True(app.Login("alice", "p&ss+1"))
             Assert.Equal("checked in", app.UploadFile("D1", doc))
         End Using
-    End Sub
 
-    ''' <summary>A file store that refuses the file: the upload fails instead of waiting for ever.</summary>
-    <Fact>
-    Public Sub UploadFileRefusedByTheStoreFails()
-        Dim doc = Path.Combine(TempDir(), "Offer.txt")
-        File.WriteAllText(doc, "offer")
         Using web As New WebServer(Function(req, resp)
                                        If req.Url.AbsolutePath <> "/fcs" Then Return Space(req, resp)
                                        resp.StatusCode = 507
