@@ -29,14 +29,14 @@ Public Class ComparePicture
         ComparePictures(context.Variable.Resolve(Me.Picture1), context.Variable.Resolve(Me.Picture2), Me.OverlayResultPicture, context.Variable.Resolve(Me.ResultPicture), context.Runner, Differenz)
 
         ' The dictionary is shared by all steps of the run and keyed by the resolved result
-        ' picture path. Add throws if the same path is recorded twice.
+        ' picture path. A path recorded again keeps the last count.
         If context.RunInfo("Zeichnungsfehler") Is Nothing Then
             context.RunInfo("Zeichnungsfehler") = New Dictionary(Of String, Double)
         End If
 
         If Differenz >= 0 Then
             Dim fehlerliste As Dictionary(Of String, Double) = context.RunInfo("Zeichnungsfehler")
-            fehlerliste.Add(context.Variable.Resolve(Me.ResultPicture), Differenz)
+            fehlerliste(context.Variable.Resolve(Me.ResultPicture)) = Differenz
             context.RunInfo("Zeichnungsfehler") = fehlerliste
         End If
     End Sub

@@ -100,7 +100,8 @@ Public Class MoreJobTests
             bmp.SetPixel(4, 3, Drawing.Color.Red)
             bmp.Save(b, Drawing.Imaging.ImageFormat.Png)
         End Using
-        Dim run As New JobRun(JobRun.Sw("ComparePicture", "Picture1", a, "Picture2", b, "ResultPicture", result))
+        Dim run As New JobRun(JobRun.Sw("ComparePicture", "Picture1", a, "Picture2", b, "ResultPicture", result),
+                              JobRun.Sw("ComparePicture", "Picture1", a, "Picture2", b, "ResultPicture", result))
         Assert.Null(run.Completed?.Error)
         Assert.True(File.Exists(result))
         Assert.Equal(2.0, CType(run.Job.RunContext.RunInfo("Zeichnungsfehler"), Dictionary(Of String, Double))(result))
