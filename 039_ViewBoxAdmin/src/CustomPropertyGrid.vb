@@ -335,9 +335,9 @@ Class CustomPropertyGrid
             'do-support for list of object of class
             Dim value = _pi.GetValue(_cls, Nothing)
             ' Only generic ILists whose item type can be instantiated are wrapped, so List(Of
-            ' String) is not wrapped because String is sealed. A wrapped list must not be Nothing
-            ' here, because For Each over Nothing throws.
-            If ret AndAlso GetType(System.Collections.IList).IsAssignableFrom(_pi.PropertyType) AndAlso _pi.PropertyType.IsGenericType Then
+            ' String) is not wrapped because String is sealed. A list that is Nothing is not
+            ' wrapped either, so Value returns Nothing for it.
+            If ret AndAlso value IsNot Nothing AndAlso GetType(System.Collections.IList).IsAssignableFrom(_pi.PropertyType) AndAlso _pi.PropertyType.IsGenericType Then
                 Dim t = _pi.PropertyType.GetGenericArguments(0)
                 If Not t.IsSealed And Not t.IsAbstract Then
                     Dim itemlist As New List(Of CustomClass)

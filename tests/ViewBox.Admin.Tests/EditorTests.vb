@@ -142,4 +142,18 @@ Public Class EditorTests
         End Try
     End Sub
 
+    ''' <summary>An object whose list of items is not assigned yet still shows in the grid, the list as Nothing.</summary>
+    <Fact>
+    Public Sub GridShowsAnUnassignedItemList()
+        Using grid As New Global.ViewBox.Admin.SolrotiaPropertyGrid
+            grid.SelectedObject = New Folder
+            Dim shown = CType(grid, PropertyGrid).SelectedObject
+            Assert.Null(ComponentModel.TypeDescriptor.GetProperties(shown, New Attribute() {})("Subfolders").GetValue(shown))
+        End Using
+    End Sub
+
+    Public Class Folder
+        Public Property Subfolders As List(Of Folder)
+    End Class
+
 End Class
