@@ -341,7 +341,7 @@ Public Class cls3DxWebApp
                         '    Lets check how much records we have as total
                         Dim oJSON As New clsJSON(sResponse)
                         Dim nTotalItems As Integer = CInt(oJSON.GetValue("totalItems", ""))
-                        If nTotalItems < nTop Then
+                        If nTotalItems <= nTop * (nSkip + 1) Then
                             fDone = True
                         Else
                             nSkip = nSkip + 1

@@ -130,6 +130,24 @@ Public Class WebTests
         End Using
     End Sub
 
+    ''' <summary>A search of 1500 parts, answered a page ($top, $skip) at a time, each page with the overall count:
+    ''' getting all of them asks for two pages.</summary>
+    <Fact>
+    Public Sub FindCADFileGetAllGathersEveryPageOfALargeSearch()
+        Using web As New WebServer(Function(req, resp)
+                                       If Not req.Url.AbsolutePath.EndsWith("/dseng:EngItem/search") Then Return Space(req, resp)
+                                       Dim skip = CInt(req.QueryString("$skip")), top = CInt(req.QueryString("$top"))
+                                       Dim members = Enumerable.Range(skip, Math.Max(0, Math.Min(top, 1500 - skip))).Select(Function(i) $"{{""id"":""E{i}""}}")
+                                       Return "{""totalItems"":1500,""member"":[" & String.Join(",", members) & "]}"
+                                   End Function)
+            Dim app As New cls3DxWebApp(web.Url & "passport/", web.Url & "space", "T1")
+            Assert.True(app.Login("alice", "p&ss+1"))
+            Dim find = Threading.Tasks.Task.Run(Function() app.FindCADFile("bolt", "VPLMProjectLeader.Company.Common", True))
+            Assert.True(find.Wait(20000))
+            Assert.Equal(Enumerable.Range(0, 1500).Select(Function(i) "E" & i), find.Result.Select(Function(d) d.id))
+        End Using
+    End Sub
+
     ''' <summary>Right after the passport login no 3DSpace ticket exists yet: the upload fetches it and sends it.
     ''' A file store that refuses the file makes the upload fail instead of waiting for ever.</summary>
     <Fact>
