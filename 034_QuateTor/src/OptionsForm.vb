@@ -455,7 +455,7 @@ Public Class OptionsForm
                     txtJobpath.Text = GetDbConfigValue("JOBPATH")
                     chkDebug.Checked = Val(GetDbConfigValue("DEBUG")) <> 0
 
-                    ' These flags are set after the fields are filled, so the TextChanged events
+                    ' These flags are set after the fields are filled, so the change events
                     ' from loading do not count as user edits.
                     _dbValuesLoaded = True
                     _dbValuesChanged = False
@@ -577,7 +577,7 @@ Public Class OptionsForm
             dgv.BeginEdit(False)
         End If
     End Sub
-    Private Sub DbValues_Changed(sender As Object, e As EventArgs) Handles txtWorkdir.TextChanged, txtTimerintervall.TextChanged, txtTimeToStart.TextChanged, txtTimeToStop.TextChanged, txtJobpath.TextChanged
+    Private Sub DbValues_Changed(sender As Object, e As EventArgs) Handles txtWorkdir.TextChanged, txtTimerintervall.TextChanged, txtTimeToStart.TextChanged, txtTimeToStop.TextChanged, txtJobpath.TextChanged, chkDebug.CheckedChanged
         _dbValuesChanged = True
     End Sub
     Private Sub chkWindowsAuthentication_CheckedChanged(sender As Object, e As EventArgs) Handles chkDbWindowsAuthentication.CheckedChanged

@@ -157,6 +157,18 @@ Public Class ServerTests
         db.GetConfigValue("TIMERINTERVALL", "GLOBAL", interval, "")
         db.GetConfigValue("JOBPATH", "GLOBAL", jobPath, "")
         Assert.Equal({"2000", Path.Combine(_dir, "jobs")}, {interval, jobPath})
+        ' A second showing that only ticks Debug on the global page writes DEBUG as well.
+        Using form As New QuateTor.OptionsForm(New QuateTor.QuateTorServerSettings(Instance), Environment.MachineName)
+            form.Show()
+            Dim control = Function(name As String) form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+            Dim tree = CType(control("tvOptions"), TreeView)
+            tree.SelectedNode = tree.Nodes("nodeRuntime").Nodes("nodeRuntimeGlobal")
+            CType(control("chkDebug"), CheckBox).Checked = True
+            CType(control("cmdOK"), Button).PerformClick()
+        End Using
+        Dim debug = ""
+        db.GetConfigValue("DEBUG", "GLOBAL", debug, "")
+        Assert.Equal("1", debug)
         settings.Password = "Pässwört" : settings.Save()
         Assert.Equal("Pässwört", New QuateTor.QuateTorServerSettings(Instance).Password)
     End Sub
