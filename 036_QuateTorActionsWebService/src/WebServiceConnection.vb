@@ -112,7 +112,7 @@ Public Class WebServiceConnection : Implements IDisposable
 #Region "public methods"
 
     Public Sub DiasableSslVerification()
-        ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As X509Certificate, chain As X509Chain, sslPolicyErrors As SslPolicyErrors) sslPolicyErrors = SslPolicyErrors.None
+        ServicePointManager.ServerCertificateValidationCallback = Function(sender As Object, certificate As X509Certificate, chain As X509Chain, sslPolicyErrors As SslPolicyErrors) True
     End Sub
 
 

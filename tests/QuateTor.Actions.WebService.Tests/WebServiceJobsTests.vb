@@ -94,6 +94,20 @@ Public Class WebServiceJobsTests
         End Using
     End Sub
 
+    ''' <summary>The callback it sets accepts a certificate with policy errors (a self-signed one); the process-wide callback is restored.</summary>
+    <Fact>
+    Public Sub DisableSslVerificationAcceptsAnInvalidCertificate()
+        Dim previous = ServicePointManager.ServerCertificateValidationCallback
+        Try
+            Using con As New QuateTor.Actions.WebService.WebServiceConnection()
+                con.DiasableSslVerification()
+            End Using
+            Assert.True(ServicePointManager.ServerCertificateValidationCallback.Invoke(Nothing, Nothing, Nothing, Security.SslPolicyErrors.RemoteCertificateChainErrors))
+        Finally
+            ServicePointManager.ServerCertificateValidationCallback = previous
+        End Try
+    End Sub
+
     <Fact>
     Public Sub JsonJobs()
         Dim json = "{""kunde"":{""name"":""Meier"",""nummern"":[1,2]}}"
