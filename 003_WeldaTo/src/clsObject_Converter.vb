@@ -44,8 +44,8 @@ Public Class clsObject_Converter
     '/ <param name="oObject">the object to serialize</param>
     '/ <param name="sFileName">the file name</param>
     Public Sub Object_to_XMLFile(ByVal oObject As Object, ByVal sFileName As String)
-        ' FileMode.Create overwrites an existing file. The file is opened before the Try, so an
-        ' error opening it reaches the caller, while serialization errors are swallowed.
+        ' FileMode.Create overwrites an existing file. Errors opening it or serializing reach the
+        ' caller; the file is closed either way.
         Dim serializer As New XmlSerializer(oObject.GetType)
 
         Dim writer As New System.IO.FileStream(sFileName, System.IO.FileMode.Create)
@@ -54,7 +54,7 @@ Public Class clsObject_Converter
             serializer.Serialize(writer, oObject)
 
         Catch ex As Exception
-
+            Throw
         Finally
             writer.Close()
         End Try

@@ -257,4 +257,10 @@ Public Class WeldaToTests
         Assert.Equal("AddJob", Assert.Single(saved.Settings).JobName)
     End Sub
 
+    ''' <summary>A list holding a type the serializer does not know cannot be written: the error reaches the caller.</summary>
+    <Fact>
+    Public Sub XmlFileSerializationErrorReachesTheCaller()
+        Assert.Throws(Of InvalidOperationException)(Sub() Call New clsObject_Converter().Object_to_XMLFile(New List(Of Object) From {New clsSetting}, Path.Combine(_folder, "list.xml")))
+    End Sub
+
 End Class
