@@ -239,10 +239,11 @@ Public Class SwoodCenterRun
             If shareJobsQueries IsNot Nothing AndAlso shareJobsQueries.Count > 0 Then
 
 
-                ' A non-zero result ends the run without logging. The Finally block still
+                ' A non-zero result fails the action with that code. The Finally block still
                 ' disconnects.
-                If swcs.ExecuteJobsQueries(shareJobsQueries) <> 0 Then
-                    Exit Sub
+                Dim errorCode As Integer = swcs.ExecuteJobsQueries(shareJobsQueries)
+                If errorCode <> 0 Then
+                    Throw New ApplicationException("SWOOD Center error code: " & errorCode)
                 End If
 
                 If shareJobsQueries.Item(1).m_QueryStatus = 1 Then

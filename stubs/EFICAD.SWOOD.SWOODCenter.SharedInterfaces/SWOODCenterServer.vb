@@ -23,9 +23,13 @@ Namespace EFICAD.SWOOD.SWOODCenter.SharedInterfaces
             RemotingConfiguration.RegisterWellKnownServiceType(GetType(SWOODCenterServer), "SWOODCenterObj", WellKnownObjectMode.Singleton)
         End Sub
 
-        ''' <summary>Records each query and marks it as handled, with the status "Created".</summary>
+        ''' <summary>Records each query and marks it as handled, with the status "Created". A call holding a
+        ''' query without article code is refused whole: 1, nothing created.</summary>
         Public Function ExecuteJobsQueries(ByRef queries As SharedJobsQueries) As Integer Implements ICommunicationService.ExecuteJobsQueries
             If queries Is Nothing Then Return 0
+            For i As Integer = 1 To queries.Count
+                If String.IsNullOrEmpty(queries(i).m_JobData.m_SCJobArtCode) Then Return 1
+            Next
             SyncLock Received
                 For i As Integer = 1 To queries.Count
                     queries(i).m_QueryStatus = 1

@@ -40,6 +40,11 @@ Public Class SwoodCenterTests
         ' the status the center gave back is logged
         Dim log = Directory.GetFiles(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLROTIA Software", "QuateTor", "Log"), job.LogFileId & "*.dpslog").Single
         Assert.Contains("SWOOD Center Status: Created", File.ReadAllText(log))
+
+        ' a task whose article has no code: the center refuses the queries, and the step fails
+        Dim refused = Guid.NewGuid.ToString
+        Sql("INSERT INTO MetaData (GUID, DPSGUID, Attribute01, Attribute02, Attribute03) VALUES (@p0, @p1, @p2, @p3, @p4)", refused, Guid.NewGuid.ToString, "", "Width", "500")
+        Assert.NotNull(New BetaJob(DatasourceStep(), Act("SwoodCenterRun", "DpsTaskId", refused, "Datasource", "%DS%")).Error)
     End Sub
 
 End Class
