@@ -530,7 +530,7 @@ Public Class cls3DxWebApp
                     oPayloadJSON.AddAttribute("id", "000000800000000C0000000000000000", "")
                     oPayloadJSON.AddAttribute("type", "string", "")
                     oPayloadJSON.AddAttribute("updateAction", "CONNECT", "")
-                    Dim sDataKey As String = oPayloadJSON.AddObject("dataelemets", "", Nothing)
+                    Dim sDataKey As String = oPayloadJSON.AddObject("dataelements", "", Nothing)
                     oPayloadJSON.AddAttribute("title", System.IO.Path.GetFileName(sFilePath), sDataKey)
                     oPayloadJSON.AddAttribute("name", "string", sDataKey)
                     oPayloadJSON.AddAttribute("comments", "", sDataKey)
