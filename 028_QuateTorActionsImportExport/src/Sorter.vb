@@ -98,7 +98,7 @@ Public Class Sorter
       'set metadata Level field to NULL
       Try
         context.Log(IRunContext.LogLevel.Info, "Set Level to NULL")
-        query = String.Format("UPDATE {0} SET {1}=NULL ", metadataTable, "Level")
+        query = String.Format("UPDATE {0} SET {1}=NULL ", metadataTable, metadataLevelField)
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" WHERE {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If
@@ -116,7 +116,7 @@ Public Class Sorter
       'set metadata Level field to 0 for all drawings
       Try
         context.Log(IRunContext.LogLevel.Info, "Set Level to 0 for drawings")
-        query = String.Format("UPDATE {0} SET {1}=0 WHERE ({2} LIKE '%.slddrw' OR {2} LIKE '%.drw') ", metadataTable, "Level", "SOLROTIAKeyId")
+        query = String.Format("UPDATE {0} SET {1}=0 WHERE ({2} LIKE '%.slddrw' OR {2} LIKE '%.drw') ", metadataTable, metadataLevelField, "SOLROTIAKeyId")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If
@@ -133,7 +133,7 @@ Public Class Sorter
       Try
         context.Log(IRunContext.LogLevel.Info, "Set Level to 999 for documents without parents")
         ' Runs after the drawing update, so the IS NULL condition keeps drawings at 0.
-        query = String.Format("UPDATE {0} SET {1}=999 WHERE {1} IS NULL AND NOT EXISTS (SELECT * FROM {2} WHERE {0}.{6} IN ({2}.{3},{2}.{4}) AND {2}.{5}={0}.{5}) ", metadataTable, "Level", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "GUID", "DPSGUID")
+        query = String.Format("UPDATE {0} SET {1}=999 WHERE {1} IS NULL AND NOT EXISTS (SELECT * FROM {2} WHERE {0}.{6} IN ({2}.{3},{2}.{4}) AND {2}.{5}={0}.{5}) ", metadataTable, metadataLevelField, parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "GUID", "DPSGUID")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If
@@ -153,7 +153,7 @@ Public Class Sorter
         ' Drawings and parentless documents already have a level, so they are absent from mdTable
         ' and are not written back. Only rows levelled in the loop release pairs, so pairs under
         ' them are not read below.
-        query = String.Format("SELECT * FROM {0} WHERE {1} IS NULL", metadataTable, "Level")
+        query = String.Format("SELECT * FROM {0} WHERE {1} IS NULL", metadataTable, metadataLevelField)
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If
@@ -172,7 +172,7 @@ Public Class Sorter
         context.Log(IRunContext.LogLevel.Info, "Read ParentChild")
         ' Only pairs whose parent is in mdTable are read, so the children of a drawing start as top
         ' documents.
-        query = String.Format("SELECT {1},{2} FROM {0} WHERE {1} IN (SELECT {3} FROM {4} WHERE {5} IS NULL AND {4}.{6}={0}.{6})", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "DPSGUID", metadataTable, "Level", "GUID")
+        query = String.Format("SELECT {1},{2} FROM {0} WHERE {1} IN (SELECT {3} FROM {4} WHERE {5} IS NULL AND {4}.{6}={0}.{6})", parentChildTable, "DPSGUIDParent", "DPSGUIDChild", "DPSGUID", metadataTable, metadataLevelField, "GUID")
         If Not String.IsNullOrEmpty(solrotiaTaskId) Then
           query &= String.Format(" AND {0}='{1}'", "GUID", solrotiaTaskId.Replace("'", "''"))
         End If

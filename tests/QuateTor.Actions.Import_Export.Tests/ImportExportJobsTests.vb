@@ -316,4 +316,20 @@ Public Class ImportExportJobsTests
         Assert.Equal({"frame.slddrw 0", "frame.sldasm 1", "bolt.sldprt 2"}, CType(run.Result.Var("L"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
     End Sub
 
+    ''' <summary>
+    ''' A level field named in the settings, in a table without a Level column: the old levels in it
+    ''' are reset and the drawing, assembly, part and parentless part get 0, 1, 2 and 999 there.
+    ''' </summary>
+    <Fact>
+    Public Sub SorterWritesNamedLevelField()
+        Dim run As New DbJob(TempDir(), DatasourceStep(),
+            Query("N", "CREATE TABLE SortData (GUID nvarchar(255), DPSGUID nvarchar(255), SOLROTIAKeyId nvarchar(max), Pos int); " &
+                       "INSERT INTO SortData (GUID, DPSGUID, SOLROTIAKeyId, Pos) VALUES ('S3', 'D', 'frame.slddrw', 5), ('S3', 'A', 'frame.sldasm', 5), ('S3', 'P', 'bolt.sldprt', 5), ('S3', 'X', 'nut.sldprt', 5); " &
+                       "INSERT INTO ParentChild (GUID, DPSGUIDParent, DPSGUIDChild) VALUES ('S3', 'D', 'A'), ('S3', 'A', 'P')"),
+            Ie("Sorter", "SqlServer", Server, "SqlDatabase", DbJob.Database, "SqlUser", "sa", "SqlPassword", "x", "MetaDataTable", "SortData", "MetaDataLevelField", "Pos", "SolrotiaTaskId", "S3"),
+            Query("L", "SELECT SOLROTIAKeyId, Pos FROM SortData ORDER BY Pos"))
+        Assert.Null(run.Error)
+        Assert.Equal({"frame.slddrw 0", "frame.sldasm 1", "bolt.sldprt 2", "nut.sldprt 999"}, Rows(run, "L"))
+    End Sub
+
 End Class
