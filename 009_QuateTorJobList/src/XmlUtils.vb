@@ -513,7 +513,20 @@ Friend Class XmlUtils
 				If (pi.GetCustomAttributes(GetType(IgnoreSaveAttribute), False).Count = 0) Then
 					Dim propElm As XmlElement = xmlDoc.CreateElement(pi.Name)
 					Dim valueRaw As Object = pi.GetValue(itemInstace, Nothing)
-					If (valueRaw Is Nothing) Then
+					If GetType(IList).IsAssignableFrom(pi.PropertyType) AndAlso pi.PropertyType.IsGenericType Then
+						' Collections: one element per item (none for Nothing), as XmlToPropertiesFromItemInstace reads them
+						nSave = False
+						Dim itemType As Type = pi.PropertyType.GetGenericArguments()(0)
+						For Each item As Object In If(CType(valueRaw, IList), New ArrayList)
+							Dim itemElm As XmlElement = xmlDoc.CreateElement(pi.Name)
+							If (Not itemType.IsSealed And Not itemType.IsAbstract) Then
+								PropertiesFromItemInstaceToXml(item, xmlDoc, itemElm)
+							Else
+								itemElm.AppendChild(xmlDoc.CreateTextNode(Convert.ToString(item, CultureInfo.InvariantCulture)))
+							End If
+							parentNode.AppendChild(itemElm)
+						Next
+					ElseIf (valueRaw Is Nothing) Then
 						propElm.AppendChild(xmlDoc.CreateTextNode(""))
 					Else
 						Dim info As PropInfo = GetPropertyInfo(pi, valueRaw)

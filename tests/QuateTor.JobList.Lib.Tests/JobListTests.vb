@@ -89,4 +89,25 @@ Public Class JobListTests
         Assert.Equal("Pässwört", JobListSettings.GlobalSettings.Password)
     End Sub
 
+    Public Class WithLists
+        Public Property Names As List(Of String)
+        Public Property Columns As List(Of Column)
+        Public Property Unset As List(Of String)
+    End Class
+
+    <Fact>
+    Public Sub ListPropertiesAreReadBackAsSaved()
+        Dim utils = GetType(Job).Assembly.GetType("QuateTor.JobList.XmlUtils")
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
+        Dim saved As New WithLists With {.Names = New List(Of String) From {"a", "b"}, .Columns = New List(Of Column) From {New Column With {.Name = "File", .Order = 2}}}
+        Dim doc As New Xml.XmlDocument
+        Dim data = doc.CreateElement("Data")
+        utils.GetMethod("PropertiesFromItemInstaceToXml", flags).Invoke(Nothing, {saved, doc, data})
+        Dim read As New WithLists
+        utils.GetMethod("XmlToPropertiesFromItemInstace", flags).Invoke(Nothing, {read, data, "1"})
+        Assert.Equal(saved.Names, read.Names)
+        Assert.Equal({"File 2"}, read.Columns.Select(Function(c) c.Name & " " & c.Order))
+        Assert.Null(read.Unset)
+    End Sub
+
 End Class
