@@ -283,7 +283,20 @@ Public Class XmlUtils
                 If pi.GetCustomAttributes(GetType(IgnoreSaveAttribute), False).Count = 0 Then
                     Dim xProp As XmlElement = xmlDoc.CreateElement(pi.Name)
                     Dim value As Object = pi.GetValue(itemInstace, Nothing)
-                    If value Is Nothing Then
+                    If GetType(IList).IsAssignableFrom(pi.PropertyType) AndAlso pi.PropertyType.IsGenericType Then
+                        'One element per item (none for Nothing), as XmlToPropertiesFromItemInstace reads them
+                        save = False
+                        Dim type As Type = pi.PropertyType.GetGenericArguments()(0)
+                        For Each item As Object In If(CType(value, IList), New ArrayList)
+                            Dim xItem As XmlElement = xmlDoc.CreateElement(pi.Name)
+                            If (Not type.IsSealed And Not type.IsAbstract) Then
+                                PropertiesFromItemInstaceToXml(item, xmlDoc, xItem)
+                            Else
+                                xItem.AppendChild(xmlDoc.CreateTextNode(Convert.ToString(item, Globalization.CultureInfo.InvariantCulture)))
+                            End If
+                            parentNode.AppendChild(xItem)
+                        Next
+                    ElseIf value Is Nothing Then
                         xProp.AppendChild(xmlDoc.CreateTextNode(""))
                     Else
                         Dim pInfo = GetPropertyInfo(pi, value)

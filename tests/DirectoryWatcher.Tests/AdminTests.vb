@@ -58,4 +58,25 @@ Public Class AdminTests
         Assert.Equal({"Inbox", "Neuer Dienst"}, saved.Services.Select(Function(s) s.Name))
     End Sub
 
+    Public Class WithLists
+        Public Property Filters As List(Of String)
+        Public Property Services As List(Of Global.DirectoryWatcher.WatcherService)
+        Public Property Unset As List(Of String)
+    End Class
+
+    <Fact>
+    Public Sub ListPropertiesAreReadBackAsSaved()
+        Dim utils = GetType(Global.DirectoryWatcher.WatcherService).Assembly.GetType("DirectoryWatcher.XmlUtils")
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Static
+        Dim saved As New WithLists With {.Filters = New List(Of String) From {"*.pdf", "*.dxf"}, .Services = New List(Of Global.DirectoryWatcher.WatcherService) From {New Global.DirectoryWatcher.WatcherService With {.Name = "Inbox"}}}
+        Dim doc As New Xml.XmlDocument
+        Dim record = doc.CreateElement("WatcherService")
+        utils.GetMethod("PropertiesFromItemInstaceToXml", flags).Invoke(Nothing, {saved, doc, record})
+        Dim read As New WithLists
+        utils.GetMethod("XmlToPropertiesFromItemInstace", flags).Invoke(Nothing, {read, record, "1"})
+        Assert.Equal(saved.Filters, read.Filters)
+        Assert.Equal({"Inbox"}, read.Services.Select(Function(s) s.Name))
+        Assert.Null(read.Unset)
+    End Sub
+
 End Class
