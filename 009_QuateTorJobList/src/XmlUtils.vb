@@ -318,14 +318,14 @@ Friend Class XmlUtils
                         Else
                             ' simple type
                             Dim value As String = propItem.InnerText
-                            Dim info As PropInfo = GetPropertyInfo(pi, value)
+                            Dim info As PropInfo = GetPropertyInfo(pi, value, itemType)
 
                             Select Case info.Info
                                 Case PropertyInfoEnum.[Enum]
                                     If (IsNumeric(value) = True) Then
-                                        itemToAdd = [Enum].Parse(pi.PropertyType, value)
+                                        itemToAdd = [Enum].Parse(itemType, value)
                                     Else
-                                        itemToAdd = CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, value), [Enum])
+                                        itemToAdd = CType([Enum].Parse(itemType.UnderlyingSystemType, value), [Enum])
                                     End If
 
                                 Case PropertyInfoEnum.Password
@@ -457,11 +457,12 @@ Friend Class XmlUtils
 		Public Property ListIndex As Integer = 0
 	End Class
 
-	Private Shared Function GetPropertyInfo(pi As PropertyInfo, value As Object) As PropInfo
+	Private Shared Function GetPropertyInfo(pi As PropertyInfo, value As Object, Optional propType As Type = Nothing) As PropInfo
 		Dim nInfo As New PropInfo
-		If (pi.PropertyType.IsEnum) Then nInfo.Info = nInfo.Info Or PropertyInfoEnum.[Enum]
-		If (pi.PropertyType Is GetType(Bitmap)) Then nInfo.Info = nInfo.Info Or PropertyInfoEnum.Bitmap
-		If (pi.PropertyType Is GetType(Type)) Then nInfo.Info = PropertyInfoEnum.Type
+		If (propType Is Nothing) Then propType = pi.PropertyType
+		If (propType.IsEnum) Then nInfo.Info = nInfo.Info Or PropertyInfoEnum.[Enum]
+		If (propType Is GetType(Bitmap)) Then nInfo.Info = nInfo.Info Or PropertyInfoEnum.Bitmap
+		If (propType Is GetType(Type)) Then nInfo.Info = PropertyInfoEnum.Type
 
 		' Eigenschaften aus dem Name Attribute verarbeiten
 		Dim CustomAttributes() As Object = pi.GetCustomAttributes(False)
@@ -521,6 +522,8 @@ Friend Class XmlUtils
 							Dim itemElm As XmlElement = xmlDoc.CreateElement(pi.Name)
 							If (Not itemType.IsSealed And Not itemType.IsAbstract) Then
 								PropertiesFromItemInstaceToXml(item, xmlDoc, itemElm)
+							ElseIf (itemType Is GetType(Bitmap)) Then
+								itemElm.AppendChild(xmlDoc.CreateTextNode(Convert.ToBase64String(CType(TypeDescriptor.GetConverter(GetType(Bitmap)).ConvertTo(item, GetType(Byte())), Byte()))))
 							Else
 								itemElm.AppendChild(xmlDoc.CreateTextNode(Convert.ToString(item, CultureInfo.InvariantCulture)))
 							End If

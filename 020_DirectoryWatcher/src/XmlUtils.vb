@@ -131,13 +131,13 @@ Public Class XmlUtils
                             XmlToPropertiesFromItemInstace(value, xNode, version)
                         Else
                             Dim strValue As String = xNode.InnerText
-                            Dim pInfo = GetPropertyInfo(pi, strValue)
+                            Dim pInfo = GetPropertyInfo(pi, strValue, type)
                             Select Case pInfo.Info
                                 Case PropertyInfoEnum.Enum
                                     If (IsNumeric(strValue)) Then
-                                        value = [Enum].Parse(pi.PropertyType, strValue)
+                                        value = [Enum].Parse(type, strValue)
                                     Else
-                                        value = CType([Enum].Parse(pi.PropertyType.UnderlyingSystemType, strValue), [Enum])
+                                        value = CType([Enum].Parse(type.UnderlyingSystemType, strValue), [Enum])
                                     End If
                                 Case PropertyInfoEnum.Password
                                     value = Convert.ChangeType(Crypto.Decrypt(strValue, CCryptoKey), type, System.Globalization.CultureInfo.InvariantCulture)
@@ -222,12 +222,15 @@ Public Class XmlUtils
         Return result
     End Function
 
-    Private Shared Function GetPropertyInfo(pi As PropertyInfo, value As Object) As PropInfo
+    Private Shared Function GetPropertyInfo(pi As PropertyInfo, value As Object, Optional propType As Type = Nothing) As PropInfo
         Dim info As New PropInfo
-        If pi.PropertyType.IsEnum Then
+        If propType Is Nothing Then
+            propType = pi.PropertyType
+        End If
+        If propType.IsEnum Then
             info.Info = info.Info Or PropertyInfoEnum.Enum
         End If
-        If pi.PropertyType Is GetType(Type) Then
+        If propType Is GetType(Type) Then
             info.Info = PropertyInfoEnum.Type
         End If
 

@@ -62,13 +62,15 @@ Public Class AdminTests
         Public Property Filters As List(Of String)
         Public Property Services As List(Of Global.DirectoryWatcher.WatcherService)
         Public Property Unset As List(Of String)
+        Public Property Notify As List(Of IO.NotifyFilters)
     End Class
 
     <Fact>
     Public Sub ListPropertiesAreReadBackAsSaved()
         Dim utils = GetType(Global.DirectoryWatcher.WatcherService).Assembly.GetType("DirectoryWatcher.XmlUtils")
         Dim flags = BindingFlags.NonPublic Or BindingFlags.Static
-        Dim saved As New WithLists With {.Filters = New List(Of String) From {"*.pdf", "*.dxf"}, .Services = New List(Of Global.DirectoryWatcher.WatcherService) From {New Global.DirectoryWatcher.WatcherService With {.Name = "Inbox"}}}
+        Dim saved As New WithLists With {.Filters = New List(Of String) From {"*.pdf", "*.dxf"}, .Services = New List(Of Global.DirectoryWatcher.WatcherService) From {New Global.DirectoryWatcher.WatcherService With {.Name = "Inbox"}},
+            .Notify = New List(Of IO.NotifyFilters) From {IO.NotifyFilters.FileName, IO.NotifyFilters.LastWrite}}
         Dim doc As New Xml.XmlDocument
         Dim record = doc.CreateElement("WatcherService")
         utils.GetMethod("PropertiesFromItemInstaceToXml", flags).Invoke(Nothing, {saved, doc, record})
@@ -77,6 +79,7 @@ Public Class AdminTests
         Assert.Equal(saved.Filters, read.Filters)
         Assert.Equal({"Inbox"}, read.Services.Select(Function(s) s.Name))
         Assert.Null(read.Unset)
+        Assert.Equal(saved.Notify, read.Notify)
     End Sub
 
 End Class

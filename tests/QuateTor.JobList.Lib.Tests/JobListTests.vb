@@ -93,13 +93,16 @@ Public Class JobListTests
         Public Property Names As List(Of String)
         Public Property Columns As List(Of Column)
         Public Property Unset As List(Of String)
+        Public Property Kinds As List(Of Parameter.ControlTypeEnum)
+        Public Property Icons As List(Of System.Drawing.Bitmap)
     End Class
 
     <Fact>
     Public Sub ListPropertiesAreReadBackAsSaved()
         Dim utils = GetType(Job).Assembly.GetType("QuateTor.JobList.XmlUtils")
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static
-        Dim saved As New WithLists With {.Names = New List(Of String) From {"a", "b"}, .Columns = New List(Of Column) From {New Column With {.Name = "File", .Order = 2}}}
+        Dim saved As New WithLists With {.Names = New List(Of String) From {"a", "b"}, .Columns = New List(Of Column) From {New Column With {.Name = "File", .Order = 2}},
+            .Kinds = New List(Of Parameter.ControlTypeEnum) From {Parameter.ControlTypeEnum.TextBox, Parameter.ControlTypeEnum.Path}, .Icons = New List(Of System.Drawing.Bitmap) From {New System.Drawing.Bitmap(3, 2)}}
         Dim doc As New Xml.XmlDocument
         Dim data = doc.CreateElement("Data")
         utils.GetMethod("PropertiesFromItemInstaceToXml", flags).Invoke(Nothing, {saved, doc, data})
@@ -108,6 +111,8 @@ Public Class JobListTests
         Assert.Equal(saved.Names, read.Names)
         Assert.Equal({"File 2"}, read.Columns.Select(Function(c) c.Name & " " & c.Order))
         Assert.Null(read.Unset)
+        Assert.Equal(saved.Kinds, read.Kinds)
+        Assert.Equal(3, read.Icons.Single().Width)
     End Sub
 
 End Class
